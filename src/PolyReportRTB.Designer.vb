@@ -1,0 +1,4 @@
+Partial Class PolyReportRTB
+    Inherits System.Windows.Forms.RichTextBox
+
+End Class

@@ -1,0 +1,49 @@
+Partial Class Polymorphes
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents Pnl_Menu As Panel
+    Friend WithEvents Pnl_CreateMode As Panel
+    Friend WithEvents Btn_Xml As Button
+    Friend WithEvents Btn_Field_Data As Button
+    Friend WithEvents Btn_Close As Button
+    Friend WithEvents Panel5 As Panel
+    Friend WithEvents ToolStrip1 As ToolStrip
+    Friend WithEvents TS_Polymorphe As ToolStripSplitButton
+    Friend WithEvents TS_NewPolymorphe As ToolStripMenuItem
+    Friend WithEvents Ts_DeletePolymorphe As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Friend WithEvents TS_OpenPolymorphe As ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As ToolStripSeparator
+    Friend WithEvents Ts_CopyPolymorphe As ToolStripMenuItem
+    Friend WithEvents Ts_PastePolymorphe As ToolStripMenuItem
+    Friend WithEvents Btn_Delete As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents Btn_List As Button
+    Friend WithEvents Btn_Default As Button
+    Friend WithEvents Btn_AfterValidation As Button
+    Friend WithEvents Btn_TestValue As Button
+    Friend WithEvents Btn_BeforeValidation As Button
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Btn_AlignBottom As Button
+    Friend WithEvents Btn_AlignMiddle As Button
+    Friend WithEvents Btn_AlignTop As Button
+    Friend WithEvents Btn_AlignRight As Button
+    Friend WithEvents Btn_AlignCenter As Button
+    Friend WithEvents Btn_AlignLeft As Button
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Panel3 As Panel
+    Friend WithEvents Btn_Format As Button
+    Friend WithEvents Btn_Color As Button
+    Friend WithEvents Btn_BackColor As Button
+    Friend WithEvents Btn_Underline As Button
+    Friend WithEvents Btn_Italic As Button
+    Friend WithEvents Btn_Bold As Button
+    Friend WithEvents Btn_Tactile As Button
+    Friend WithEvents Btn_Merge As Button
+    Friend WithEvents Cb_Size As ComboBox
+    Friend WithEvents Cb_Font As ComboBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Panel2 As Panel
+End Class
