@@ -324,11 +324,6 @@ Partial Public Module GlobalPolymorphe
         End If
 
     End Function
-    Friend Enum DrawRowType
-        DrawCell
-        DrawColumnTitle
-        DrawFilter
-    End Enum
     Friend Sub DrawCombo(ByVal P As PolyGrid, ByVal g As Graphics, ByVal r As RectangleF, ByVal Img As Image, ByVal Hidden3D As Boolean,
                          ByVal DrawRowState As DrawRowType, ByVal FieldName As String)
         Dim L As Single

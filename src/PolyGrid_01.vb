@@ -27,13 +27,6 @@ Partial Public Class PolyGrid
     Public Delegate Sub PolyDoubleClickEventHandler()
     Public Delegate Sub StartEditCellEventHandler()
 
-    Public Enum DrawRowType
-        DrawFilter = 0
-        DrawColumnTitle = 1
-        DrawCell = 2
-        DrawTotal = 3
-    End Enum
-
     Public Delegate Sub GedCopyEventHandler()
     Public Delegate Sub GedPasteEventHandler()
     Public Delegate Sub GedRefreshEventHandler()

@@ -7,7 +7,6 @@ Imports SQPZFunctions.General
 
 Partial Public Class PolyReportDesign
     Inherits UserControl
-    Public Property Prb As PolyReportBuild
 
 #Region "Fonctions Privées"
 

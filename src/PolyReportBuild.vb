@@ -51,7 +51,6 @@ Partial Public Class PolyReportBuild
 	''' <summary>
 	''' Barre de défilement horizontale
 	''' </summary>
-	Friend WithEvents Hs As HScrollBar
 
 	''' <summary>
 	''' Filtre

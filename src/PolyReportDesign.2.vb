@@ -11,7 +11,6 @@ Imports SQPZFunctions.GlobalPolymorphe
 Partial Public Class PolyReportDesign
     Inherits System.Windows.Forms.UserControl
 
-    Public Property Prb As PolyReportBuild
     Private _StopEvt As Boolean
 
     Private Sub LoadProperty(ByVal Elt As XmlElement)

@@ -13,7 +13,6 @@ Partial Public Class PolyReportDesign
 
     Public MenuOrigin As String
 
-    Public Property Prb As PolyReportBuild
 
     ''' <summary>
     ''' Never returns Nothing for a simple child name: a missing child is first added as an empty

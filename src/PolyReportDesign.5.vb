@@ -4,7 +4,6 @@ Imports SQPZFunctions
 Partial Public Class PolyReportDesign
     Inherits System.Windows.Forms.UserControl
 
-    Public Property Prb As PolyReportBuild
 
     ' Gestionnaire d'évènements pour la sélection
     Private Sub Prb_ObjectSelection(Elt As Xml.XmlElement)

@@ -32,7 +32,6 @@ Partial Public Class PolyReportDesign
 
     Public ActionNumber As Short
 
-    Public Property Prb As PolyReportBuild
     Public IsNewReport As Boolean = False
 
     Private Filter As String

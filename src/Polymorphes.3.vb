@@ -22,7 +22,6 @@ Partial Public Class Polymorphes
     ''' </summary>
     Private OldXml As XmlDocument
 
-    Public Property CurrentPolyGrid As PolyGrid
 
     Private Sub Cb_Font_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Cb_Font.SelectedIndexChanged
         If TestCellIsNothing() = True Then Exit Sub

@@ -339,6 +339,7 @@ net start ""SQL Server ("
             Return _StopEvt
         End Get
     End Property
+    Private _CurrentPolyGrid As PolyGrid
     Public Property CurrentPolyGrid() As PolyGrid
         Get
             Return _CurrentPolyGrid
