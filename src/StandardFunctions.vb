@@ -495,7 +495,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
                 End Try
             Next
             If TbFiles.Count > 0 Then
-                PolyReport.PDF.MergePDFFiles(Destination, TbFiles.ToArray(GetType(String)))
+                SQPZFunctions.PolyReport.PDF.MergePDFFiles(Destination, TbFiles.ToArray(GetType(String)))
                 If OpenDocument Then FollowHyperLink(Destination)
             End If
         End If
