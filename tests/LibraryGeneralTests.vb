@@ -22,13 +22,14 @@ Public Class LibraryGeneralTests
     <Fact>
     Public Sub ConfigElementIsSavedAndReadBackAfterReload()
         General.Pold = Nothing
-        Dim Key As String = "polytab/zoom/1920x1080 test " & Guid.NewGuid.ToString("N")
+        Dim Root As String = "Test_" & Guid.NewGuid.ToString("N")
+        Dim Key As String = Root & "/zoom/1920x1080"
         App.SetConfigElement(Key, "1.25")
         App.SaveConfig()
         App.Config = Nothing
         Assert.Equal("1.25", App.GetConfigElement(Key, "1"))
         Assert.Equal("-1", App.GetConfigElement(Key & "/absent", -1))
-        App.Config.DocumentElement.RemoveChild(App.Config.DocumentElement.SelectSingleNode("polytab"))
+        App.Config.DocumentElement.RemoveChild(App.Config.DocumentElement.SelectSingleNode(Root))
         App.SaveConfig()
     End Sub
 
