@@ -136,7 +136,7 @@ Namespace Appli
         ''' <summary>
         ''' "Fusion Excel": PARAMETERS = GetXlsFusionParams¥GetXlsFusionLinks strings. The first row of the
         ''' query (SQL, {FIELD} of RDatas) fills the CELLs of the linked FIELDs in sheet SHEET of a copy of
-        ''' TEMPLATE saved as OUTPUT, opened when OPEN and OpenAllowed.
+        ''' TEMPLATE saved as OUTPUT, mailed to MAIL_AD when given, opened when OPEN and OpenAllowed.
         ''' </summary>
         Public Shared Sub XlsFusion(Smtp As SmtpImapConnect, Pold As PolyData, Dr As DataRow, RDatas As List(Of DataRow), OpenAllowed As Boolean)
             Try
@@ -175,6 +175,9 @@ Namespace Appli
                     Next
                     Wb.SaveAs(Output)
                 End Using
+                Dim MailTo As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(P, "MAIL_AD"), Data, RDatas)
+                If MailTo.Contains("@") AndAlso Smtp IsNot Nothing Then Web.Mail.SendMail(Smtp, MailTo, Polymorphe.PolymorpheFunctions.ReplaceFields(Value(P, "MAIL_SUBJECT"), Data, RDatas),
+                    Polymorphe.PolymorpheFunctions.ReplaceFields(Value(P, "MAIL_BODY"), Data, RDatas), {Output}, "", "", False, False, "", False, False)
                 If OpenAllowed AndAlso General.Isnull(P("OPEN"), "True").ToString.ToLower <> "false" Then OpenFile(Output)
             Catch ex As Exception
                 General.ShowMsg("Fusion Excel" & vbCrLf & ex.Message, General.TypeMessage.Err_Message, Nothing, "Séquoia Px-Pz", 0, "", False)
