@@ -26,7 +26,8 @@ Namespace Appli
         Public Function PolyReport(Smtp As SmtpImapConnect, DrReport As DataRow, RDatas As List(Of DataRow)) As String
             Try
                 Dim Id As String = Value(DrReport, "ID")
-                Dim Xml As String = General.Isnull(Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = '" & Id.Replace("'", "''") & "'", False, False, 30000), "").ToString
+                Dim Reports As DataTable = Pold.GetDataQuery("SELECT ID, XML FROM POLYREPORT", "", False, False, True)
+                Dim Xml As String = If(Reports Is Nothing, "", General.Isnull(Reports.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) r("ID").ToString = Id)?("XML"), "").ToString)
                 If Xml = "" Then Return "ERR: l'état " & Id & " n'existe pas."
                 Dim Doc As New XmlDocument
                 Doc.LoadXml(Xml)

@@ -72,6 +72,7 @@ Namespace Appli
         ''' </summary>
         Public Shared Function GetFlashProcedure(Pold As PolyData, Names As String()) As String
             Dim Sb As New Text.StringBuilder
+            Dim Liste As DataTable = Pold.GetDataQuery("SELECT * FROM SYS_LISTE")
             For Each N In Names
                 Dim Name As String = If(N, "").Trim.Trim("'"c).Trim
                 If Name = "" OrElse Name = "," Then Continue For
@@ -82,14 +83,14 @@ Namespace Appli
                     Sb.AppendLine(Proc.Trim).AppendLine("GO")
                 End If
                 Sb.AppendLine("IF NOT EXISTS (SELECT 1 FROM SYS_LISTE_ET WHERE SYS_LISTE_ET = " & Q & ") INSERT INTO SYS_LISTE_ET (SYS_LISTE_ET) VALUES (" & Q & ")").AppendLine("GO")
-                Dim Dt As DataTable = Pold.GetDataQuery("SELECT * FROM SYS_LISTE WHERE SYS_LISTE = " & Q)
-                If Dt Is Nothing Then Continue For
+                If Liste Is Nothing Then Continue For
+                Dim Rows = Liste.Rows.Cast(Of DataRow).Where(Function(r) r("SYS_LISTE").ToString = Name).ToList
                 Sb.AppendLine("DELETE FROM SYS_LISTE WHERE SYS_LISTE = " & Q).AppendLine("GO")
-                Dim Cols = Dt.Columns.Cast(Of DataColumn).Where(Function(c) Not c.AutoIncrement).ToList
-                For Each Dr As DataRow In Dt.Rows
+                Dim Cols = Liste.Columns.Cast(Of DataColumn).Where(Function(c) Not c.AutoIncrement).ToList
+                For Each Dr As DataRow In Rows
                     Sb.AppendLine("INSERT INTO SYS_LISTE (" & String.Join(", ", Cols.Select(Function(c) "[" & c.ColumnName & "]")) & ") VALUES (" & String.Join(", ", Cols.Select(Function(c) SqlLiteral(Dr(c)))) & ")")
                 Next
-                If Dt.Rows.Count > 0 Then Sb.AppendLine("GO")
+                If Rows.Count > 0 Then Sb.AppendLine("GO")
             Next
             Return Sb.ToString
         End Function
@@ -156,8 +157,9 @@ Namespace Appli
         Private Shared Sub SaveTable(Dt As DataTable)
             Dim Pold As PolyData = General.Pold
             Dim T As String = Dt.TableName.Replace("]", "")
-            Pold.ExecuteQuery("IF OBJECT_ID('" & T.Replace("'", "''") & "') IS NOT NULL DROP TABLE [" & T & "]")
-            Pold.ExecuteQuery("CREATE TABLE [" & T & "] (" & String.Join(", ", Dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName.Replace("]", "") & "] NVARCHAR(MAX) NULL")) & ")")
+            Dim Tables As DataTable = Pold.GetDataQuery("SELECT TABLE_NAME FROM INFORMATION_SCHEMA.TABLES", "", False, False, True)
+            If Tables IsNot Nothing AndAlso Tables.Rows.Cast(Of DataRow).Any(Function(r) String.Equals(r(0).ToString, T, StringComparison.OrdinalIgnoreCase)) Then Pold.ExecuteQuery("DROP TABLE [" & T & "]")
+            Pold.ExecuteQuery("CREATE TABLE [" & T & "] (" & String.Join(", ", Dt.Columns.Cast(Of DataColumn).Select(Function(c) "[" & c.ColumnName.Replace("]", "") & "] NVARCHAR(4000) NULL")) & ")")
             Dim Target As DataTable = Pold.GetDataQuery("SELECT * FROM [" & T & "] WHERE 1 = 0", T, True)
             For Each Dr As DataRow In Dt.Rows
                 Dim N As DataRow = Target.NewRow
