@@ -227,6 +227,44 @@ Public Class LibraryServicesTests
     End Sub
 
     <Fact>
+    Public Sub HttpCallsCarryTheTokenAndReturnTheAnswer()
+        Dim Prefix As String = $"http://127.0.0.1:{FreePort()}/"
+        Dim L As New HttpListener
+        L.Prefixes.Add(Prefix)
+        L.Start()
+        Dim Server = Task.Run(
+            Sub()
+                For i = 1 To 3
+                    Dim C = L.GetContext
+                    Dim Body As String = New StreamReader(C.Request.InputStream).ReadToEnd
+                    C.Response.StatusCode = If(C.Request.Url.AbsolutePath = "/absent", 404, 200)
+                    Dim B = Text.Encoding.UTF8.GetBytes(C.Request.HttpMethod & " " & C.Request.Headers("Authorization") & " " & Body)
+                    C.Response.OutputStream.Write(B, 0, B.Length)
+                    C.Response.Close()
+                Next
+            End Sub)
+        Try
+            Assert.Equal("GET Bearer t1 ", SQPZFunctions.Web.Http.GetStringFromAPI(Prefix & "api", "t1"))
+            Assert.Equal("POST Bearer t2 {""a"":1}", SQPZFunctions.Web.Http.HttpPost(Prefix & "api", "{""a"":1}", "t2"))
+            Assert.StartsWith("Erreur : 404", SQPZFunctions.Web.Http.HttpPost(Prefix & "absent", "", ""))
+            Server.Wait(5000)
+        Finally
+            L.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FilesAreDeletedByPatternAndFoldersMoved()
+        Dim D As String = TempDir()
+        File.WriteAllText(Path.Combine(D, "a.tmp"), "") : File.WriteAllText(Path.Combine(D, "b.tmp"), "") : File.WriteAllText(Path.Combine(D, "c.txt"), "")
+        SQPZFunctions.Appli.StandardFunctions.DeleteFile(Path.Combine(D, "*.tmp"), True)
+        Assert.Equal({"c.txt"}, Directory.GetFiles(D).Select(Function(f) Path.GetFileName(f)).ToArray)
+        SQPZFunctions.Appli.StandardFunctions.MoveDirectory(D, Path.Combine(D & "-dest", "archive"), True)
+        Assert.True(File.Exists(Path.Combine(D & "-dest", "archive", "c.txt")))
+        Assert.False(Directory.Exists(D))
+    End Sub
+
+    <Fact>
     Public Sub IsLastWordLooksBeforeTheCaretIgnoringCase()
         Assert.True(SQPZFunctions.PolyQuery.PolyQuery.IsLastWord("select * from ", -1, "FROM "))
         Assert.True(SQPZFunctions.PolyQuery.PolyQuery.IsLastWord("SELECT * FROM T", 6, "SELECT"))
