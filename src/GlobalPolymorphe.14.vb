@@ -116,7 +116,7 @@ LoadColor_Next:
                 P.CurrentDt = New DataTable
                 P.CurrentDt.Columns.Add("Value")
 
-                For Each Str In SQLString.Split("|")
+                For Each Str As String In SQLString.Split("|")
                     P.CurrentDt.Rows.Add(Str)
                 Next
 
@@ -353,7 +353,7 @@ LoadColor_Next:
     End Sub
 
 
-    Public Sub LoadComboList(ByVal P As PolyGrid, ByVal FieldNameWithoutAccodance As String, ByVal SQL As String, ByVal ListOnly As Boolean, ByVal MultiSelect As Boolean, ByVal Width As Integer, ByVal Height As Integer, Optional ByVal SearchFields As String = "")
+    Public Sub LoadComboList(ByVal P As PolyGrid, ByVal FieldNameWithoutAccodance As String, ByVal SQL As String, Optional ByVal ListOnly As Boolean = False, Optional ByVal MultiSelect As Boolean = False, Optional ByVal Width As Integer = 0, Optional ByVal Height As Integer = 0, Optional ByVal SearchFields As String = "")
 ' Permet de charger une polyliste dans un polygrid
 
         Dim Elt As XmlElement = Nothing

@@ -352,7 +352,7 @@ Partial Public Module GlobalPolymorphe
 #End Region
 #Region "Creation d'une nouvel ligne"
 
-    Public Function GetNewDatarow(P As PolyGrid, BaseCopy As DataRow) As DataRow
+    Public Function GetNewDatarow(P As PolyGrid, Optional BaseCopy As DataRow = Nothing) As DataRow
         Dim Element As XmlElement = Nothing
 
         If Not P.Pol Is Nothing Then

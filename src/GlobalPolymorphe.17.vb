@@ -47,7 +47,7 @@ Partial Public Module GlobalPolymorphe
     ''' Uses the same "¥" line and "Ð" column format as saved filters. A line or column index past
     ''' the end throws.
     ''' </summary>
-    Public Function GetInfoWithParameters(Parameter As String, NLine As Integer, NColumn As Integer) As String
+    Public Function GetInfoWithParameters(Parameter As String, NLine As Integer, Optional NColumn As Integer = 0) As String
         Return Parameter.Split("¥")(NLine).Split("Ð")(NColumn)
     End Function
 

@@ -36,11 +36,11 @@ Partial Public Module GlobalPolymorphe
         If P.Pol IsNot Nothing AndAlso (IsSolde(P.Pol, P.Pol) And PC.AlwaysActive = False) Then
             Select Case PC.Format
                 Case "query"
-                    EditQuery(SQPZFunctions.General.Isnull(value, ""), t, , , , P)
+                    EditQuery(SQPZFunctions.General.Isnull(value, ""), t, False, True, , P)
                 Case "xml"
                     Dim xmlDoc = New XmlDocument
                     xmlDoc.LoadXml(value)
-                    EditXml(XmlUtilities.GetXmlFormatToString(xmlDoc), t, , )
+                    EditXml(XmlUtilities.GetXmlFormatToString(xmlDoc), t, False, True)
                 Case "rtf", "text"
                     EditRTFEditor(SQPZFunctions.General.Isnull(value, ""), t, PC.Format = "text", 0, True)
             End Select
@@ -154,7 +154,7 @@ Partial Public Module GlobalPolymorphe
                 Return True
             Case "html"
                 'editeur html
-                ValueValidate(P, EditHtmlEditor(SQPZFunctions.General.Isnull(value, ""), t, , maxlength, Is__ReadOnly__(P, P.CurrentDr, PC)))
+                ValueValidate(P, EditHtmlEditor(SQPZFunctions.General.Isnull(value, ""), t, False, maxlength, Is__ReadOnly__(P, P.CurrentDr, PC)))
                 Return True
 
             Case "font"

@@ -204,7 +204,7 @@ Partial Public Module GlobalPolymorphe
                                          Transformx, Transformy, ScaleTransformX, ScaleTransformY)
             If RefreshToPrint Then
                 ' On print, closes the grid with a bottom border and blanks everything below it.
-                g.DrawLine(New Pen(Isnull(P.PDefaultBorderLineColorCell, GlobalFunctions.DefaultBorderLineColorCell)), Transformx, Lasttop + Transformy + 1S, L, Lasttop + Transformy + 1S)
+                g.DrawLine(New Pen(CType(Isnull(P.PDefaultBorderLineColorCell, GlobalFunctions.DefaultBorderLineColorCell), Color)), Transformx, Lasttop + Transformy + 1S, L, Lasttop + Transformy + 1S)
                 g.FillRectangle(New SolidBrush(Color.White), New Rectangle(Transformx, Lasttop + Transformy + 1S, P.Width, P.Height - Lasttop))
             End If
         Catch ex As Exception

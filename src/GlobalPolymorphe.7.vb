@@ -260,9 +260,9 @@ Partial Public Module GlobalPolymorphe
             Else
                 'Encadré de cellule de la grille
                 If DrawRowState <> DrawRowType.DrawColumnTitle Then
-                    g.DrawRectangle(New Pen(SQPZFunctions.General.Isnull(P.PDefaultBorderLineColorCell, GlobalFunctions.DefaultBorderLineColorCell)), R)
+                    g.DrawRectangle(New Pen(CType(SQPZFunctions.General.Isnull(P.PDefaultBorderLineColorCell, GlobalFunctions.DefaultBorderLineColorCell), Color)), R)
                 Else
-                    g.DrawRectangle(New Pen(SQPZFunctions.General.Isnull(P.PDefaultBorderLineColorTitle, GlobalFunctions.DefaultBorderLineColorTitle)), R)
+                    g.DrawRectangle(New Pen(CType(SQPZFunctions.General.Isnull(P.PDefaultBorderLineColorTitle, GlobalFunctions.DefaultBorderLineColorTitle), Color)), R)
                 End If
             End If
             Dim lForeColor As Color = Pc.ForeColor

@@ -378,7 +378,7 @@ Partial Public Module GlobalPolymorphe
         End If
     End Sub
 
-    Friend Function GetRowHeight(ByVal P As PolyGrid, ByVal Dr As Data.DataRow, ByVal DrawRowState As DrawRowType, ByVal JustRow As Short) As Single
+    Friend Function GetRowHeight(ByVal P As PolyGrid, ByVal Dr As Data.DataRow, ByVal DrawRowState As DrawRowType, Optional ByVal JustRow As Short = -1) As Single
 
         Try
             ' The cheap shortcuts come first and in this order: filter and title rows, fixed

@@ -283,7 +283,7 @@ Partial Public Module GlobalPolymorphe
         End If
     End Sub
 
-    Public Sub EditCell(ByVal P As PolyGrid, ByVal Value As String)
+    Public Sub EditCell(ByVal P As PolyGrid, Optional ByVal Value As String = "")
         If P.CurrentCell Is Nothing Then
             Exit Sub
         End If

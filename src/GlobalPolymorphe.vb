@@ -531,11 +531,11 @@ Fin:
         P.StopRedraw = False
         If DontRefresh = False Then P.Refresh()
     End Sub
-    Public Sub BuildSelectedZoneByCurrentCell(P As SQPZFunctions.Forms.PolyGrid)
+    Public Sub BuildSelectedZoneByCurrentCell(P As PolyGrid)
         P.SelectedZones.Clear()
         If P.CurrentCell IsNot Nothing Then
-            ' The zone covers one cell. The fifth field is True only in CellSelection mode.
-            P.SelectedZones.Add(P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & If(P.SelectionMode = SelectionMode.CellSelection, "True", "False") & ",False")
+            ' The zone covers one cell. The fifth field (whole row) is True only in RowSelect mode.
+            P.SelectedZones.Add(P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & If(P.SelectionMode = PolyGridSelectionMode.RowSelect, "True", "False") & ",False")
         End If
     End Sub
     ''' <summary>
@@ -601,7 +601,7 @@ Fin:
     ''' Returns 0 when the current cell has no structure, and -1 when its structure matches no entry
     ''' in Columns.
     ''' </summary>
-    Private Function GetCellColumnIndex(P As SQPZFunctions.Forms.PolyGrid) As Integer
+    Private Function GetCellColumnIndex(P As PolyGrid) As Integer
         If P.CurrentCell.PolyStructure Is Nothing Then Return 0
         For I As Integer = 0 To P.Columns.Count - 1
             If P.Columns(I).RowIndex = P.CurrentCell.PolyStructure.RowIndex And P.Columns(I).ColumnIndex = P.CurrentCell.PolyStructure.ColumnIndex Then
@@ -612,7 +612,7 @@ Fin:
     End Function
 #Region "TYPE GESTION SURCHARGE"
 
-    Public Sub InitArboLevel(P As SQPZFunctions.Forms.PolyGrid, Level As Integer)
+    Public Sub InitArboLevel(P As PolyGrid, Level As Integer)
 
         ' Each call replaces all branch filters. SortedList.Add throws if two rows share the same
         ' __ArboView code.

@@ -93,7 +93,7 @@ Public Class PolyCal3
     End Sub
 
     Private Sub CBYear_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBYear.SelectedIndexChanged
-        For Month = 0 To 11
+        For Month As Integer = 0 To 11
             ' The string is built as day/month/year and CDate reads it with the current culture.
             Dim d As Date = CDate("01/" & (Month + 1).ToString("00") & "/" & CBYear.SelectedItem.ToString)
             ' Back up to Monday: Sunday (0) goes back 6 days, any other day goes back DayOfWeek -

@@ -497,7 +497,7 @@ Partial Public Class PolyGrid
         GlobalPolymorphe.LoadData(Me, Elt, Dt, ViewFilter, ViewColumnHeader, ViewRowHeader, 0)
     End Sub
 
-    Public Sub LoadData(Elt As XElement, Dt As DataTable, ViewFilter As Boolean, ViewColumnHeader As Boolean, ViewRowHeader As Boolean)
+    Public Sub LoadData(Elt As XElement, Dt As DataTable, Optional ViewFilter As Boolean = False, Optional ViewColumnHeader As Boolean = True, Optional ViewRowHeader As Boolean = True)
         LoadData(SQPZFunctions.General.GetXmlElementFromXElement(Elt), Dt, ViewFilter, ViewColumnHeader, ViewRowHeader)
     End Sub
 

@@ -8,7 +8,7 @@ Imports SQPZFunctions.Appli
 Partial Public Class PolyGrid
     Inherits System.Windows.Forms.UserControl
 
-    Private Shadows Event ColumnHeaderResize As ColumnHeaderResizeEventHandler
+    Public Event ColumnHeaderResize As ColumnHeaderResizeEventHandler
 
 
     Private Sub PolyRows_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint

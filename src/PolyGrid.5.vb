@@ -303,7 +303,7 @@ Partial Public Class PolyGrid
         ' The cell is cleared only after a successful copy, only when no whole rows are selected,
         ' and never for read-only or secure cells.
         If SelectedRows.Count = 0 And CellIsField(Me, CurrentCell) AndAlso Not CurrentCell.ReadOnly AndAlso Not CurrentCell.Secure Then
-            ValueValidate(Me, DBNull.Value)
+            GlobalPolymorphe.ValueValidate(Me, DBNull.Value)
         End If
     End Sub
 
@@ -318,7 +318,7 @@ Partial Public Class PolyGrid
             PolyMessage("Vous n'avez pas l'autorisation de copier des données à partir de cet endroit", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Return False
         ElseIf GedActive Then
-            _GED.Pg_GedCopy()
+            GlobalFunctions._GED.Pg_GedCopy()
             Return False
         Else
             Return CopySelection(Me, Cut)
@@ -332,7 +332,7 @@ Partial Public Class PolyGrid
     Private Sub TSPasteData_Click(sender As Object, e As EventArgs) Handles TSPasteData.Click
         If Not Txt Is Nothing Then Exit Sub
         If GedActive Then
-            _GED.Pg_GedPaste()
+            GlobalFunctions._GED.Pg_GedPaste()
         Else
             PasteData(Me)
         End If
@@ -368,7 +368,7 @@ Partial Public Class PolyGrid
 
     Friend Sub TSRefresh_Click(sender As Object, e As EventArgs) Handles TSRefresh.Click
         If GedActive Then
-            _GED.Pg_GedRefresh()
+            GlobalFunctions._GED.Pg_GedRefresh()
             Exit Sub
         End If
         DrUnder = Nothing

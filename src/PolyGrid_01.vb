@@ -535,7 +535,7 @@ Retry:
         Me.Dock = DockStyle.None
         Me.Width = PDoc.DefaultPageSettings.PaperSize.Height - 40
         Me.Height = PDoc.DefaultPageSettings.PaperSize.Width
-        Dim prB As New Printing.PrintDialog With {.Document = PDoc}
+        Dim prB As New PrintDialog With {.Document = PDoc}
         If prB.ShowDialog() = DialogResult.OK Then
             PDoc.Print()
         End If

@@ -17,7 +17,7 @@ Public Class PolyPivot
 
         ' Cf carries the pivot rows and the definition rows separated by ¥. With fewer than two
         ' parts, both tables keep what was loaded above.
-        Dim parts As String() = Isnull(Cf, "").ToString.Split("¥", StringSplitOptions.None)
+        Dim parts As String() = Isnull(Cf, "").ToString.Split({"¥"}, StringSplitOptions.None)
         If parts.Length >= 2 Then
             LoadDatatableWithStringValue(DtP, parts(0), "¦", "¶")
             LoadDatatableWithStringValue(DtPDef, parts(1), "¦", "¶")

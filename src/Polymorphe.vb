@@ -242,7 +242,7 @@ Public Class Polymorphe
                         Dim CodeOk As GlobalFunctions.ExecuteAction = GlobalFunctions.ExecuteAction.Execute
                         ' Only rows whose CONDITION evaluates to Execute and whose PARAMETERS are
                         ' not empty are processed.
-                        If Not IsDBNull(R("CONDITION")) Then CodeOk = GlobalFunctions.GetExecuteAction(CStr(R("CONDITION")))
+                        If Not IsDBNull(R("CONDITION")) Then CodeOk = GlobalFunctions.GetExecuteAction(CStr(R("CONDITION")), Gr)
                         If General.Isnull(R("PARAMETERS"), "") <> "" And CodeOk = GlobalFunctions.ExecuteAction.Execute Then
                             Select Case R("ACTION")
                                 Case "Polymorphe Secondaire"
@@ -715,7 +715,7 @@ SuiteFinBuild:
         If J > -1 Then Oby = Regex.Replace(SQL.ToUpper.Substring(J), "\b\w+\.", "", RegexOptions.IgnoreCase, New TimeSpan(0, 0, 30))
 
         '----- Substitution des {} par les champs puis ajout de l'orderBy
-        SQL2 = GlobalFunctions.ReplaceAccodance(Me, CurrentDr, SQL2, , , , GetTamponFromSQLAndWHERE:=True)
+        SQL2 = GlobalFunctions.ReplaceAccodance(Me, CurrentDr, SQL2)
         SQL2 &= If(J > 0, vbCrLf & Oby, "")
         Return SQL2
     End Function
@@ -872,6 +872,10 @@ SuiteFinBuild:
         Return Nothing
     End Function
 
+    Public Function ReplaceAccodance(ByVal Dr As DataRow, ByVal Value As Object) As String
+        Return GlobalFunctions.ReplaceAccodance(Me, Dr, CStr(General.Isnull(Value, "")))
+    End Function
+
     Public Sub RefreshDatas()
         Try
             'Sauvegarde du scroll
@@ -934,7 +938,7 @@ SuiteFinBuild:
     ''' children except the caller. Without a table or primary key, it falls back to a full reload
     ''' that keeps position.
     ''' </summary>
-    Public Sub RefreshCurrentData(ByVal ChildPolymorphe As Polymorphe)
+    Public Sub RefreshCurrentData(Optional ByVal ChildPolymorphe As Polymorphe = Nothing)
         If TableMain = "" And PrimaryKey = "" Then LoadData(Where, True, ChildPolymorphe) : Exit Sub
         'Refresh de la donnée affichées dans le polymorphe et ses polymorphes liés (enfants + liens)
         RefreshData(CurrentDr)
