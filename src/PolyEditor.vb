@@ -182,6 +182,27 @@ Public Class PolyEditor
         _StopEvt = False
     End Sub
 
+    ''' <summary>
+    ''' Changes the font of the selection: Nothing or 0 keeps the name or size, SizeStep adds points,
+    ''' and a style at 1 is set, at -1 cleared, at 0 kept. A selection that mixes fonts is done
+    ''' character by character.
+    ''' </summary>
+    Private Sub ApplyFont(FontName As String, Size As Single, SizeStep As Integer, Bold As Integer, Italic As Integer, Underline As Integer)
+        Dim Start As Integer = RTB.SelectionStart, Length As Integer = RTB.SelectionLength
+        Dim Mixed As Boolean = RTB.SelectionFont Is Nothing And Length > 0
+        For I As Integer = If(Mixed, Start, 0) To If(Mixed, Start + Length - 1, 0)
+            If Mixed Then RTB.Select(I, 1)
+            Dim F As Font = If(RTB.SelectionFont, RTB.Font)
+            Dim St As FontStyle = F.Style
+            If Bold <> 0 Then St = If(Bold > 0, St Or FontStyle.Bold, St And Not FontStyle.Bold)
+            If Italic <> 0 Then St = If(Italic > 0, St Or FontStyle.Italic, St And Not FontStyle.Italic)
+            If Underline <> 0 Then St = If(Underline > 0, St Or FontStyle.Underline, St And Not FontStyle.Underline)
+            RTB.SelectionFont = New Font(If(String.IsNullOrEmpty(FontName), F.Name, FontName), Math.Max(1, If(Size > 0, Size, F.Size) + SizeStep), St)
+        Next
+        If Mixed Then RTB.Select(Start, Length)
+        LoadToolBarData()
+    End Sub
+
 
     Private Sub _Cancel_Click(sender As System.Object, e As System.EventArgs) Handles TSCancel.Click
         Me.DialogResult = Windows.Forms.DialogResult.Cancel

@@ -142,6 +142,45 @@ Public Class PolyNavigator
 
     End Sub
 
+    ''' <summary>
+    ''' Places the boxes level by level, draws an arrow for each link, then each box in its flux
+    ''' colour with TYPE and REF_INTERNE. The root has a thick border; the others are shrunk by
+    ''' _DecalFocus unless the mouse is over them, and the box under the mouse is sent as Message.
+    ''' </summary>
+    Private Sub ElNavigator_Paint(sender As Object, e As PaintEventArgs)
+        If _Dt Is Nothing Then Return
+        Dim g As Graphics = e.Graphics
+        g.SmoothingMode = SmoothingMode.AntiAlias
+        _FormatCenter.LineAlignment = StringAlignment.Center
+        _ColumnWidth = CSng(Width / (_OMax - _OMin + 1))
+        For Level As Integer = _OMin To _OMax
+            CalculatePosition(Level.ToString)
+        Next
+        Using Pn As New Pen(Color.DimGray, 2) With {.CustomEndCap = New AdjustableArrowCap(4, 4)}
+            For Each L As DataRow In _DtLink.Rows
+                Dim S() As DataRow = _Dt.Select("ID = '" & L("StartID").ToString & "' AND x IS NOT NULL")
+                Dim E2() As DataRow = _Dt.Select("ID = '" & L("EndID").ToString & "' AND x IS NOT NULL")
+                If S.Length > 0 And E2.Length > 0 Then g.DrawLine(Pn, CSng(S(0)("x") + S(0)("w")), CSng(S(0)("y") + S(0)("h") / 2), CSng(E2(0)("x")), CSng(E2(0)("y") + E2(0)("h") / 2))
+            Next
+        End Using
+        For Each Dr As DataRow In _Dt.Select("x IS NOT NULL")
+            Dim R As New RectangleF(CSng(Dr("x")), CSng(Dr("y")), CSng(Dr("w")), CSng(Dr("h")))
+            Dim IsRoot As Boolean = Dr("ID").ToString = _Id.ToString
+            If R.Contains(_MouseX, _MouseY) Then
+                RaiseEvent Message(Isnull(Dr("TYPE"), "").ToString & " " & Isnull(Dr("REF_INTERNE"), "").ToString)
+            ElseIf Not IsRoot Then
+                R.Inflate(-R.Width * (1 - _DecalFocus) / 2, -R.Height * (1 - _DecalFocus) / 2)
+            End If
+            Using B As New SolidBrush(GetColor(Dr("COULEUR"), Color.LightSteelBlue))
+                g.FillRectangle(B, R)
+            End Using
+            Using Pn As New Pen(Color.Black, If(IsRoot, 3, 1))
+                g.DrawRectangle(Pn, R.X, R.Y, R.Width, R.Height)
+            End Using
+            g.DrawString(Isnull(Dr("TYPE"), "").ToString & vbCrLf & Isnull(Dr("REF_INTERNE"), "").ToString, Font, Brushes.Black, R, _FormatCenter)
+        Next
+    End Sub
+
     Public Sub LoadData(ByVal Id As Guid)
 
         _Id = Id
