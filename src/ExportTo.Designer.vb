@@ -59,7 +59,7 @@ Partial Class ExportTo
         '
         'Button3
         '
-        Button3.DialogResult = DialogResult.Abort
+        Button3.DialogResult = DialogResult.No
         Button3.Image = My.Resources.Resources.Save
         Button3.ImageAlign = ContentAlignment.TopCenter
         Button3.Location = New Point(231, 23)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Results: OK copy, Yes open, Abort save, Retry mail; Escape gives Cancel.
+''' Results: OK copy, Yes open, No save, Retry mail; Escape gives Cancel.
 ''' </summary>
 Public Class ExportTo
 End Class

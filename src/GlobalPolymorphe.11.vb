@@ -93,7 +93,7 @@ Partial Public Module GlobalPolymorphe
                             ElseIf Value = "0only" Then
                                 GetFilter += "[" + Fieldz + "] = 0 AND "
                             End If
-                        Case "System.Decimal", "System.Int32", "System.Int64", "Systm.Integer"
+                        Case "System.Decimal", "System.Int32", "System.Int64", "System.Int16", "System.Double", "System.Single", "System.Byte"
                             Dim NumText As String = CStr(Value).Trim
                             Dim NumOperateur As String = "="
                             ' Two-character operators come first so "<=" is not read as "<". For
@@ -166,7 +166,7 @@ Partial Public Module GlobalPolymorphe
     End Function
     Friend Function GetStringFilter(Filter As String, Field As String, DataType As Type) As String
         If Filter = "" Then Return ""
-        If {GetType(Decimal), GetType(Int32), GetType(Int32), GetType(Int64)}.Contains(DataType) Then
+        If {GetType(Decimal), GetType(Int32), GetType(Int16), GetType(Int64), GetType(Double), GetType(Single), GetType(Byte)}.Contains(DataType) Then
             Dim NumValue As String = FormatNumericFilterValue(Filter.Trim)
             If NumValue Is Nothing Then Return ""
             Return "[" + Field + "] = " + NumValue

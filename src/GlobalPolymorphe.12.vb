@@ -22,9 +22,8 @@ Partial Public Module GlobalPolymorphe
                     lC_Return = lC_Return + " OR "
                 Else
                     ' A row's own connector joins it to the terms before it, so the first row's
-                    ' connector is never used. Only an exact "Et" gives AND; any other value gives
-                    ' OR.
-                    If r(0) = "Et" Then
+                    ' connector is never used. "Et" in any case gives AND; any other value gives OR.
+                    If r(0).ToString.ToUpper = "ET" Then
                         lC_Return = lC_Return + " AND "
                     Else
                         lC_Return = lC_Return + " OR "
@@ -59,7 +58,7 @@ Partial Public Module GlobalPolymorphe
                 Case "System.String"
                     ' Null text is compared as "", so "est nul" below matches both null and empty.
                     lC_Return = lC_Return + "ISNULL([" & Field & "],'')"
-                Case "System.Short", "System.UShort", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
+                Case "System.Int16", "System.UInt16", "System.Byte", "System.SByte", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
                     lC_Return = lC_Return + "[" & Field & "]"
                 Case "System.DateTime"
                     lC_Return = lC_Return + "[" & Field & "]"
@@ -104,7 +103,7 @@ Partial Public Module GlobalPolymorphe
                             Case "n'est pas nul"
                                 lC_Return += "<>''"
                         End Select
-                    Case "System.Short", "System.UShort", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
+                    Case "System.Int16", "System.UInt16", "System.Byte", "System.SByte", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
                         Select Case r(1).ToString.ToLower
                             Case "egal à"
                                 ' The value is inserted without quotes.
@@ -186,7 +185,7 @@ Partial Public Module GlobalPolymorphe
                 Select Case DataType
                     Case "System.String"
                         lC_Return = lC_Return + " = '" & r(0).ToString.Replace("'", "''") & "'"
-                    Case "System.Short", "System.UShort", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
+                    Case "System.Int16", "System.UInt16", "System.Byte", "System.SByte", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
                         lC_Return = lC_Return + " = " + If(IsNumeric(r(0)), SQPZFunctions.General.Isnull(r(0), 0).ToString, "0")
                     Case "System.DateTime"
                         lC_Return = lC_Return + " = '" + If(r(0).ToString = "", "01/01/1900", r(0).ToString) + "'"

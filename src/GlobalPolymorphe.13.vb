@@ -71,10 +71,11 @@ Partial Public Module GlobalPolymorphe
                     End If
                 End If
             End If
-            ' The dropdown is Pcb, or Pcl when Pcb is Nothing.
+            ' The dropdown is Pcb, or Pcl when Pcb is Nothing. A Pcl (independent window, a PolyList)
+            ' validates on its own, so only a PolyCombo is used here.
             Dim Pc As Object = Gd.Pcb
             If Pc Is Nothing Then Pc = Gd.Pcl
-            Dim Pcb As PolyCombo = Pc
+            Dim Pcb As PolyCombo = TryCast(Pc, PolyCombo)
             If Not Pcb Is Nothing Then
                 If Pcb.Pg.Bs.Count = 0 Then
                     ' An empty list-only dropdown exits before ValueValidate, so the typed text is

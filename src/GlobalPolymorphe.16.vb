@@ -319,8 +319,8 @@ Partial Public Module GlobalPolymorphe
 
     Public Function ColumnIsNumeric(DC As DataColumn) As Boolean
         If DC Is Nothing Then Return False
-        ' Matches full type names. Types not listed, such as Double or Byte, count as non-numeric.
-        If {"System.Int32", "System.Short", "System.Int64", "System.Decimal", "System.Int", "System.Single"}.Contains(DC.DataType.ToString) Then
+        ' Matches full type names. Types not listed count as non-numeric.
+        If {"System.Int32", "System.Int16", "System.Int64", "System.Decimal", "System.Double", "System.Single", "System.Byte"}.Contains(DC.DataType.ToString) Then
             Return True
         Else
             Return False

@@ -281,7 +281,7 @@ Partial Public Module GlobalPolymorphe
             Pctb.Image = My.Computer.Clipboard.GetImage()
             Dim BB As New MemoryStream()
             Pctb.Image.Save(BB, Imaging.ImageFormat.Png)
-            P.CurrentDr(P.CurrentCell.FieldNameWithoutAccodance) = BB.GetBuffer()
+            P.CurrentDr(P.CurrentCell.FieldNameWithoutAccodance) = BB.ToArray()
         End If
         If P.CurrentDt.ExtendedProperties.Contains("TableMain") Then
             ' The row is saved at once only for tables marked TableMain.

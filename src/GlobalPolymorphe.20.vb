@@ -69,9 +69,9 @@ Partial Module GlobalPolymorphe
 			End Try
 			Try
 				If (Col.DataType.ToString = "System.Decimal" Or
-					Col.DataType.ToString = "System.Int" Or
+					Col.DataType.ToString = "System.Double" Or
 					Col.DataType.ToString = "System.Int32" Or
-					Col.DataType.ToString = "System.Short" Or
+					Col.DataType.ToString = "System.Int16" Or
 						Col.DataType.ToString = "System.Int64") And
 					Not IsNumeric(NewValue) And
 					Not Isnull(NewValue, "").ToString = "" Then

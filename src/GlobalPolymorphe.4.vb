@@ -210,9 +210,7 @@ Partial Public Module GlobalPolymorphe
                         Else
                             Dim mstream = New MemoryStream()
                             pie.PBox.Image.Save(mstream, System.Drawing.Imaging.ImageFormat.Png)
-                            ' GetBuffer returns the stream's whole internal buffer, which can be
-                            ' longer than the PNG written (mstream.Length).
-                            Dim ImageStream() As Byte = mstream.GetBuffer()
+                            Dim ImageStream() As Byte = mstream.ToArray()
 
                             ' Byte columns take the raw bytes. Any other column type takes them
                             ' converted to a string.
@@ -383,7 +381,7 @@ Partial Public Module GlobalPolymorphe
                             Else
                                 Dim mstream = New MemoryStream()
                                 pie.PBox.Image.Save(mstream, System.Drawing.Imaging.ImageFormat.Png)
-                                Dim ImageStream() As Byte = mstream.GetBuffer()
+                                Dim ImageStream() As Byte = mstream.ToArray()
                                 ' Images are always stored as PNG bytes, whatever format was
                                 ' loaded.
                                 P.CurrentDr.Item(P.CurrentCell.FieldNameWithoutAccodance) = ImageStream

@@ -101,6 +101,7 @@ Partial Public Module GlobalPolymorphe
             End Select
 
         End If
+        P.TypeOnKeyPress = False
         Dim Shift_ As Boolean = False
         ' Shift_ marks moves that extend the selection. Shift+Tab is not in this list, so it moves
         ' without extending.
@@ -480,9 +481,10 @@ Partial Public Module GlobalPolymorphe
                         End If
                     Case Else
                         ' ToAscii turns the key into a character. vbNullChar means no single
-                        ' character resulted, and the key is left unhandled.
+                        ' character resulted, and the key is left unhandled; its character, if
+                        ' any (no user32 under Mono), is typed from the grid's KeyPress.
                         Dim C As String = GetAsciiCharacter(keyData)
-                        If C = vbNullChar Then GoTo Fin
+                        If C = vbNullChar Then P.TypeOnKeyPress = True : GoTo Fin
                         If P.Create Then
                             ' When Create is set, typing edits the cell only if the grid has
                             ' focus. Otherwise False lets the focused control take the character.
@@ -647,12 +649,16 @@ Fin:
         Dim lpChar As Byte() = New Byte(1) {}
         Dim kState As Byte() = New Byte(255) {}
 
-        ' The live keyboard state makes Shift and Caps Lock shape the character.
-        GetKeyboardState(kState)
+        ' The live keyboard state makes Shift and Caps Lock shape the character. Without user32
+        ' (Mono) no character is given.
+        Try
+            GetKeyboardState(kState)
 
-        If ToAscii(uVirtKey, 0, kState, lpChar, 0) = 1 Then
-            Return Convert.ToChar(lpChar(0))
-        End If
+            If ToAscii(uVirtKey, 0, kState, lpChar, 0) = 1 Then
+                Return Convert.ToChar(lpChar(0))
+            End If
+        Catch ex As DllNotFoundException
+        End Try
 
         ' Nothing for a Char is vbNullChar, which the caller tests for.
         Return Nothing

@@ -53,7 +53,7 @@ Public Class ParamFilter
           If obj.GetType = GetType(DataTable) Then
             Dim mstr As New System.IO.MemoryStream
             obj.WriteXml(mstr, System.Data.XmlWriteMode.WriteSchema)
-            S &= System.Text.Encoding.Default.GetString(mstr.GetBuffer) & "¥"
+            S &= System.Text.Encoding.Default.GetString(mstr.ToArray) & "¥"
             obj = New DataTable
             mstr.Position = 0
             obj.ReadXml(mstr)

@@ -56,7 +56,7 @@ Partial Class PolyColumns
         ' 
         BtnReinit.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         BtnReinit.BackColor = SystemColors.ButtonFace
-        BtnReinit.DialogResult = DialogResult.Retry
+        BtnReinit.DialogResult = DialogResult.Ignore
         BtnReinit.Image = My.Resources.Resources.Modify
         BtnReinit.ImageAlign = ContentAlignment.MiddleLeft
         BtnReinit.Location = New Point(12, 10)

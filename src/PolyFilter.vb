@@ -46,7 +46,7 @@ Public Class PolyFilter
         Select Case Dc.DataType.ToString
             Case "System.String"
                 LoadComboList(Pg, "CONDITION", ListString, True, False, 0, 0, "")
-            Case "System.Short", "System.UShort", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
+            Case "System.Int16", "System.UInt16", "System.Byte", "System.SByte", "System.Int32", "System.UInt32", "System.Int64", "System.UInt64", "System.Single", "System.Double", "System.Decimal"
                 LoadComboList(Pg, "CONDITION", ListNum, True, False, 0, 0, "")
             Case "System.DateTime"
                 BtnPeriod.Visible = True

@@ -381,6 +381,16 @@ Partial Public Class PolyGrid
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
+    Friend TypeOnKeyPress As Boolean
+    Private Sub PolyGrid_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
+        ' A key that PolyGridCmdKey could not turn into a character (no user32 under Mono) types here.
+        If TypeOnKeyPress AndAlso Txt Is Nothing AndAlso Not Char.IsControl(e.KeyChar) Then
+            TypeOnKeyPress = False
+            GlobalPolymorphe.EditCell(Me, e.KeyChar)
+            e.Handled = True
+        End If
+    End Sub
+
     Public Function CmdKey(ByRef msg As Message, keyData As Keys) As Boolean
         If Not GlobalPolymorphe.PolyGridCmdKey(Me, msg, keyData) Then
             ' Escape cancels the search only for a list that is not editing a cell.

@@ -170,7 +170,7 @@ Partial Public Class PolyGrid
             Dim ms As New IO.MemoryStream
             dtExport.WriteXml(ms, True)
             ' The default root element of a table written without a DataSet is renamed here.
-            GlobalFunctions.CopyToClipboard(Encoding.UTF8.GetString(ms.GetBuffer()).Replace("<DocumentElement>", "<SequoiaPX_Data>").Replace("</DocumentElement>", "</SequoiaPX_Data>"))
+            GlobalFunctions.CopyToClipboard(Encoding.UTF8.GetString(ms.ToArray()).Replace("<DocumentElement>", "<SequoiaPX_Data>").Replace("</DocumentElement>", "</SequoiaPX_Data>"))
         End If
     End Sub
 

@@ -209,7 +209,7 @@ Public Class PolyPaste
                                     If Ndr.Table.Columns.Contains(Dtp.Rows(j)("FIELD")) Then
 
                                         Dim c As DataColumn = Ndr.Table.Columns(Dtp.Rows(j)("FIELD"))
-                                        If c.DataType.ToString = "System.Decimal" Or c.DataType.ToString = "System.Int" Or c.DataType.ToString = "System.Int32" Or c.DataType.ToString = "System.Short" Or c.DataType.ToString = "System.Int64" Then
+                                        If c.DataType.ToString = "System.Decimal" Or c.DataType.ToString = "System.Double" Or c.DataType.ToString = "System.Int32" Or c.DataType.ToString = "System.Int16" Or c.DataType.ToString = "System.Int64" Then
                                             If Not IsDBNull(Dn) Then Dn = CDec(Dn.ToString.Replace(", ", "."))
                                         End If
                                         If c.DataType.ToString = "System.Boolean" Then

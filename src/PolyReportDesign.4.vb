@@ -275,7 +275,7 @@ Partial Public Class PolyReportDesign
                 GlobalFunctions.StInfos.Text = "Export généré en " & General.GetDifTimeSecond(StartTime, Now).ToString
                 Dim FrmExport As New ExportTo
                 ' The dialog result picks what happens next: OK copies the file to the clipboard,
-                ' Yes opens it, No saves a copy, and Cancel opens a mail.
+                ' Yes opens it, No saves a copy, and Retry opens a mail.
                 Select Case FrmExport.ShowDialog
                     Case DialogResult.OK
                         Dim filePaths As New StringCollection From {
@@ -298,7 +298,7 @@ Partial Public Class PolyReportDesign
                             File.Copy(fi, fid.FileName, True)
                         End If
                         fid.Dispose()
-                    Case DialogResult.Cancel
+                    Case DialogResult.Retry
                         Dim fichiers(1) As String
                         fichiers(0) = fi
                         GlobalFunctions.SendMail(GlobalFunctions.Pols.CurrentPol, "", "", Nothing, Nothing, Nothing, False, Nothing, Nothing, "Default", False, False, False, "")
