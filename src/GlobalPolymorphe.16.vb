@@ -359,10 +359,10 @@ Partial Public Module GlobalPolymorphe
                             SZ = Isnull(Dr.Item(Col), "").ToString
                             ' Line breaks and tabs inside values become spaces when they are the
                             ' separators, so each record stays on one line and in its own columns.
-                            If SepLine = "vbCr" Or SepLine = "vbLf" Or SepLine = "vbCrLf" Then
+                            If SepLine = vbCr Or SepLine = vbLf Or SepLine = vbCrLf Then
                                 SZ = SZ.Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbCrLf, " ")
                             End If
-                            If SepColumn = "vbTab" Then
+                            If SepColumn = vbTab Then
                                 SZ = SZ.Replace(vbTab, " ")
                             End If
                             SB.Append(SZ)
@@ -399,10 +399,10 @@ Partial Public Module GlobalPolymorphe
                 Else
                     R = Isnull(Dr(Dc.ColumnName), "").ToString
                 End If
-                If SepLine.ToLower = "vbcr" Or SepLine.ToLower = "vblf" Or SepLine.ToLower = "vbcrlf" Then
+                If SepLine = vbCr Or SepLine = vbLf Or SepLine = vbCrLf Then
                     R = R.Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbCrLf, " ")
                 End If
-                If SepColumn.ToLower = "vbtab" Then
+                If SepColumn = vbTab Then
                     R = R.Replace(vbTab, " ")
                 End If
                 SB.Append(R)

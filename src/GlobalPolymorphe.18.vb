@@ -118,7 +118,7 @@ Partial Public Module GlobalPolymorphe
                     End If
                     ' Moves the cursor up by the number of selected rows, never below 0. Row 8
                     ' with 3 rows selected gives row 5.
-                    Dim iNewRow As Integer = P.CurrentCell.Row - ListDr.Count
+                    Dim iNewRow As Integer = If(P.CurrentCell?.Row, 0) - ListDr.Count
                     If iNewRow <= 0 Then iNewRow = 0
                     P.CurrentDr = Nothing
                     If P.CurrentCell IsNot Nothing Then P.CurrentCell = GetCellByRowColum(P, iNewRow, P.CurrentCell.Column)

@@ -290,7 +290,7 @@ Partial Public Module GlobalPolymorphe
                         If P.Create = False Then
                             If P.GED Then
                                 _GED.Pg_GedDelete()
-                            ElseIf P.IsGrid And P.CurrentCell.Top = 0 Then
+                            ElseIf P.IsGrid And P.CurrentCell.Top = 0 And P.ViewFilter Then
                                 If P.CurrentFilter.Contains(P.CurrentCell.DisplayWithoutAccodance) Then
                                     P.CurrentFilter.Remove(P.CurrentCell.DisplayWithoutAccodance)
                                     Try

@@ -115,7 +115,7 @@ Partial Class PolyFilter
         '
         Me.BtnPeriod.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.BtnPeriod.BackColor = System.Drawing.SystemColors.ButtonFace
-        Me.BtnPeriod.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.BtnPeriod.DialogResult = System.Windows.Forms.DialogResult.None
         Me.BtnPeriod.Image = My.Resources.Resources.Modify
         Me.BtnPeriod.ImageAlign = System.Drawing.ContentAlignment.MiddleLeft
         Me.BtnPeriod.Location = New System.Drawing.Point(48, 456)

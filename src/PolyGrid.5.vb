@@ -314,7 +314,7 @@ Partial Public Class PolyGrid
     Private Function CutCopy(Cut As Boolean) As Boolean
         If Not Txt Is Nothing Then
             Return False
-        ElseIf ExportForbidden And SelectedCells.Count > 1 Then
+        ElseIf ExportForbidden AndAlso If(SelectedCells?.Count, 0) > 1 Then
             PolyMessage("Vous n'avez pas l'autorisation de copier des données à partir de cet endroit", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Return False
         ElseIf GedActive Then
@@ -456,7 +456,7 @@ Partial Public Class PolyGrid
         Dim UR As UndoRedo = Pol.Undo.Pop
         ' The current value is captured before the stored value is written back, so redo can
         ' restore it.
-        Dim NewUR As New UndoRedo() With {.Dr = Pol.CurrentDr, .FieldName = UR.FieldName, .Value = Pol.CurrentDr(UR.FieldName)}
+        Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Redo.Push(NewUR)
         ' If the write or the save fails, the entry has already moved from undo to redo.
         Try
@@ -474,7 +474,7 @@ Partial Public Class PolyGrid
         Dim UR As UndoRedo = Pol.Redo.Pop
         ' Mirrors undo: the current value goes onto the undo stack before the redo value is
         ' applied.
-        Dim NewUR As New UndoRedo() With {.Dr = Pol.CurrentDr, .FieldName = UR.FieldName, .Value = Pol.CurrentDr(UR.FieldName)}
+        Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Undo.Push(NewUR)
         Try
             UR.Dr(UR.FieldName) = UR.Value

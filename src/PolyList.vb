@@ -554,7 +554,7 @@ Public Class PolyList
             Dim DrsM As DataRow() = Pg.CurrentDt.Select(Filter)
             If DrsM.Length > 0 Then
                 DrsM(0).Delete()
-                Pg.CurrentDr.AcceptChanges()
+                DrsM(0).AcceptChanges()
             End If
         Catch ex As Exception
 

@@ -707,7 +707,7 @@ SuiteFinBuild:
         '----- Mise en place de la partie 2 du sql (Filtre sur les composants Xml et les liens des polymorphe enfants
         Dim xs As String = GetLinkFilter(Where)
         SQL2 &= If(xs = "", " R", " R WHERE " & xs)
-        If PolyDyn IsNot Nothing And PolyDyn_ParentPolymorphe IsNot Nothing Then SQL2 = SQL2.Replace("{PolymorpheID}", PolyDyn_ParentPolymorphe.Id)
+        If PolyDyn_ParentPolymorphe IsNot Nothing Then SQL2 = SQL2.Replace("{PolymorpheID}", PolyDyn_ParentPolymorphe.Id)
         '----- Mise en place de l'order by
         Dim Oby As String = ""
         ' Alias prefixes are stripped because only R is visible outside. For example, "ORDER BY
@@ -738,7 +738,7 @@ SuiteFinBuild:
 
                 ' When the parent's current row is read-only, the child is fully locked. Otherwise
                 ' it returns to the flags it had when built.
-                If GlobalPolymorphe.Is__ReadOnly__(CurrentPolyGrid, CurrentDr, CurrentPolyGrid) Then
+                If GlobalPolymorphe.Is__ReadOnly__(CurrentPolyGrid, CurrentDr, CurrentPolyGrid?.CurrentCell) Then
                     Pol.NotInsertedRow = True
                     Pol.NotDeletedRow = True
                     Pol.IsReadOnly = True
