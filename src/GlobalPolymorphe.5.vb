@@ -62,9 +62,9 @@ Partial Public Module GlobalPolymorphe
         End If
 
         ' Without an Id the width goes into the column XML; with one it goes into the user's
-        ' settings.
+        ' settings. Both are stored at zoom 1.
         If General.Isnull(P.Id, "") = "" Then
-            Pc.Xml.SetAttribute("width", Size)
+            Pc.Xml.SetAttribute("width", CInt(Size / P.Zoom))
         Else
             ' Widths are divided by zoom so they are stored at zoom 1: 150 pixels at zoom 1.5 is
             ' saved as 100.

@@ -276,7 +276,7 @@ Partial Public Class PolyGrid
             Next
             ' The new row takes the current row's index in CurrentDt, and the rows from there on
             ' move down by one.
-            CurrentDt.Rows.InsertAt(DrUnder, CurrentCell.Row)
+            CurrentDt.Rows.InsertAt(DrUnder, Math.Max(0, CurrentDt.Rows.IndexOf(CurrentDr)))
             GotoCell(Me, 0, -_CurrentCell.Column, False)
         End If
     End Sub

@@ -590,11 +590,12 @@ SuiteFinBuild:
                 ColMem = Col2.GetAttribute("mappage")
                 If ColMem <> "" Then
                     ' Sorting by the pivot column makes equal values adjacent, so comparing with
-                    ' LastValue yields each distinct value once.
+                    ' LastValue yields each distinct value once. NULL values make no column.
+                    LastValue = ""
                     Dr = Dt.Select("", Col2.Name)
                     For X1 = 0 To Dr.Length - 1
                         DrM = Dr(X1)
-                        If LastValue <> DrM(Col2.Name) Then
+                        If Not IsDBNull(DrM(Col2.Name)) AndAlso LastValue <> DrM(Col2.Name) Then
                             LastValue = CStr(DrM(Col2.Name))
                             Val = ColMem.Split("¦")
                             For Each P1 In Val
@@ -644,7 +645,7 @@ SuiteFinBuild:
                             For X5 As Integer = 0 To Val.Length - 1
                                 P1 = Val(X5)
                                 P1 = P1.Replace("¶", "").Replace("¦", "")
-                                DrM.Item("@@" + Dr1N(Col3.Name) + "@@" + P1) = Dr1N(P1)
+                                If Not IsDBNull(Dr1N(Col3.Name)) Then DrM.Item("@@" & Dr1N(Col3.Name) & "@@" & P1) = Dr1N(P1)
                             Next
                         End If
                     End If

@@ -25,7 +25,7 @@ Public Class PolymorpheParam
             Label8.Visible = True
             Label9.Visible = True
             CbPk.Visible = True
-            For Each DC As DataColumn In Pol.CurrentDt.Columns
+            For Each DC As DataColumn In If(Pol.CurrentDt, New DataTable).Columns
                 If Not DC.ColumnName.StartsWith("__system__") Then CbPk.Items.Add(DC.ColumnName)
             Next
         End If
