@@ -30,7 +30,7 @@ Partial Public Module GlobalPolymorphe
 
         ' While the resize cursor shows, X is moved 6 px left so the column to the left of the
         ' border is picked.
-        Dim Pc As PolyCellStructure = GetPolyCellStructureByPosition(P, e.X - If(Windows.Forms.Cursor.Current = Cursors.SizeWE, 6, 0), e.Y)
+        Dim Pc As PolyCellStructure = GetPolyCellStructureByPosition(P, e.X - If(P.Cursor = Cursors.SizeWE, 6, 0), e.Y)
         If Pc Is Nothing Then Exit Sub
 
 
@@ -44,7 +44,7 @@ Partial Public Module GlobalPolymorphe
             If TestClicGroupPlusMinus(P, e) Then Exit Sub
         End If
         If P.IsGrid And P.ColumnResize Is Nothing And P.ViewColumnHeader And e.Y >= GetTopOfColumnHeader(P) And e.Y <= GetTopOfFirstLine(P) And e.X > If(P.ViewRowHeader, DefaultRowHeaderWidth, 0) Then
-            If Windows.Forms.Cursor.Current = Cursors.SizeWE Then
+            If P.Cursor = Cursors.SizeWE Then
                 P.ColumnResize = GetPolyCellStructureByPosition(P, e.X - 6, e.Y)
             ElseIf P.Create Then
                 P.CurrentCell = GetCellByPosition(P, e.X, e.Y)
@@ -179,7 +179,7 @@ Partial Public Module GlobalPolymorphe
     Private Function TestClicButtonCell(ByVal P As PolyGrid, ByVal Pc As PolyCellStructure, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean
         ' Return Nothing in a Boolean function yields False, meaning the click is not consumed.
         If P.Create Then Return Nothing
-        If Windows.Forms.Cursor.Current = Cursors.SizeWE Then Return Nothing
+        If P.Cursor = Cursors.SizeWE Then Return Nothing
         If e.Button <> MouseButtons.Left Then Return Nothing
 
         If P.CurrentCell Is Nothing Then Return Nothing
@@ -330,7 +330,7 @@ Partial Public Module GlobalPolymorphe
     End Function
 
     Private Function TestClicArboView(ByVal P As PolyGrid, ByVal e As System.Windows.Forms.MouseEventArgs) As Boolean
-        If Windows.Forms.Cursor.Current = Cursors.SizeWE Then Return Nothing
+        If P.Cursor = Cursors.SizeWE Then Return Nothing
         If P.Create Then Return Nothing
         If e.Button <> MouseButtons.Left Then Return Nothing
         If P.CurrentCell Is Nothing Then Return Nothing
