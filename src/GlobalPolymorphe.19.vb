@@ -324,7 +324,7 @@ Partial Public Module GlobalPolymorphe
         End If
     End Sub
     Public Function GetPathGEDAndCreateDirectory(ByVal P As PolyGrid, ByVal CreateDirectory As Boolean) As String
-        Return PolymorpheFunctions.GetPathGedAndCreateDirectory(P.Pol.Xml, True, GetRDatas(P.Pol, Nothing))
+        Return PolymorpheFunctions.GetPathGedAndCreateDirectory(P.Pol.Xml, CreateDirectory, GetRDatas(P.Pol, Nothing))
     End Function
 
 
