@@ -38,7 +38,7 @@ Public Class PolyCal3
         MaxDate = _MaxDate.Date
         MultiSelect = _MultiSelect
         Me.Text = Title
-        For i As Integer = Date.Today.Year - 10 To Date.Today.Year + 10
+        For i As Integer = Math.Min(Date.Today.Year - 10, _FirstSelectDate.Year) To Math.Max(Date.Today.Year + 10, _FirstSelectDate.Year)
             CBYear.Items.Add(i)
         Next
         ' Selecting the year raises SelectedIndexChanged, which fills Months before the first

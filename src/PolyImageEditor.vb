@@ -47,8 +47,8 @@ Public Class PolyImageEditor
     ''' Maps a point of the box to the image, which is shown zoomed and centred.
     ''' </summary>
     Private Function ToImage(P As Point) As Point
-        Dim Scale As Single = Math.Min(PBox.Width / PBox.Image.Width, PBox.Height / PBox.Image.Height)
-        Return New Point(CInt((P.X - (PBox.Width - PBox.Image.Width * Scale) / 2) / Scale), CInt((P.Y - (PBox.Height - PBox.Image.Height * Scale) / 2) / Scale))
+        Dim Z As Single = Math.Min(PBox.Width / PBox.Image.Width, PBox.Height / PBox.Image.Height)
+        Return New Point(CInt((P.X - (PBox.Width - PBox.Image.Width * Z) / 2) / Z), CInt((P.Y - (PBox.Height - PBox.Image.Height * Z) / 2) / Z))
     End Function
 
     Private Sub PBox_MouseDown(sender As Object, e As MouseEventArgs) Handles PBox.MouseDown
