@@ -67,15 +67,14 @@ Public Class Polymorphe
 
 
     ''' <summary>
-    ''' Rebuilds with the current settings. NotCascadeLock, No3D and ExportForbidden are always
-    ''' passed as False here.
+    ''' Rebuilds with the current settings, NotCascadeLock, No3D and ExportForbidden included.
     ''' </summary>
     Public Sub Build()
-        Build(Id, Where, Nothing, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, False, False, False)
+        Build(Id, Where, Nothing, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, NotCascadeLock, Gr.No3D, ExportForbidden)
     End Sub
 
     Public Sub Build(ByVal Xml As XmlDocument)
-        Build(Id, Where, Xml, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, False, False, False)
+        Build(Id, Where, Xml, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, NotCascadeLock, Gr.No3D, ExportForbidden)
     End Sub
 
 
@@ -507,7 +506,7 @@ SuiteFinBuild:
             Gr.Bs.DataSource = Dt
             If Dt IsNot Nothing Then
                 If Gr.Bs.Count > 0 Then
-                    If MaintainPos Then
+                    If MaintainPos AndAlso Gr.CurrentCell IsNot Nothing Then
                         Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Gr, Gr.CurrentCell.Row, Gr.CurrentCell.Column)
                         Gr.CurrentDr = CType(Gr.Bs(Gr.CurrentCell.Row), DataRowView).Row
                     Else
