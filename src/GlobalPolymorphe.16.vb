@@ -319,8 +319,8 @@ Partial Public Module GlobalPolymorphe
 
     Public Function ColumnIsNumeric(DC As DataColumn) As Boolean
         If DC Is Nothing Then Return False
-        ' Matches full type names. Types not listed, such as Double or Byte, count as non-numeric.
-        If {"System.Int32", "System.Short", "System.Int64", "System.Decimal", "System.Int", "System.Single"}.Contains(DC.DataType.ToString) Then
+        ' Matches full type names. Types not listed count as non-numeric.
+        If {"System.Int32", "System.Int16", "System.Int64", "System.Decimal", "System.Double", "System.Single", "System.Byte"}.Contains(DC.DataType.ToString) Then
             Return True
         Else
             Return False
@@ -359,10 +359,10 @@ Partial Public Module GlobalPolymorphe
                             SZ = Isnull(Dr.Item(Col), "").ToString
                             ' Line breaks and tabs inside values become spaces when they are the
                             ' separators, so each record stays on one line and in its own columns.
-                            If SepLine = "vbCr" Or SepLine = "vbLf" Or SepLine = "vbCrLf" Then
+                            If SepLine = vbCr Or SepLine = vbLf Or SepLine = vbCrLf Then
                                 SZ = SZ.Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbCrLf, " ")
                             End If
-                            If SepColumn = "vbTab" Then
+                            If SepColumn = vbTab Then
                                 SZ = SZ.Replace(vbTab, " ")
                             End If
                             SB.Append(SZ)
@@ -399,10 +399,10 @@ Partial Public Module GlobalPolymorphe
                 Else
                     R = Isnull(Dr(Dc.ColumnName), "").ToString
                 End If
-                If SepLine.ToLower = "vbcr" Or SepLine.ToLower = "vblf" Or SepLine.ToLower = "vbcrlf" Then
+                If SepLine = vbCr Or SepLine = vbLf Or SepLine = vbCrLf Then
                     R = R.Replace(vbCr, " ").Replace(vbLf, " ").Replace(vbCrLf, " ")
                 End If
-                If SepColumn.ToLower = "vbtab" Then
+                If SepColumn = vbTab Then
                     R = R.Replace(vbTab, " ")
                 End If
                 SB.Append(R)

@@ -281,7 +281,7 @@ Partial Public Module GlobalPolymorphe
             Pctb.Image = My.Computer.Clipboard.GetImage()
             Dim BB As New MemoryStream()
             Pctb.Image.Save(BB, Imaging.ImageFormat.Png)
-            P.CurrentDr(P.CurrentCell.FieldNameWithoutAccodance) = BB.GetBuffer()
+            P.CurrentDr(P.CurrentCell.FieldNameWithoutAccodance) = BB.ToArray()
         End If
         If P.CurrentDt.ExtendedProperties.Contains("TableMain") Then
             ' The row is saved at once only for tables marked TableMain.
@@ -324,7 +324,7 @@ Partial Public Module GlobalPolymorphe
         End If
     End Sub
     Public Function GetPathGEDAndCreateDirectory(ByVal P As PolyGrid, ByVal CreateDirectory As Boolean) As String
-        Return PolymorpheFunctions.GetPathGedAndCreateDirectory(P.Pol.Xml, True, GetRDatas(P.Pol, Nothing))
+        Return PolymorpheFunctions.GetPathGedAndCreateDirectory(P.Pol.Xml, CreateDirectory, GetRDatas(P.Pol, Nothing))
     End Function
 
 

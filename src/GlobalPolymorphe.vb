@@ -101,6 +101,7 @@ Partial Public Module GlobalPolymorphe
             End Select
 
         End If
+        P.TypeOnKeyPress = False
         Dim Shift_ As Boolean = False
         ' Shift_ marks moves that extend the selection. Shift+Tab is not in this list, so it moves
         ' without extending.
@@ -289,7 +290,7 @@ Partial Public Module GlobalPolymorphe
                         If P.Create = False Then
                             If P.GED Then
                                 _GED.Pg_GedDelete()
-                            ElseIf P.IsGrid And P.CurrentCell.Top = 0 Then
+                            ElseIf P.IsGrid And P.CurrentCell.Top = 0 And P.ViewFilter Then
                                 If P.CurrentFilter.Contains(P.CurrentCell.DisplayWithoutAccodance) Then
                                     P.CurrentFilter.Remove(P.CurrentCell.DisplayWithoutAccodance)
                                     Try
@@ -480,9 +481,10 @@ Partial Public Module GlobalPolymorphe
                         End If
                     Case Else
                         ' ToAscii turns the key into a character. vbNullChar means no single
-                        ' character resulted, and the key is left unhandled.
+                        ' character resulted, and the key is left unhandled; its character, if
+                        ' any (no user32 under Mono), is typed from the grid's KeyPress.
                         Dim C As String = GetAsciiCharacter(keyData)
-                        If C = vbNullChar Then GoTo Fin
+                        If C = vbNullChar Then P.TypeOnKeyPress = True : GoTo Fin
                         If P.Create Then
                             ' When Create is set, typing edits the cell only if the grid has
                             ' focus. Otherwise False lets the focused control take the character.
@@ -531,11 +533,11 @@ Fin:
         P.StopRedraw = False
         If DontRefresh = False Then P.Refresh()
     End Sub
-    Public Sub BuildSelectedZoneByCurrentCell(P As SQPZFunctions.Forms.PolyGrid)
+    Public Sub BuildSelectedZoneByCurrentCell(P As PolyGrid)
         P.SelectedZones.Clear()
         If P.CurrentCell IsNot Nothing Then
-            ' The zone covers one cell. The fifth field is True only in CellSelection mode.
-            P.SelectedZones.Add(P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & If(P.SelectionMode = SelectionMode.CellSelection, "True", "False") & ",False")
+            ' The zone covers one cell. The fifth field (whole row) is True only in RowSelect mode.
+            P.SelectedZones.Add(P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & P.CurrentCell.Row.ToString & "," & P.CurrentCell.Column.ToString & "," & If(P.SelectionMode = PolyGridSelectionMode.RowSelect, "True", "False") & ",False")
         End If
     End Sub
     ''' <summary>
@@ -601,7 +603,7 @@ Fin:
     ''' Returns 0 when the current cell has no structure, and -1 when its structure matches no entry
     ''' in Columns.
     ''' </summary>
-    Private Function GetCellColumnIndex(P As SQPZFunctions.Forms.PolyGrid) As Integer
+    Private Function GetCellColumnIndex(P As PolyGrid) As Integer
         If P.CurrentCell.PolyStructure Is Nothing Then Return 0
         For I As Integer = 0 To P.Columns.Count - 1
             If P.Columns(I).RowIndex = P.CurrentCell.PolyStructure.RowIndex And P.Columns(I).ColumnIndex = P.CurrentCell.PolyStructure.ColumnIndex Then
@@ -612,7 +614,7 @@ Fin:
     End Function
 #Region "TYPE GESTION SURCHARGE"
 
-    Public Sub InitArboLevel(P As SQPZFunctions.Forms.PolyGrid, Level As Integer)
+    Public Sub InitArboLevel(P As PolyGrid, Level As Integer)
 
         ' Each call replaces all branch filters. SortedList.Add throws if two rows share the same
         ' __ArboView code.
@@ -647,12 +649,16 @@ Fin:
         Dim lpChar As Byte() = New Byte(1) {}
         Dim kState As Byte() = New Byte(255) {}
 
-        ' The live keyboard state makes Shift and Caps Lock shape the character.
-        GetKeyboardState(kState)
+        ' The live keyboard state makes Shift and Caps Lock shape the character. Without user32
+        ' (Mono) no character is given.
+        Try
+            GetKeyboardState(kState)
 
-        If ToAscii(uVirtKey, 0, kState, lpChar, 0) = 1 Then
-            Return Convert.ToChar(lpChar(0))
-        End If
+            If ToAscii(uVirtKey, 0, kState, lpChar, 0) = 1 Then
+                Return Convert.ToChar(lpChar(0))
+            End If
+        Catch ex As DllNotFoundException
+        End Try
 
         ' Nothing for a Char is vbNullChar, which the caller tests for.
         Return Nothing

@@ -276,7 +276,7 @@ Partial Public Class PolyGrid
             Next
             ' The new row takes the current row's index in CurrentDt, and the rows from there on
             ' move down by one.
-            CurrentDt.Rows.InsertAt(DrUnder, CurrentCell.Row)
+            CurrentDt.Rows.InsertAt(DrUnder, Math.Max(0, CurrentDt.Rows.IndexOf(CurrentDr)))
             GotoCell(Me, 0, -_CurrentCell.Column, False)
         End If
     End Sub
@@ -303,7 +303,7 @@ Partial Public Class PolyGrid
         ' The cell is cleared only after a successful copy, only when no whole rows are selected,
         ' and never for read-only or secure cells.
         If SelectedRows.Count = 0 And CellIsField(Me, CurrentCell) AndAlso Not CurrentCell.ReadOnly AndAlso Not CurrentCell.Secure Then
-            ValueValidate(Me, DBNull.Value)
+            GlobalPolymorphe.ValueValidate(Me, DBNull.Value)
         End If
     End Sub
 
@@ -314,11 +314,11 @@ Partial Public Class PolyGrid
     Private Function CutCopy(Cut As Boolean) As Boolean
         If Not Txt Is Nothing Then
             Return False
-        ElseIf ExportForbidden And SelectedCells.Count > 1 Then
+        ElseIf ExportForbidden AndAlso If(SelectedCells?.Count, 0) > 1 Then
             PolyMessage("Vous n'avez pas l'autorisation de copier des données à partir de cet endroit", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Return False
         ElseIf GedActive Then
-            _GED.Pg_GedCopy()
+            GlobalFunctions._GED.Pg_GedCopy()
             Return False
         Else
             Return CopySelection(Me, Cut)
@@ -332,7 +332,7 @@ Partial Public Class PolyGrid
     Private Sub TSPasteData_Click(sender As Object, e As EventArgs) Handles TSPasteData.Click
         If Not Txt Is Nothing Then Exit Sub
         If GedActive Then
-            _GED.Pg_GedPaste()
+            GlobalFunctions._GED.Pg_GedPaste()
         Else
             PasteData(Me)
         End If
@@ -368,7 +368,7 @@ Partial Public Class PolyGrid
 
     Friend Sub TSRefresh_Click(sender As Object, e As EventArgs) Handles TSRefresh.Click
         If GedActive Then
-            _GED.Pg_GedRefresh()
+            GlobalFunctions._GED.Pg_GedRefresh()
             Exit Sub
         End If
         DrUnder = Nothing
@@ -456,7 +456,7 @@ Partial Public Class PolyGrid
         Dim UR As UndoRedo = Pol.Undo.Pop
         ' The current value is captured before the stored value is written back, so redo can
         ' restore it.
-        Dim NewUR As New UndoRedo() With {.Dr = Pol.CurrentDr, .FieldName = UR.FieldName, .Value = Pol.CurrentDr(UR.FieldName)}
+        Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Redo.Push(NewUR)
         ' If the write or the save fails, the entry has already moved from undo to redo.
         Try
@@ -474,7 +474,7 @@ Partial Public Class PolyGrid
         Dim UR As UndoRedo = Pol.Redo.Pop
         ' Mirrors undo: the current value goes onto the undo stack before the redo value is
         ' applied.
-        Dim NewUR As New UndoRedo() With {.Dr = Pol.CurrentDr, .FieldName = UR.FieldName, .Value = Pol.CurrentDr(UR.FieldName)}
+        Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Undo.Push(NewUR)
         Try
             UR.Dr(UR.FieldName) = UR.Value

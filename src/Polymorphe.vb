@@ -67,15 +67,14 @@ Public Class Polymorphe
 
 
     ''' <summary>
-    ''' Rebuilds with the current settings. NotCascadeLock, No3D and ExportForbidden are always
-    ''' passed as False here.
+    ''' Rebuilds with the current settings, NotCascadeLock, No3D and ExportForbidden included.
     ''' </summary>
     Public Sub Build()
-        Build(Id, Where, Nothing, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, False, False, False)
+        Build(Id, Where, Nothing, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, NotCascadeLock, Gr.No3D, ExportForbidden)
     End Sub
 
     Public Sub Build(ByVal Xml As XmlDocument)
-        Build(Id, Where, Xml, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, False, False, False)
+        Build(Id, Where, Xml, _Title, PolyDynID, IsReadOnly, NotInsertedRow, NotDeletedRow, ViewFilter, ViewTotal, NotCascadeLock, Gr.No3D, ExportForbidden)
     End Sub
 
 
@@ -242,7 +241,7 @@ Public Class Polymorphe
                         Dim CodeOk As GlobalFunctions.ExecuteAction = GlobalFunctions.ExecuteAction.Execute
                         ' Only rows whose CONDITION evaluates to Execute and whose PARAMETERS are
                         ' not empty are processed.
-                        If Not IsDBNull(R("CONDITION")) Then CodeOk = GlobalFunctions.GetExecuteAction(CStr(R("CONDITION")))
+                        If Not IsDBNull(R("CONDITION")) Then CodeOk = GlobalFunctions.GetExecuteAction(CStr(R("CONDITION")), Gr)
                         If General.Isnull(R("PARAMETERS"), "") <> "" And CodeOk = GlobalFunctions.ExecuteAction.Execute Then
                             Select Case R("ACTION")
                                 Case "Polymorphe Secondaire"
@@ -507,7 +506,7 @@ SuiteFinBuild:
             Gr.Bs.DataSource = Dt
             If Dt IsNot Nothing Then
                 If Gr.Bs.Count > 0 Then
-                    If MaintainPos Then
+                    If MaintainPos AndAlso Gr.CurrentCell IsNot Nothing Then
                         Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Gr, Gr.CurrentCell.Row, Gr.CurrentCell.Column)
                         Gr.CurrentDr = CType(Gr.Bs(Gr.CurrentCell.Row), DataRowView).Row
                     Else
@@ -590,11 +589,12 @@ SuiteFinBuild:
                 ColMem = Col2.GetAttribute("mappage")
                 If ColMem <> "" Then
                     ' Sorting by the pivot column makes equal values adjacent, so comparing with
-                    ' LastValue yields each distinct value once.
+                    ' LastValue yields each distinct value once. NULL values make no column.
+                    LastValue = ""
                     Dr = Dt.Select("", Col2.Name)
                     For X1 = 0 To Dr.Length - 1
                         DrM = Dr(X1)
-                        If LastValue <> DrM(Col2.Name) Then
+                        If Not IsDBNull(DrM(Col2.Name)) AndAlso LastValue <> DrM(Col2.Name) Then
                             LastValue = CStr(DrM(Col2.Name))
                             Val = ColMem.Split("¦")
                             For Each P1 In Val
@@ -644,7 +644,7 @@ SuiteFinBuild:
                             For X5 As Integer = 0 To Val.Length - 1
                                 P1 = Val(X5)
                                 P1 = P1.Replace("¶", "").Replace("¦", "")
-                                DrM.Item("@@" + Dr1N(Col3.Name) + "@@" + P1) = Dr1N(P1)
+                                If Not IsDBNull(Dr1N(Col3.Name)) Then DrM.Item("@@" & Dr1N(Col3.Name) & "@@" & P1) = Dr1N(P1)
                             Next
                         End If
                     End If
@@ -707,7 +707,7 @@ SuiteFinBuild:
         '----- Mise en place de la partie 2 du sql (Filtre sur les composants Xml et les liens des polymorphe enfants
         Dim xs As String = GetLinkFilter(Where)
         SQL2 &= If(xs = "", " R", " R WHERE " & xs)
-        If PolyDyn IsNot Nothing And PolyDyn_ParentPolymorphe IsNot Nothing Then SQL2 = SQL2.Replace("{PolymorpheID}", PolyDyn_ParentPolymorphe.Id)
+        If PolyDyn_ParentPolymorphe IsNot Nothing Then SQL2 = SQL2.Replace("{PolymorpheID}", PolyDyn_ParentPolymorphe.Id)
         '----- Mise en place de l'order by
         Dim Oby As String = ""
         ' Alias prefixes are stripped because only R is visible outside. For example, "ORDER BY
@@ -715,7 +715,7 @@ SuiteFinBuild:
         If J > -1 Then Oby = Regex.Replace(SQL.ToUpper.Substring(J), "\b\w+\.", "", RegexOptions.IgnoreCase, New TimeSpan(0, 0, 30))
 
         '----- Substitution des {} par les champs puis ajout de l'orderBy
-        SQL2 = GlobalFunctions.ReplaceAccodance(Me, CurrentDr, SQL2, , , , GetTamponFromSQLAndWHERE:=True)
+        SQL2 = GlobalFunctions.ReplaceAccodance(Me, CurrentDr, SQL2)
         SQL2 &= If(J > 0, vbCrLf & Oby, "")
         Return SQL2
     End Function
@@ -738,7 +738,7 @@ SuiteFinBuild:
 
                 ' When the parent's current row is read-only, the child is fully locked. Otherwise
                 ' it returns to the flags it had when built.
-                If GlobalPolymorphe.Is__ReadOnly__(CurrentPolyGrid, CurrentDr, CurrentPolyGrid) Then
+                If GlobalPolymorphe.Is__ReadOnly__(CurrentPolyGrid, CurrentDr, CurrentPolyGrid?.CurrentCell) Then
                     Pol.NotInsertedRow = True
                     Pol.NotDeletedRow = True
                     Pol.IsReadOnly = True
@@ -872,6 +872,10 @@ SuiteFinBuild:
         Return Nothing
     End Function
 
+    Public Function ReplaceAccodance(ByVal Dr As DataRow, ByVal Value As Object) As String
+        Return GlobalFunctions.ReplaceAccodance(Me, Dr, CStr(General.Isnull(Value, "")))
+    End Function
+
     Public Sub RefreshDatas()
         Try
             'Sauvegarde du scroll
@@ -934,7 +938,7 @@ SuiteFinBuild:
     ''' children except the caller. Without a table or primary key, it falls back to a full reload
     ''' that keeps position.
     ''' </summary>
-    Public Sub RefreshCurrentData(ByVal ChildPolymorphe As Polymorphe)
+    Public Sub RefreshCurrentData(Optional ByVal ChildPolymorphe As Polymorphe = Nothing)
         If TableMain = "" And PrimaryKey = "" Then LoadData(Where, True, ChildPolymorphe) : Exit Sub
         'Refresh de la donnée affichées dans le polymorphe et ses polymorphes liés (enfants + liens)
         RefreshData(CurrentDr)
