@@ -1,0 +1,93 @@
+' Stand-in for Microsoft.Web.WebView2.Core (CoreWebView2 and its environment), the Windows-only engine behind the
+' WebView2 control: it keeps the page shown by its control, prints that page's text and runs no script.
+Imports System.Drawing.Printing
+
+Namespace Microsoft.Web.WebView2.Core
+
+    Public Enum CoreWebView2PrintStatus
+        Succeeded
+        PrinterUnavailable
+        OtherError
+    End Enum
+
+    Public Class CoreWebView2Environment
+        Public Function CreatePrintSettings() As CoreWebView2PrintSettings
+            Return New CoreWebView2PrintSettings
+        End Function
+    End Class
+
+    Public Class CoreWebView2PrintSettings
+        Public Property PrinterName As String = ""
+        Public Property ScaleFactor As Double = 1.0R
+    End Class
+
+    Public Class CoreWebView2CookieManager
+        Public Sub DeleteAllCookies()
+        End Sub
+    End Class
+
+    Public Class CoreWebView2
+        Private ReadOnly Owner As WinForms.WebView2
+        Public ReadOnly Property Environment As CoreWebView2Environment
+        Public ReadOnly Property CookieManager As New CoreWebView2CookieManager
+        Public Property Source As String = "about:blank"
+        Friend Html As String = ""
+
+        Friend Sub New(Owner As WinForms.WebView2, Environment As CoreWebView2Environment)
+            Me.Owner = Owner
+            Me.Environment = Environment
+        End Sub
+
+        ''' <summary>
+        ''' Shows a local page: an HTML or text file is read, any other address is kept as the source only.
+        ''' </summary>
+        Public Sub Navigate(Uri As String)
+            Source = Uri
+            Html = ""
+            Try
+                Dim Path As String = If(Uri.StartsWith("file:", StringComparison.OrdinalIgnoreCase), New Uri(Uri).LocalPath, Uri)
+                If IO.File.Exists(Path) AndAlso {".htm", ".html", ".txt", ".xml"}.Contains(IO.Path.GetExtension(Path).ToLower) Then Html = IO.File.ReadAllText(Path)
+            Catch
+            End Try
+            Owner.Invalidate()
+        End Sub
+
+        Public Sub [Stop]()
+        End Sub
+
+        ''' <summary>
+        ''' No script engine here: the script is not run and the result is JSON null, as for a script without value.
+        ''' </summary>
+        Public Function ExecuteScriptAsync(JavaScript As String) As Task(Of String)
+            Return Task.FromResult("null")
+        End Function
+
+        Public Sub ShowPrintUI()
+            Using D As New PrintDialog With {.UseEXDialog = True}
+                If D.ShowDialog(Owner) = DialogResult.OK Then Print(D.PrinterSettings.PrinterName)
+            End Using
+        End Sub
+
+        Public Function PrintAsync(Settings As CoreWebView2PrintSettings) As Task(Of CoreWebView2PrintStatus)
+            Return Task.FromResult(Print(If(Settings?.PrinterName, "")))
+        End Function
+
+        Private Function Print(PrinterName As String) As CoreWebView2PrintStatus
+            Try
+                Using Doc As New PrintDocument
+                    If PrinterName <> "" Then Doc.PrinterSettings.PrinterName = PrinterName
+                    If Not Doc.PrinterSettings.IsValid Then Return CoreWebView2PrintStatus.PrinterUnavailable
+                    Dim Text As String = Owner.PageText
+                    AddHandler Doc.PrintPage, Sub(s, e)
+                                                  e.Graphics.DrawString(Text, Owner.Font, Brushes.Black, e.MarginBounds)
+                                              End Sub
+                    Doc.Print()
+                End Using
+                Return CoreWebView2PrintStatus.Succeeded
+            Catch
+                Return CoreWebView2PrintStatus.OtherError
+            End Try
+        End Function
+    End Class
+
+End Namespace
