@@ -27,7 +27,7 @@ Public Class BaseForm
         ' Holding Shift ignores the stored bounds, but they are still saved on close.
         If Not My.Computer.Keyboard.ShiftKeyDown Then Result = Appli.App.GetConfigElement("WindowsDim/" & GetScreenDim() & "/" & IdSave, "")
         If Result <> "" Then
-            Dim T() As String = Result.Split(",", StringSplitOptions.None)
+            Dim T() As String = Result.Split(","c)
             Dim Maximized As Boolean = False
             ' A four-field value carries no flag and opens non-maximized.
             If T.Length = 5 Then Maximized = T(4) = "M"

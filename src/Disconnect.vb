@@ -306,7 +306,7 @@ Public Module Disconnect
                 Next
                 ShowPolyWaitMsg = False
                 LoadColor()
-                Pols.LoadMenuAndConfig()
+                Pols?.LoadMenuAndConfig()
             End If
         End If
     End Sub

@@ -88,8 +88,16 @@ Public Module GlobalFunctions
     <DllImport("kernel32.dll")>
     Public Function GlobalLock(ByVal hMem As IntPtr) As IntPtr
     End Function
-    <DllImport("user32.dll")>
+    Private LockedControl As Control
+    ''' <summary>
+    ''' Managed form of user32's LockWindowUpdate (not present here): the layout of the control of
+    ''' hwnd is suspended until a call with IntPtr.Zero releases it; one control at a time.
+    ''' </summary>
     Public Function LockWindowUpdate(ByVal hwnd As IntPtr) As Int32
+        LockedControl?.ResumeLayout()
+        LockedControl = Control.FromHandle(hwnd)
+        LockedControl?.SuspendLayout()
+        Return 1
     End Function
 
     Private Declare Auto Function GetWindowText Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal lpString As System.Text.StringBuilder, ByVal nMaxCount As Integer) As Integer
@@ -309,7 +317,7 @@ Public Module GlobalFunctions
         Return St
     End Function
 
-    Public Function ReplaceAccodance(ByVal Pol As Polymorphe, ByVal Dr As DataRow, ByVal Value As String, Optional ByVal Ask As Boolean = False, Optional ByRef Cancel As Boolean = False, Optional ByVal IdSave As String = Nothing, Optional ByVal DefaultValue As Object = Nothing, Optional ByVal ReplaceApostrophe As Boolean = False, Optional WithFormat As Boolean = False, Optional ByVal NotReplaceNothing As Boolean = False, Optional RDatas As List(Of DataRow) = Nothing) As String
+    Public Function ReplaceAccodance(ByVal Pol As Polymorphe, ByVal Dr As DataRow, ByVal Value As String, Optional ByVal Ask As Boolean = False, Optional ByRef Cancel As Boolean = False, Optional ByVal IdSave As String = Nothing, Optional ByVal DefaultValue As Object = Nothing, Optional ByVal ReplaceApostrophe As Boolean = False, Optional WithFormat As Boolean = False, Optional ByVal NotReplaceNothing As Boolean = False, Optional RDatas As List(Of DataRow) = Nothing, Optional GetTamponFromSQLAndWHERE As Boolean = False) As String
         Dim ColName, PolTableName, PolColumnName, ColumnName As String, Result As String = Value
         If Value Is Nothing Then Return Value
         If Value = "" = True Or Value.IndexOf("{") = -1 Then
@@ -524,7 +532,7 @@ Public Module GlobalFunctions
             End If
             If ColName.ToUpper.StartsWith("OPENDIRECTORY:") Then
                 Try
-                    Dim F As New FolderBrowserDialog With {.InitialDirectory = CompileFunction(ColName.Substring(14)), .Multiselect = False}
+                    Dim F As New FolderBrowserDialog With {.SelectedPath = CompileFunction(ColName.Substring(14))}
                     If F.ShowDialog = DialogResult.OK Then
                         ReturnValue = F.SelectedPath
                         IsOk = False
@@ -1211,7 +1219,7 @@ Public Module GlobalFunctions
         ExecuteAndQuit = 3
     End Enum
 
-    Public Function GetExecuteAction(ByVal SQL As String, ByVal P As PolyGrid) As ExecuteAction
+    Public Function GetExecuteAction(ByVal SQL As String, Optional ByVal P As PolyGrid = Nothing) As ExecuteAction
         If SQL.ToLower = "true" Or SQL = "1" Or SQL.ToLower = "vrai" Then
             Return ExecuteAction.Execute
         ElseIf SQL.ToLower = "false" Or SQL = "" Or SQL = "0" Or SQL.ToLower = "faux" Then
@@ -1520,7 +1528,7 @@ Public Module GlobalFunctions
 
     End Sub
 
-    Public Function SQL_GetTable(ByVal JustTable As Boolean, ByVal ForQuery As Boolean) As String
+    Public Function SQL_GetTable(Optional ByVal JustTable As Boolean = False, Optional ByVal ForQuery As Boolean = False) As String
         Return "SELECT DISTINCT S.NAME, IIF(S.XTYPE = 'U','White','LightYellow') __BackColor__All, PS.row_count NBL 
                 From SYSOBJECTS S LEFT Join sys.dm_db_partition_stats PS ON S.id = PS.object_id
                 Where S.XTYPE In ('U','V') " & If(JustTable, "AND XTYPE = 'U' ", "") & If(ForQuery = False, "", "UNION SELECT 'Inserted', 'LightBlue', NULL ") & If(ForQuery = False, "", "UNION SELECT 'Deleted', 'LightBlue', NULL ") & If(ForQuery = False, "", "UNION SELECT 'sysobjects', 'GreenYellow', NULL ") & If(ForQuery = False, "", "UNION SELECT 'syscolumns', 'GreenYellow', NULL ") & "ORDER BY NAME"
@@ -1555,7 +1563,7 @@ Public Module GlobalFunctions
 
     End Sub
 
-    Public Function EditQuery(ByVal SQLString As String, ByVal Title As String, ByVal ShowOkCancel As Boolean, Optional ByVal OpenReadOnly As Boolean = False, Optional CallPRB As PolyReportBuild = Nothing, Optional CallP As PolyGrid = Nothing) As String
+    Public Function EditQuery(ByVal SQLString As String, ByVal Title As String, Optional ByVal ShowOkCancel As Boolean = False, Optional ByVal OpenReadOnly As Boolean = False, Optional CallPRB As PolyReportBuild = Nothing, Optional CallP As PolyGrid = Nothing) As String
         Dim D As New PolyQueryEditor2(SQLString, Title, CallPRB, CallP) With {.ShowOkCancel = ShowOkCancel}
         D.CurrentPolyQuery.IsReadOnly = OpenReadOnly
         Dim R As DialogResult = D.ShowDialog
@@ -1569,7 +1577,7 @@ Public Module GlobalFunctions
         End If
     End Function
 
-    Public Function EditXml(ByVal Xml As String, ByVal Title As String, ByVal ShowOkCancel As Boolean, Optional ByVal OpenReadOnly As Boolean = False) As String
+    Public Function EditXml(ByVal Xml As String, ByVal Title As String, Optional ByVal ShowOkCancel As Boolean = False, Optional ByVal OpenReadOnly As Boolean = False) As String
         Dim D As New PolyQueryEditor2(Xml, Title, Nothing, Nothing)
         D.CurrentPolyQuery.IsXmlData = True
         D.ShowOkCancel = ShowOkCancel
@@ -1641,7 +1649,7 @@ Public Module GlobalFunctions
         End If
     End Function
 
-    Public Function EditHtmlEditor(ByVal Value As String, ByVal Title As String, ByVal TextOnly As Boolean, ByVal MaxLength As Integer, ByVal OpenReadOnly As Boolean) As String
+    Public Function EditHtmlEditor(ByVal Value As String, ByVal Title As String, Optional ByVal TextOnly As Boolean = False, Optional ByVal MaxLength As Integer = 0, Optional ByVal OpenReadOnly As Boolean = False) As String
         Dim R As New PolyHtmlEditor(Value, Title)
         Dim D As DialogResult = R.ShowDialog
         Dim S As String = R.Result
@@ -1788,7 +1796,7 @@ Public Module GlobalFunctions
                         App = CreateObject("Outlook.Application")
                     Catch
                         Dim n As Type = Marshal.GetTypeFromCLSID(New Guid("0006F03A-0000-0000-C000-000000000046"))
-                        App = CType(Activator.CreateInstance(n), Outlook.Application)
+                        App = Activator.CreateInstance(n)
                     End Try
 
                     Dim m As Object = App.CreateItem(0)
@@ -1891,8 +1899,7 @@ Public Module GlobalFunctions
                             ThunderCompose = ThunderCompose.Substring(0, ThunderCompose.Length - 13)
                         End If
                         Dim ThunderPsi As New ProcessStartInfo(ThunderMailString.Trim().Trim(""""c)) With {.UseShellExecute = False, .WindowStyle = ProcessWindowStyle.Normal}
-                        ThunderPsi.ArgumentList.Add("-compose")
-                        ThunderPsi.ArgumentList.Add(ThunderCompose)
+                        ThunderPsi.Arguments = "-compose """ & ThunderCompose & """"
                         Process.Start(ThunderPsi)
                     Catch ex As Exception
                         MessageBox.Show(ex.Message & vbCrLf & ThunderMailString & " -compose " & Chr(34) & ThunderCompose & Chr(34), "Erreur ThunderBird")

@@ -149,13 +149,13 @@ Partial Public Class Polymorphes
                 Case DialogResult.Yes ' Insert New Polymorphe
                     TS_NewPolymorphe_Click(Nothing, Nothing)
                 Case DialogResult.No
-                    LoadPolyReport()
+                    LoadPolyReport("", "", True, True, False, "", "", Nothing, 0, DefaultBackColorAction)
                 Case DialogResult.Cancel
                     Return True
             End Select
             Return True
         ElseIf keyData = Keys.Alt + Keys.O And Pold.Username = "dbo" Then
-            OpenPolyMorpheAndPolyReport()
+            OpenPolyMorpheAndPolyReport("*")
             Return True
         ElseIf keyData = Keys.Alt + Keys.V And Pold.Username = "dbo" Then
             ' With no text on the clipboard, the function falls through to its end and returns
@@ -166,7 +166,7 @@ Partial Public Class Polymorphes
                     Ts_PastePolymorphe_Click(Nothing, Nothing)
                 End If
                 If T.StartsWith("<sequoia_copypolyreports") Then
-                    Dim Prp As New PolyReportDesign(Nothing)
+                    Dim Prp As New PolyReportDesign(Nothing, 0)
                     ' OldPol keeps the screen that was shown before the report designer replaces
                     ' it in the panel.
                     OldPol = CurrentPol

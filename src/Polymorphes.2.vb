@@ -80,6 +80,9 @@ Partial Public Class Polymorphes
 		AddHandler CurrentPol.BeforeLoadData, AddressOf Polymorphe_BeforeLoadData
 		''quand une donnée est depositée par un "drag and drop"
 		AddHandler CurrentPol.DragDropRow, AddressOf PolymorpheDragDropRow
+		''quand une ligne est supprimée de l'une de ses grilles
+		AddHandler CurrentPol.Gr.DeleteDatarow, AddressOf Polymorphe_DeleteDatarow
+		AddHandler CurrentPol.Un.DeleteDatarow, AddressOf Polymorphe_DeleteDatarow
 
 		' Design pane starts closed. InitCreate reopens it when Id is empty.
 		Pnl_CreateMode.Visible = False

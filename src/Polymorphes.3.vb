@@ -377,8 +377,8 @@ Partial Public Class Polymorphes
         End If
 
         ' XD is written to the database at once. It does not wait for the save prompt on close.
-        DtXD(0)("XML") = XD.OuterXml
-        Pold.SaveDataRow(DtXD(0), False, "")
+        DtXD.Rows(0)("XML") = XD.OuterXml
+        Pold.SaveDataRow(DtXD.Rows(0), False, "")
         GlobalPolymorphe.PolyGridInitPaint(CurrentPolyGrid)
         CurrentPolyGrid.Refresh()
 

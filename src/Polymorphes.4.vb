@@ -203,7 +203,7 @@ Partial Public Class Polymorphes
 
     Friend WithEvents PrNew As PolyReport
 
-    Public Sub ActionPolyReport(ByVal dr As DataRow, ByVal MenuOrigin As String, XmlAction As Xml.XmlElement, ActionNumber As Short, ColorTab As Color, Optional ByVal PrPrev As PolyReportDesign = Nothing)
+    Public Sub ActionPolyReport(ByVal dr As DataRow, ByVal MenuOrigin As String, XmlAction As Xml.XmlElement, ActionNumber As Short, Optional ColorTab As Color = Nothing, Optional ByVal PrPrev As PolyReportDesign = Nothing)
         ' The old format forces the old path. Otherwise Shift flips IsNewReport, and because it is
         ' a field, the choice carries over to later runs.
         If UseOldreportFormat Then

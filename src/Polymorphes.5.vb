@@ -20,6 +20,7 @@ Partial Public Class Polymorphes
     ' Accès au menu spécifique du Polymorphe
 
     Private CurrentUser As String
+    Private CurrentUserPassword As String
 
 
 #Region "Etats"
@@ -162,7 +163,7 @@ Partial Public Class Polymorphes
             Dim DName As String
             For Each subkeyName As String In key.GetSubKeyNames()
                 DName = TryCast(key.OpenSubKey(subkeyName).GetValue("DisplayName"), String)
-                If DName IsNot Nothing AndAlso DName.Contains(programName, StringComparison.OrdinalIgnoreCase) Then
+                If DName IsNot Nothing AndAlso DName.IndexOf(programName, StringComparison.OrdinalIgnoreCase) >= 0 Then
                     Return True
                 End If
             Next
@@ -174,7 +175,7 @@ Partial Public Class Polymorphes
             Dim DName As String
             For Each subkeyName As String In key.GetSubKeyNames()
                 DName = TryCast(key.OpenSubKey(subkeyName).GetValue("DisplayName"), String)
-                If DName IsNot Nothing AndAlso DName.Contains(programName, StringComparison.OrdinalIgnoreCase) Then
+                If DName IsNot Nothing AndAlso DName.IndexOf(programName, StringComparison.OrdinalIgnoreCase) >= 0 Then
                     Return True
                 End If
             Next

@@ -12,6 +12,8 @@ Partial Public Class Polymorphes
 
     Private ReadOnly xField As New XElement("polygrid", New XElement("columns", New XElement("column", New XAttribute("field", "{name}"), New XAttribute("width", "*"), "")))
     Public CurrentPol As Polymorphe
+    Public SpeakerCornerPol As Polymorphe
+    Public CurrentFlash As FlashCB
     Private _Tactile As Boolean = False
     Private _TactileKeyboard As Boolean = False
     Public Event PolymorpheDeleteDatarow As PolymorpheDeleteDatarowEventHandler
@@ -122,7 +124,7 @@ Partial Public Class Polymorphes
         If App.GetConfigElement("PMnuHeight_" & My.Computer.Name, "xxx") = "xxx" Then GlobalFunctions.PMnuHeigt = CShort(App.GetConfigElement("PMnuHeight", "100")) Else GlobalFunctions.PMnuHeigt = CShort(App.GetConfigElement("PMnuHeight_" & My.Computer.Name, "100"))
         PMnu.WidthMenu = GlobalFunctions.PMnuHeigt
 
-        If App.GetConfigElement("PMnuHeight_" & My.Computer.Name, "xxx") = "xxx" Then GlobalFunctions.CPMnuWidth = CShort(App.GetConfigElement("CPMnuHeight", "100")) Else GlobalFunctions.CPMnuWidth = CShort(App.GetConfigElement("CPMnuHeight_" & My.Computer.Name, "100"))
+        If App.GetConfigElement("CPMnuHeight_" & My.Computer.Name, "xxx") = "xxx" Then GlobalFunctions.CPMnuWidth = CShort(App.GetConfigElement("CPMnuHeight", "100")) Else GlobalFunctions.CPMnuWidth = CShort(App.GetConfigElement("CPMnuHeight_" & My.Computer.Name, "100"))
         CPMnu.WidthMenu = GlobalFunctions.CPMnuWidth
 
         PMnu_RedimMenu(PMnu, GlobalFunctions.PMnuHeigt)
@@ -167,7 +169,7 @@ Partial Public Class Polymorphes
         PMnu.LoadData(tsm.Text, Nothing, True, True)
     End Sub
 
-    Public Sub LoadPolymorphe(Id As String, Where As String, Link As String, Title As String, PolyDynId As String)
+    Public Sub LoadPolymorphe(Id As String, Where As String, Optional Link As String = "", Optional Title As String = "", Optional PolyDynId As String = "")
         LoadPolymorphe(Id, Where, Link, Title, PolyDynId, False, False, False, True, False, False, False, False, False, Nothing)
     End Sub
 End Class

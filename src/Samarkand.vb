@@ -275,7 +275,7 @@ Public Class Samarkand
                  And P.ParentPolymorphe IsNot Nothing) AndAlso P.ParentPolymorphe.CurrentDr IsNot Nothing Then
             ' Link holds "¶"-separated parts. The first part names the parent row's column, e.g.
             ' "ARTICLE¶…" reads the parent's ARTICLE value.
-            Dim Article As String = P.ParentPolymorphe.CurrentDr(P.Link.Split("¶", StringSplitOptions.None)(0))
+            Dim Article As String = P.ParentPolymorphe.CurrentDr(P.Link.Split("¶"c)(0))
             General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & Article.Replace("'", "''") & "'")
         End If
 
@@ -292,7 +292,7 @@ Public Class Samarkand
             ' through the block must reach that line.
             LockWindowUpdate(P.Handle)
             P.CurrentDr("COMPOSANT") = NewValue
-            If General.Isnull(P.CurrentDr("ARTICLE"), "") = "" Then P.CurrentDr("ARTICLE") = P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶", StringSplitOptions.None)(0))
+            If General.Isnull(P.CurrentDr("ARTICLE"), "") = "" Then P.CurrentDr("ARTICLE") = P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶"c)(0))
             ' A detached new row is added to the table before it is saved.
             If P.CurrentDr.RowState = DataRowState.Detached Then P.CurrentDt.Rows.Add(P.CurrentDr)
             If IsDBNull(P.CurrentDr.Item("SOUS_ORDRE")) Then
@@ -384,7 +384,7 @@ Public Class Samarkand
                         ' the first for 3–4. That row is reselected after the refresh.
                         NomenSel = MoveDatarows(i).Item("NOMENCLATURE")
                     Next
-                    General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & P.Pol.ReplaceAccodance(P.CurrentDr, P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶", StringSplitOptions.None)(0))).Replace("'", "''") & "'", , 0)
+                    General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & ReplaceAccodance(P.Pol, P.CurrentDr, P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶"c)(0))).Replace("'", "''") & "'", , 0)
                     P.Pol.RefreshDatas()
                     Dim IndexSel As Integer
                     ' If the row is not found, the loop leaves IndexSel at Rows.Count.
@@ -486,7 +486,7 @@ Public Class Samarkand
             Dr("SOUS_ORDRE") = SousOrdre
             General.Pold.SaveDataRow(Dr)
         Next
-        Article = P.Pol.ReplaceAccodance(P.CurrentDr, "{ARTICLE.ARTICLE}")
+        Article = ReplaceAccodance(P.Pol, P.CurrentDr, "{ARTICLE.ARTICLE}")
         General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & Article.Replace("'", "''") & "'", , 0)
 
         P.CurrentCell = GetCellByRowColum(P, IndexCursor, P.CurrentCell.Column)
@@ -553,6 +553,23 @@ Public Class Samarkand
         End If
     End Sub
     Private TPerso As Type
+    ''' <summary>
+    ''' Runs the public method Name of the customer type PERSO when it has one, with as many of
+    ''' (Value, Kind, Dr) as it takes; a ByRef first parameter sends Value back changed. Without
+    ''' PERSO or without that method nothing happens.
+    ''' </summary>
+    Private Sub ExecutePersoDLL(Name As String, ByRef Value As Object, Kind As String, Dr As DataRow)
+        If TPerso Is Nothing Then Exit Sub
+        Try
+            Dim M As Reflection.MethodInfo = TPerso.GetMethod(Name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.IgnoreCase)
+            If M Is Nothing OrElse M.GetParameters.Length > 3 Then Exit Sub
+            Dim Args() As Object = New Object() {Value, Kind, Dr}.Take(M.GetParameters.Length).ToArray
+            M.Invoke(If(M.IsStatic, Nothing, Activator.CreateInstance(TPerso)), Args)
+            If Args.Length > 0 Then Value = Args(0)
+        Catch ex As Exception
+            PolyMessage("Erreur dans la fonction personnalisée " & Name & " : " & If(ex.InnerException, ex).Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+        End Try
+    End Sub
     Private Sub UploadXmlDataForSequoia()
         If Not (General.Pold.Database = "SQPX_BASE" And (General.Pold.Server = "DBSERVER01\SQL2022" Or General.Pold.Server = "192.168.10.50\SQL2022")) Then
             PolyMessage("Vous devez être sur dbserver01 SQPX_BASE", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
@@ -571,8 +588,8 @@ Public Class Samarkand
         While dstxt.IndexOf(vbCrLf & "GO" & vbCrLf) > 0
             query = dstxt.Substring(0, dstxt.IndexOf(vbCrLf & "GO" & vbCrLf)).Trim
             If query <> "" Then
-                dt = General.Pold.GetDataQuery(query.Split("#", StringSplitOptions.None)(1))
-                dt.TableName = query.Split("#", StringSplitOptions.None)(0)
+                dt = General.Pold.GetDataQuery(query.Split("#"c)(1))
+                dt.TableName = query.Split("#"c)(0)
                 ds.Tables.Add(dt)
             End If
             dstxt = dstxt.Substring(dstxt.IndexOf(vbCrLf & "GO" & vbCrLf) + 4)
@@ -606,13 +623,13 @@ Public Class Samarkand
         Try
             Me.WindowState = FormWindowState.Maximized
             Me.Activate()
-            Dim t() As String = File.ReadAllText(_Filename_Infocob, Encoding.Latin1).Split(vbCrLf, StringSplitOptions.None)
+            Dim t() As String = File.ReadAllText(_Filename_Infocob, Encoding.GetEncoding(28591)).Split({vbCrLf}, StringSplitOptions.None)
             For i As Integer = 0 To t.Length - 1
                 t(i) = t(i).Replace(vbLf, "").Replace(vbCr, "").Replace(vbCrLf, "").Trim
             Next
             For i As Integer = 3 To t.Length - 1
                 If t(i) <> "" AndAlso File.Exists((t(i))) Then
-                    Dim Json As String = File.ReadAllText(t(i), Encoding.Latin1)
+                    Dim Json As String = File.ReadAllText(t(i), Encoding.GetEncoding(28591))
                     General.Pold.ExecuteQuery("EXEC Infocob_Fichier_Entree '" & Json.Replace("'", "''") & "'")
                 End If
             Next
@@ -643,7 +660,7 @@ Public Class Samarkand
         Try
             Me.WindowState = FormWindowState.Maximized
             Me.Activate()
-            Dim t() As String = My.Computer.FileSystem.ReadAllText(_Filename_Infocob).Split(vbCrLf, StringSplitOptions.None)
+            Dim t() As String = My.Computer.FileSystem.ReadAllText(_Filename_Infocob).Split({vbCrLf}, StringSplitOptions.None)
             For i As Integer = 0 To t.Length - 1
                 t(i) = t(i).Replace(vbLf, "").Replace(vbCr, "").Replace(vbCrLf, "").Trim
             Next
