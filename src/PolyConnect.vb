@@ -55,10 +55,16 @@ Public Class PolyConnect
     ''' list. A refused login leaves General.Pold as it was and says so.
     ''' </summary>
     Public Function Connect(Server As String, Database As String, User As String, Password As String, Optional Windows As Boolean = False) As Boolean
-        Dim P As New PolyData(Server, Database, If(Windows, "", User), If(Windows, "", Password), False)
-        If General.Isnull(P.Username, "") = "" Then
+        Dim P As PolyData = Nothing, Reason As String = ""
+        Try
+            P = New PolyData(Server, Database, If(Windows, "", User), If(Windows, "", Password), False)
+            Reason = General.Isnull(P.LastError, "")
+        Catch ex As Exception
+            Reason = ex.Message
+        End Try
+        If P Is Nothing OrElse General.Isnull(P.Username, "") = "" Then
             PolyMessage("Connexion refusée à la base " & Database & " du serveur " & Server & "." & vbCrLf &
-                        "Vérifiez l'utilisateur et le mot de passe." & If(General.Isnull(P.LastError, "") <> "", vbCrLf & P.LastError, ""),
+                        "Vérifiez l'utilisateur et le mot de passe." & If(Reason <> "", vbCrLf & Reason, ""),
                         "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Return False
         End If

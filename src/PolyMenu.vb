@@ -290,7 +290,8 @@ Public Class PolyMenu
     End Property
 
     Private Sub Cmnu_Opening(sender As Object, e As ComponentModel.CancelEventArgs) Handles Cmnu.Opening
-        TSMenuOnLeft.Visible = ViewDirection = Direction.Vertical AndAlso Parent IsNot Nothing AndAlso Not TypeOf Parent Is Form
+        TSAutoHidden.Visible = Parent IsNot Nothing AndAlso Not TypeOf Parent Is Form
+        TSMenuOnLeft.Visible = TSAutoHidden.Visible AndAlso ViewDirection = Direction.Vertical
         TSSeparator.Visible = DesignMode_
         TSNewAction.Visible = DesignMode_
         TSModifyAction.Visible = DesignMode_ AndAlso ClickedRow IsNot Nothing
