@@ -236,9 +236,9 @@ Partial Public Class Polymorphes
                 Case "modifyflashprocedure"
                     sqf.SQ_ModifyFlashProcedure()
                 Case "loadimapmails"
-                    Web.Mail.LoadImapMails(Pold, New SmtpImapConnect(Pold, True))
+                    SQPZFunctions.Web.Mail.LoadImapMails(Pold, New SmtpImapConnect(Pold, True))
                 Case "loadimapfoldersinfos"
-                    Web.Mail.LoadImapFoldersInfos(Pold, New SmtpImapConnect(Pold, True))
+                    SQPZFunctions.Web.Mail.LoadImapFoldersInfos(Pold, New SmtpImapConnect(Pold, True))
                 Case "pa_uploadinvoices"
                     ' "{ID$}" is resolved against the current record.
                     SQPZFunctions.PolyReport.EFacture.UploadInvoices(ReplaceAccodance(CurrentPol, CurrentDatarow, "{ID$}", False, False, Nothing, Nothing, False, False, False, Nothing))
