@@ -23,7 +23,7 @@ Public Class ActionPolyReport
         DtParam = Appli.TablesDefinition.GetPolyReportParams()
         Pg.NotInsertedRow = True
         Pg.NotDeletedRow = True
-        Pg.LoadData(Appli.Xelt("xPolyReportAction"), DtParam)
+        Pg.LoadData(Appli.Xelt("xPolyReportAction"), DtParam, False, True, False)
         ' An empty PARAMETERS keeps the default row.
         If Isnull(Dr("PARAMETERS"), "") <> "" Then
             Dim ListParam() As String = Isnull(Dr("PARAMETERS"), "").ToString.Split("¥")

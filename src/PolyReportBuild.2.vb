@@ -42,8 +42,8 @@ Partial Public Class PolyReportBuild
     Private OnRepeatGroup As Boolean = False
     Private BuildNewPage As Boolean = False
     Private ReadOnly RepeatSections As New List(Of XmlElement)
-    Private ReadOnly LineFeedValuesAfter() As String = {"after", "before and after", "après", "avant et après"}
-    Private ReadOnly LineFeedValuesBefore() As String = {"before", "before and after", "avant", "avant et après"}
+    Private ReadOnly LineFeedValuesAfter() As String = {"after", "before and after", "beforeafter", "après", "avant et après"}
+    Private ReadOnly LineFeedValuesBefore() As String = {"before", "before and after", "beforeafter", "avant", "avant et après"}
     Private StopDoc As Short = 0                'Valeur 1 = sortir immédiatement de BuildNewPage lorsque le moteur est en veille. Valeur 2 = l'impression du rapport en cours a été interrompue par l'utilisateur
     Public Sub New(PrD As PolyReportDesign, ByVal Id As String, ByVal CallPol As Polymorphe, ByVal Filter As String, Create As Boolean, Optional DrParam As Data.DataRow = Nothing, Optional PrintUserParams As String = Nothing, Optional __XmlAction As XmlElement = Nothing, Optional __ActionNumber As Short = Nothing)
         ' Cet appel est requis par le concepteur.

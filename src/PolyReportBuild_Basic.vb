@@ -241,7 +241,7 @@ Partial Public Class PolyReportBuild
                 Dim MSt As New IO.MemoryStream
                 b.Save(MSt, Imaging.ImageFormat.Bmp)
                 b = Image.FromStream(MSt)
-                Img.InnerXml = General.GetStringFromBytes(GetBytesFromImage(b))
+                Img.InnerXml = String.Join(" ", GetBytesFromImage(b).Select(Function(x) x.ToString))
                 ' The pixel size is divided by the zoom, so a 200 px image at zoom 2 is stored as
                 ' 100.
                 Img.SetAttribute("width", Format(b.Width / _Zoom, "0"))

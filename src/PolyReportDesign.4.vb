@@ -160,9 +160,7 @@ Partial Public Class PolyReportDesign
                 Case "__polyreport__parameter"
                     SetPrintParameter()
                 Case "__polyreport__delparam"
-                    ' Clearing writes an empty string under the key built from FileName.
-                    ' __print__delparam below uses the Id-ActionNumber key instead.
-                    Appli.App.SetConfigElement(PDF.GetStringIdPrint(FileName), "")
+                    Appli.App.SetConfigElement(PDF.GetStringIdPrint(Id & "-" & ActionNumber.ToString), "")
                 Case "__polyreport__lastpage"
                     Prb.LastPage()
                 Case "__polyreport__firstpage"

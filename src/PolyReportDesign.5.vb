@@ -576,6 +576,7 @@ Partial Public Class PolyReportDesign
                 ' stopped here.
                 Select Case PolyMessage("Souhaitez-vous sauvegarder l'état " & Rb.Id, "Séquoia PX.NET", If(CloseApplication, MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel), MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                     Case DialogResult.Yes
+                        Tc.SelectedTab = P
                         Prb.DeselectAll()
                         BtnSave_Click(Nothing, Nothing)
                         ClosePage(P)

@@ -46,7 +46,7 @@ Partial Public Class PolyReportDesign
                 Create = False
                 ' For a new report, the tabs are cleared and the action is run again with this
                 ' control as its host.
-                Pols.ActionPolyReport(DrAction, "", XmlAction, ActionNumber, , Me)
+                Pols.ActionPolyReport(DrAction, "", XmlAction, ActionNumber, If(Parent Is Nothing, Color.Empty, Parent.BackColor), Me)
                 Exit Sub
             Else
                 If Prb Is Nothing = False Then

@@ -50,7 +50,7 @@ Partial Public Class PolyReportDesign
         </polygrid>
     Public CloseApplication As Boolean = False
 
-    Public Sub New(_XmlAction As XmlElement, _ActionNumber As Short)
+    Public Sub New(_XmlAction As XmlElement, Optional _ActionNumber As Short = 0)
         Me.Pdoc = New Printing.PrintDocument()
         InitializeComponent()
         XmlAction = _XmlAction
@@ -154,7 +154,7 @@ Partial Public Class PolyReportDesign
         BtnRecupActive()
 
         ' Zoom comes from configuration, falling back to 2 when the entry is not set.
-        Dim ZoomFactor As Decimal = Appli.App.GetConfigElement("Webview2_ZoomFactor", 2)
+        Dim ZoomFactor As Decimal = Appli.App.GetConfigElement("WebView2_ZoomFactor", 2)
         Wb.ZoomFactor = ZoomFactor
 
         Return True
