@@ -439,7 +439,7 @@ Partial Public Class PolyReportBuild
                 Exit Sub
             End If
             PDoc.PrinterSettings.PrinterName = PdfPrinter
-            PDoc.PrinterSettings.PrintToFile = True
+            PDoc.PrinterSettings.PrintToFile = Not IsUnix
             PDoc.PrinterSettings.PrintFileName = Target
             If IO.Path.GetDirectoryName(Target) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Target))
             If IO.File.Exists(Target) Then IO.File.Delete(Target)
@@ -448,7 +448,10 @@ Partial Public Class PolyReportBuild
                 If D.ShowDialog <> DialogResult.OK Then Exit Sub
             End Using
         End If
+        Dim CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
         PrintPages()
+        If ToPdf And IsUnix Then MoveCupsPdf(CupsPdf, Before, Target)
         If ToPdf And FileName.ToLower.StartsWith("ftp://") Then My.Computer.Network.UploadFile(Target, FileName)
         If _DrParam IsNot Nothing Then Trace(Isnull(_DrParam("TRACE"), ""), Target)
     End Sub
@@ -489,6 +492,27 @@ Partial Public Class PolyReportBuild
         End If
         PrintPages()
         If DrParam IsNot Nothing Then Trace(Isnull(DrParam("TRACE"), ""), "")
+    End Sub
+
+    Private ReadOnly IsUnix As Boolean = Environment.OSVersion.Platform = PlatformID.Unix
+
+    ''' <summary>
+    ''' CUPS-PDF writes the job in its own folder (~/PDF) a moment after printing: the new file is moved to Target.
+    ''' </summary>
+    Private Sub MoveCupsPdf(Folder As String, Before() As String, Target As String)
+        Dim Limit As Date = Now.AddSeconds(60)
+        Do While Now < Limit
+            Threading.Thread.Sleep(300)
+            If Not IO.Directory.Exists(Folder) Then Continue Do
+            Dim F As String = IO.Directory.GetFiles(Folder, "*.pdf").Except(Before).FirstOrDefault
+            If F Is Nothing Then Continue Do
+            Dim Size As Long = New IO.FileInfo(F).Length
+            Threading.Thread.Sleep(500)
+            If Size = 0 Or Size <> New IO.FileInfo(F).Length Then Continue Do
+            IO.File.Move(F, Target)
+            Exit Sub
+        Loop
+        Throw New IO.IOException("Le PDF n'a pas été écrit : " & Target)
     End Sub
 
     Private Sub PrintPages()

@@ -104,6 +104,15 @@ Public Class PolyRtbPrint
 
                 End If
             Else
+                If Environment.OSVersion.Platform = PlatformID.Unix Then
+                    ' Mono ignores EM_FORMATRANGE: the text is drawn plainly, in device units like the message.
+                    Dim T As Drawing2D.Matrix = g.Transform
+                    Me.SelectionStart = 0
+                    g.ResetTransform()
+                    g.DrawString(Me.Text, If(Me.SelectionFont, Me.Font), New SolidBrush(Me.SelectionColor), R)
+                    g.Transform = T
+                    Return ""
+                End If
                 Dim lg = If(g.DpiX = 96, 96, 200)
 
                 Dim Ch As New St_CharRange
