@@ -193,7 +193,7 @@ Partial Public Class PolyReportBuild
             For Each H In GetHandles(R, Elt)
                 If H.Value.Contains(e.Location) Then SoM = H.Key
             Next
-            If SoM = SizeOrMove.None AndAlso R.Contains(e.Location) Then SoM = SizeOrMove.Move
+            If SoM = SizeOrMove.None AndAlso Rectangle.Inflate(R, 2, 2).Contains(e.Location) Then SoM = SizeOrMove.Move
             If SoM <> SizeOrMove.None Then Exit For
         Next
         ' Edges of the cells and lines of a table.
