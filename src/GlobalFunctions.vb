@@ -1520,7 +1520,7 @@ Public Module GlobalFunctions
 
     End Sub
 
-    Public Function SQL_GetTable(ByVal JustTable As Boolean, ByVal ForQuery As Boolean) As String
+    Public Function SQL_GetTable(Optional ByVal JustTable As Boolean = True, Optional ByVal ForQuery As Boolean = True) As String
         Return "SELECT DISTINCT S.NAME, IIF(S.XTYPE = 'U','White','LightYellow') __BackColor__All, PS.row_count NBL 
                 From SYSOBJECTS S LEFT Join sys.dm_db_partition_stats PS ON S.id = PS.object_id
                 Where S.XTYPE In ('U','V') " & If(JustTable, "AND XTYPE = 'U' ", "") & If(ForQuery = False, "", "UNION SELECT 'Inserted', 'LightBlue', NULL ") & If(ForQuery = False, "", "UNION SELECT 'Deleted', 'LightBlue', NULL ") & If(ForQuery = False, "", "UNION SELECT 'sysobjects', 'GreenYellow', NULL ") & If(ForQuery = False, "", "UNION SELECT 'syscolumns', 'GreenYellow', NULL ") & "ORDER BY NAME"

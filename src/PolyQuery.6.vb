@@ -430,7 +430,7 @@ Partial Public Class PolyQuery
         Return True
     End Function
 
-    Private Function GetTable(_Alias As String) As String
+    Private Function GetTable(Optional _Alias As String = "") As String
         If Pold Is Nothing Then Return ""
         If _Alias <> "" Then
             _Alias = _Alias.ToUpper

@@ -287,11 +287,10 @@ Partial Public Class PolyQuery
     ''' </summary>
     Private ReadOnly _CallPRB As PolyReportBuild
     ''' <summary>
-    ''' Shadows hides any inherited member with the same name, and Private limits raising and
-    ''' handling this event to this class.
+    ''' Shadows hides any inherited member with the same name. PolyQueryEditor2 handles these.
     ''' </summary>
-    Private Shadows Event SelectionChanged As SelectionChangedEventHandler
-    Private Shadows Event StInfos As StInfosEventHandler
+    Public Shadows Event SelectionChanged As SelectionChangedEventHandler
+    Public Shadows Event StInfos As StInfosEventHandler
     Private ParStart As Integer
     Private ParStop As Integer
     ' Couleurs
@@ -303,10 +302,7 @@ Partial Public Class PolyQuery
     Private _TableField As SortedList
     ' Infos
     Private Shadows Event LbSelectedChanged As LbSelectedChangedEventHandler
-    ''' <summary>
-    ''' Like the events above, this is Private and can only be raised and handled inside this class.
-    ''' </summary>
-    Private Shadows Event ALTER As ALTEREventHandler
+    Public Shadows Event ALTER As ALTEREventHandler
     ' info bulle
     Private TextTp As String
     Private TitleTP As String
