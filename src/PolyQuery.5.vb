@@ -20,7 +20,7 @@ Partial Public Class PolyQuery
                 Case Keys.PageUp
                     LB.Pg.PreviousPageRecord()
                 Case Keys.PageDown
-                    LB.Pg.PreviousPageRecord()
+                    LB.Pg.NextPageRecord()
                 Case Keys.Back, Keys.ShiftKey + Keys.Back, Keys.Shift + Keys.Back
                     ' Backspacing before StartIndexList closes the list. Otherwise the filter is
                     ' the text from StartIndexList to the caret. For example, start 10 and caret
@@ -68,7 +68,7 @@ Partial Public Class PolyQuery
                 Case Else
 ' Also reached by GoTo from the Space case.
 InsertCharacter:
-                    Dim str As String = GlobalPolymorphe.GetAsciiCharacter(KeyData)
+                    Dim str As String = GetAsciiCharacter(KeyData)
                     ' vbNullChar from GetAsciiCharacter means the key produces no character, so it
                     ' is ignored.
                     If str <> vbNullChar Then
@@ -306,7 +306,7 @@ InsertCharacter:
             Case Else
 
                 ' One specific key code is mapped to "€" before GetAsciiCharacter is consulted.
-                Dim strTest1 As String = If(CInt(KeyData) = 393285, "€", GlobalPolymorphe.GetAsciiCharacter(KeyData))
+                Dim strTest1 As String = If(CInt(KeyData) = 393285, "€", GetAsciiCharacter(KeyData))
                 If strTest1 <> vbNullChar Then
                     Text = TextBeforeSelection & strTest1 & TextAfterSelection
                     MoveSelectionStart(1)
@@ -463,6 +463,27 @@ InsertCharacter:
     ''' </summary>
     Private Function LinePerPage() As Integer
         Return (Me.Height - (If(HS.Visible, HS.Height, 0))) / LineHeight
+    End Function
+
+    ''' <summary>
+    ''' user32 ToAscii does not exist under Mono: the character then comes from the key data, on the
+    ''' French (AZERTY) layout that the key codes of this class assume (Ctrl+Alt+D0 "@", Ctrl+Alt+E "€").
+    ''' </summary>
+    Private Function GetAsciiCharacter(KeyData As Keys) As Char
+        Try
+            Return GlobalPolymorphe.GetAsciiCharacter(KeyData)
+        Catch
+        End Try
+        Dim K As Keys = KeyData And Keys.KeyCode
+        Dim Row As Integer = Array.IndexOf({Keys.None, Keys.Shift, Keys.Control Or Keys.Alt}, KeyData And Keys.Modifiers)
+        If Row = -1 Then Return Nothing
+        If K >= Keys.A AndAlso K <= Keys.Z Then Return If(Row = 2, If(K = Keys.E, "€"c, Nothing), If((Row = 1) Xor IsKeyLocked(Keys.CapsLock), ChrW(K), Char.ToLower(ChrW(K))))
+        ' One character per key code below, for no modifier, Shift and AltGr; "¬" is no character.
+        Dim Codes() As Keys = {Keys.Enter, Keys.Space, Keys.D0, Keys.D1, Keys.D2, Keys.D3, Keys.D4, Keys.D5, Keys.D6, Keys.D7, Keys.D8, Keys.D9, Keys.Oem1, Keys.Oemplus, Keys.Oemcomma, Keys.OemPeriod, Keys.Oem2, Keys.Oem3, Keys.Oem4, Keys.Oem5, Keys.Oem7, Keys.Oem8, Keys.Oem102, Keys.Multiply, Keys.Add, Keys.Subtract, Keys.Decimal, Keys.Divide}
+        Dim Chars() As String = {vbCr & " à&é""'(-è_ç$=,;:ù)*²!<*+-./", vbCr & " 0123456789£+?./%°µ¬§>*+-./", "¬¬@¬~#{[|`\^¤}¬¬¬¬]¬¬¬¬¬¬¬¬¬"}
+        Dim I As Integer = Array.IndexOf(Codes, K)
+        If I = -1 OrElse Chars(Row)(I) = "¬"c Then Return Nothing
+        Return Chars(Row)(I)
     End Function
 
 #End Region
