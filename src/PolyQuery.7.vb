@@ -220,7 +220,7 @@ AnalyseMots:
             GoTo Fin
         End If
         If IsLastWord("FROM Inserted ") Or IsLastWord("FROM Deleted ") And KeyData = Keys.Space Then
-            Dim ID As String = If(IsLastWord("FROM Inserted"), "I", "D")
+            Dim ID As String = If(IsLastWord("FROM Inserted "), "I", "D")
             Dim TblUpdate As String = GetUpdateList()
             If TblUpdate <> "" Then
                 ' Builds a join on every primary key column, using the table's first letter as

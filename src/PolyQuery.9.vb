@@ -296,15 +296,14 @@ Partial Public Class PolyQuery
     Public Sub Undo()
         If UndoList.Count <> 0 Then
             Dim Info As TextChangeInfo = UndoList.Pop
+            RedoList.Push(New TextChangeInfo(_Text, SelectionStart, SelectionLength, VS.Value, HS.Value))
             _OnUndoRedo = True
             Text = Info.Text
             SelectionStart = Info.SelectionStart
             SelectionLength = Info.SelectionLength
             VS.Value = Info.VSValue
             HS.Value = Info.HSValue
-            RedoList.Push(Info)
-            Pqe.TSRedoT.Enabled = True
-            Pqe.TSUndoT.Enabled = UndoList.Count > 0
+            If Pqe IsNot Nothing Then Pqe.TSRedoT.Enabled = True : Pqe.TSUndoT.Enabled = UndoList.Count > 0
             _OnUndoRedo = False
             Refresh()
         End If
@@ -313,15 +312,14 @@ Partial Public Class PolyQuery
     Public Sub Redo()
         If RedoList.Count <> 0 Then
             Dim Info As TextChangeInfo = RedoList.Pop
+            UndoList.Push(New TextChangeInfo(_Text, SelectionStart, SelectionLength, VS.Value, HS.Value))
             _OnUndoRedo = True
             Text = Info.Text
             SelectionStart = Info.SelectionStart
             SelectionLength = Info.SelectionLength
             VS.Value = Info.VSValue
             HS.Value = Info.HSValue
-            UndoList.Push(Info)
-            Pqe.TSUndoT.Enabled = True
-            Pqe.TSRedoT.Enabled = RedoList.Count > 0
+            If Pqe IsNot Nothing Then Pqe.TSUndoT.Enabled = True : Pqe.TSRedoT.Enabled = RedoList.Count > 0
             _OnUndoRedo = False
             Refresh()
         End If

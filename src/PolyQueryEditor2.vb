@@ -86,11 +86,11 @@ Public Class PolyQueryEditor2
     End Sub
 
 
-    Private Sub Pg_ValueValidate(P As PolyGrid, NewValue As Object)
+    Private Sub Pg_ValueValidate(P As PolyGrid, NewValue As Object) Handles Pg.ValueValidate
         Dim Tb As TabPage, Pq As PolyQuery
         For Each Tb In Tc.TabPages
-
-            Pq = CType(CType(Tc.SelectedTab.Controls(0), SplitContainer).Panel1.Controls(0), PolyQuery)
+            If TypeOf Tb.Controls(0) IsNot SplitContainer Then Continue For
+            Pq = CType(CType(Tb.Controls(0), SplitContainer).Panel1.Controls(0), PolyQuery)
             Pq.LoadParameters(P.CurrentDr)
 
         Next
@@ -171,6 +171,18 @@ Public Class PolyQueryEditor2
 
     Private Sub TSExecute_Click(sender As Object, e As EventArgs) Handles TSExecute.Click
         ExecuteQuery("")
+    End Sub
+
+    ''' <summary>
+    ''' Like the Test of PolyQueryProperty: the selection, or else the text, is run and only the verdict is shown.
+    ''' </summary>
+    Private Sub TSTest_Click(sender As Object, e As EventArgs) Handles TSTest.Click
+        Dim SQL As String = If(CurrentPolyQuery.SelectedText <> "", CurrentPolyQuery.SelectedText, CurrentPolyQuery.Text)
+        If Pold.GetDataQuery(SQL, Nothing, True, True, False, Nothing, 30000, False, False) IsNot Nothing Then
+            PolyMessage("Votre requête est correcte", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+        Else
+            PolyMessage("Vous avez une erreur dans votre requête", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+        End If
     End Sub
 
 
@@ -288,6 +300,8 @@ Public Class PolyQueryEditor2
         Else
             Dim Fs As String
             ExecuteQuery("")
+            ' The query runs on another thread: wait until TimerData has loaded its result.
+            Do While TSExecute.Text = "Annuler" : Application.DoEvents() : Loop
             Dim Ds As New DataSet
 
             Ds.Tables.Add(CurrentPg.CurrentDt)
@@ -488,6 +502,8 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
         If e.KeyCode = Keys.F5 Then
             ExecuteQuery("")
         End If
+        If e.KeyCode = Keys.F6 Then TSTest_Click(TSTest, EventArgs.Empty)
+        If e.KeyCode = Keys.F12 Then TS_ViewResult_Click(TS_ViewResult, EventArgs.Empty)
     End Sub
 
     Public Sub Pg_KeyUp(sender As Object, e As KeyEventArgs)

@@ -125,7 +125,7 @@ Public Class PolyQueryProperty
     Private Sub LoadMap()
         Dim dt As New DataTable
         dt.Columns.Add("FIELD")
-        GlobalPolymorphe.LoadDatatableWithStringValue(dt, n.GetAttribute("invisiblefield"), "¦", "¶")
+        For Each F As String In n.GetAttribute("hiddencolumns").Split({"¦"c}, StringSplitOptions.RemoveEmptyEntries) : dt.Rows.Add(F) : Next
         P1.LoadData(App.Xelt("xVisibleField"), dt, False, False, False)
         dt = New DataTable
         dt.Columns.Add("PERE")
