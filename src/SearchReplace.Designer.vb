@@ -93,7 +93,6 @@ Partial Class SearchReplace
         '
         'BtnClose
         '
-        Me.BtnClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.BtnClose.Location = New System.Drawing.Point(248, 68)
         Me.BtnClose.Name = "BtnClose"
         Me.BtnClose.Size = New System.Drawing.Size(72, 26)
@@ -117,7 +116,6 @@ Partial Class SearchReplace
         Me.Controls.Add(Me.TxtSearch)
         Me.Controls.Add(Me.Label1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "SearchReplace"
