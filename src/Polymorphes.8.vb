@@ -266,4 +266,12 @@ Partial Public Class Polymorphes
             End Select
         End If
     End Sub
+    ''' <summary>
+    ''' "planning" shows the planning of the current PLANNING_TACHES row, as "polyplanning" does.
+    ''' </summary>
+    Private Sub Polymorphes_ShowPlanning(PlanningName As String) Handles Me.ShowPlanning
+        Dim Dt As New DataTable
+        Dt.Columns.Add("PARAMETERS")
+        ActionStandard(Dt.Rows.Add("polyplanning¥"))
+    End Sub
 End Class

@@ -112,7 +112,7 @@ Public Class PrintPlanning
         Dim Siz = GetPaperSize()
         ' A 20-unit margin on each side, hence the 40 taken off both dimensions.
         e.Graphics.TranslateTransform(20, 20)
-        _Pl.Print(e.Graphics, Siz.Width - 40, Siz.Height - 40, _SD, _ED)
+        _Pl.Print(e.Graphics, Siz.Width - 40, Siz.Height - 40, _SD, _ED.AddDays(1))
         e.Graphics.DrawRectangle(New Pen(Color.Black), 0, 0, Siz.Width - 42, Siz.Height - 42)
         e.Graphics.ResetTransform()
     End Sub
