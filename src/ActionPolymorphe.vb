@@ -30,7 +30,7 @@ Public Class ActionPolymorphe
       ' PARAMETERS holds up to five sections split by ¥, in this order: parameters, read-only,
       ' insert, delete, export. Inside a section, ¦ and ¶ are the separators. A value with fewer
       ' sections leaves the later tables as loaded.
-      Dim S() As String = Dr("PARAMETERS").ToString.Split("¥", StringSplitOptions.None)
+      Dim S() As String = Dr("PARAMETERS").ToString.Split({"¥"}, StringSplitOptions.None)
       GlobalPolymorphe.LoadDatatableWithStringValue(DtPolymorphe, S(0), "¦", "¶")
       If S.Length > 1 Then GlobalPolymorphe.LoadDatatableWithStringValue(DtReadOnly, S(1), "¦", "¶")
       If S.Length > 2 Then GlobalPolymorphe.LoadDatatableWithStringValue(DtInsert, S(2), "¦", "¶")

@@ -39,13 +39,13 @@ Public Class ActionPolymorpheSec
         DtDelete = Appli.TablesDefinition.GetMenuVisibility
         Pg.NotInsertedRow = True
         Pg.NotDeletedRow = True
-        Pg.LoadData(Appli.Xelt("xPol"), DtPolymorphe)
+        Pg.LoadData(Appli.Xelt("xPol"), DtPolymorphe, False, True, True)
         ' Call LoadData only once per instance: DtLink is never recreated, and adding PERE again
         ' would throw.
         DtLink.Columns.Add("PERE")
         DtLink.Columns.Add("FILS")
         PgLink.ViewFilter = False
-        PgLink.LoadData(Appli.Xelt("xMap"), DtLink)
+        PgLink.LoadData(Appli.Xelt("xMap"), DtLink, False, True, True)
         Dim ListParam() As String = Isnull(Dr("PARAMETERS"), "").ToString.Split("¥")
         ' With fewer than two parts nothing is read, and every table keeps its defaults.
         If ListParam.Length >= 2 Then
@@ -116,7 +116,7 @@ Public Class ActionPolymorpheSec
                 For Each Col As DataColumn In Dt.Columns
                     ColList &= Col.ColumnName & "|"
                 Next
-                LoadComboList(PgLink, Field, If(ColList = "", "", ColList.Substring(0, ColList.Length - 1)))
+                LoadComboList(PgLink, Field, If(ColList = "", "", ColList.Substring(0, ColList.Length - 1)), True, False, 0, 0, "")
             End If
         End If
     End Sub

@@ -284,7 +284,7 @@ Public Module GlobalFunctions
         End Try
     End Function
 
-    Public Function ReplaceAccodanceAndExecuteSQL(Pol As Polymorphe, Dr As DataRow, Value As String, Optional Ask As Boolean = False, Optional DetectCancel As Boolean = False, Optional IdSave As String = Nothing, Optional DefaultValue As Object = Nothing, Optional ReplaceApostrophe As Boolean = False, Optional WithCompile As Boolean = False) As String
+    Public Function ReplaceAccodanceAndExecuteSQL(Pol As Polymorphe, Dr As DataRow, Value As String, Optional Ask As Boolean = False, Optional ByRef DetectCancel As Boolean = False, Optional IdSave As String = Nothing, Optional DefaultValue As Object = Nothing, Optional ReplaceApostrophe As Boolean = False, Optional WithCompile As Boolean = False) As String
         If Value = "" Then
             Return Value
         End If
@@ -1891,8 +1891,7 @@ Public Module GlobalFunctions
                             ThunderCompose = ThunderCompose.Substring(0, ThunderCompose.Length - 13)
                         End If
                         Dim ThunderPsi As New ProcessStartInfo(ThunderMailString.Trim().Trim(""""c)) With {.UseShellExecute = False, .WindowStyle = ProcessWindowStyle.Normal}
-                        ThunderPsi.ArgumentList.Add("-compose")
-                        ThunderPsi.ArgumentList.Add(ThunderCompose)
+                        ThunderPsi.Arguments = "-compose " & Chr(34) & ThunderCompose.Replace(Chr(34), "\" & Chr(34)) & Chr(34)
                         Process.Start(ThunderPsi)
                     Catch ex As Exception
                         MessageBox.Show(ex.Message & vbCrLf & ThunderMailString & " -compose " & Chr(34) & ThunderCompose & Chr(34), "Erreur ThunderBird")

@@ -143,7 +143,7 @@ Partial Public Module GlobalPolymorphe
                     Dim Gd As PolyGrid = Pols.CurrentPolyGrid
                     ' Link holds "¥"-separated entries, and the part before "¶" is a column name.
                     ' A missing column or an empty value cancels the open.
-                    For Each Links In Link.Split("¥")
+                    For Each Links In Link.Split({"¥"}, StringSplitOptions.RemoveEmptyEntries)
                         If Gd.CurrentDt.Columns.Contains(Links.Split("¶")(0)) Then
                             Dim mValue As Object = Gd.CurrentDr(Links.Split("¶")(0))
                             If mValue.GetType Is GetType(System.DBNull) Then mValue = ""
@@ -170,9 +170,9 @@ Partial Public Module GlobalPolymorphe
 
             LoadDatatableWithStringValue(tbvis, PRM(0), "¦", "¶")
 
-            ' Section 0 holds the view parameters. With a Link, the visibility sections start at
-            ' index 2 instead of 1.
-            If Link = "" Then
+            ' Section 0 holds the view parameters. For a secondary view, section 1 holds its links, so
+            ' the visibility sections start at index 2 instead of 1.
+            If Dr(0).ToString.ToLower <> "polymorphe secondaire" Then
                 If PRM.Length > 1 Then LoadDatatableWithStringValue(tbMenuVis, PRM(1), "¦", "¶")
                 If PRM.Length > 2 Then LoadDatatableWithStringValue(tbMenuVisIns, PRM(2), "¦", "¶")
                 If PRM.Length > 3 Then LoadDatatableWithStringValue(tbMenuVisDel, PRM(3), "¦", "¶")

@@ -309,8 +309,13 @@ Partial Public Class Polymorphes
                             DtDis.Columns(3).ColumnName = "MAIL_SUBJECT"
                             DtDis.Columns(4).ColumnName = "MAIL_BODY"
                             DtDis.Columns.Add("MAIL_DIRECTSEND", GetType(Boolean))
+                            ' The other mail settings that ActionSendMail reads come from the action
+                            ' unless the query returns them.
+                            Dim MailCols As List(Of String) = {"TEXTBRUT", "MAIL_FROM", "ACCUSE_RECEPTION_MAIL", "ACCUSE_LECTURE_MAIL", "IMPORTANCE_MAIL"}.Where(Function(c) Not DtDis.Columns.Contains(c)).ToList
+                            For Each C As String In MailCols : DtDis.Columns.Add(C, Re.Table.Columns(C).DataType) : Next
                             For Each DrDis As DataRow In DtDis.Rows
                                 DrDis("MAIL_DIRECTSEND") = Re("MAIL_DIRECTSEND")
+                                For Each C As String In MailCols : DrDis(C) = Re(C) : Next
                                 ActionSendMail(DrDis, Files)
                             Next
                             ' Dispatch replaces the single mail built from the action settings.

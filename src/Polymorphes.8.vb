@@ -56,9 +56,11 @@ Partial Public Class Polymorphes
             ' substituted and executed result before dispatch. printdoc and mergepdffiles apply
             ' only ReplaceAccodance, and only to their first value.
             If ({"exportimage", "setfilter", "googleagenda", "printdoc", "mergepdffiles", "facturex"}.Contains(Procedure.ToLower)) = False Then
+                Dim Cancel As Boolean = False
                 For Each drValue As DataRow In dt.Rows
                     If IsDBNull(drValue("VALUE")) = False Then
-                        drValue("VALUE") = ReplaceAccodanceAndExecuteSQL(CurrentPol, CurrentDatarow, CStr(drValue("VALUE")), True, True, Nothing, Nothing, False, False)
+                        drValue("VALUE") = ReplaceAccodanceAndExecuteSQL(CurrentPol, CurrentDatarow, CStr(drValue("VALUE")), True, Cancel, Nothing, Nothing, False, False)
+                        If Cancel Then Exit Sub
                     End If
                 Next
             End If
@@ -236,23 +238,23 @@ Partial Public Class Polymorphes
                 Case "modifyflashprocedure"
                     sqf.SQ_ModifyFlashProcedure()
                 Case "loadimapmails"
-                    Web.Mail.LoadImapMails(Pold, New SmtpImapConnect(Pold, True))
+                    SQPZFunctions.Web.Mail.LoadImapMails(Pold, New SmtpImapConnect(Pold, True))
                 Case "loadimapfoldersinfos"
-                    Web.Mail.LoadImapFoldersInfos(Pold, New SmtpImapConnect(Pold, True))
+                    SQPZFunctions.Web.Mail.LoadImapFoldersInfos(Pold, New SmtpImapConnect(Pold, True))
                 Case "pa_uploadinvoices"
                     ' "{ID$}" is resolved against the current record.
-                    PolyReport.EFacture.UploadInvoices(ReplaceAccodance(CurrentPol, CurrentDatarow, "{ID$}", False, False, Nothing, Nothing, False, False, False, Nothing))
+                    SQPZFunctions.PolyReport.EFacture.UploadInvoices(ReplaceAccodance(CurrentPol, CurrentDatarow, "{ID$}", False, False, Nothing, Nothing, False, False, False, Nothing))
                 Case "pa_uploadereporting"
                     ' An empty result stops the action. Otherwise the value must hold two parts
                     ' separated by ";", and a value without ";" throws at Split(1). For "A;B", A
                     ' and B are passed as the second and third arguments.
                     Dim STrim As String = ReplaceAccodance(Nothing, Nothing, "{dates}", True, False, Nothing, Nothing, False, False, False, Nothing)
                     If STrim = "" Then Exit Sub
-                    PolyReport.EFacture.UploadEReporting(Isnull(dt.Rows(0)("VALUE"), ""), STrim.Split(";")(0), STrim.Split(";")(1))
+                    SQPZFunctions.PolyReport.EFacture.UploadEReporting(Isnull(dt.Rows(0)("VALUE"), ""), STrim.Split(";")(0), STrim.Split(";")(1))
                 Case "pa_downloadinvoices"
-                    PolyReport.EFacture.DownloadInvoices()
+                    SQPZFunctions.PolyReport.EFacture.DownloadInvoices()
                 Case "pa_downloadevents"
-                    PolyReport.EFacture.SynchronizeEvents()
+                    SQPZFunctions.PolyReport.EFacture.SynchronizeEvents()
                 Case "pa_downloadinfosociety"
                     Try
                         ' Only this case catches its own errors and shows them in a message box.

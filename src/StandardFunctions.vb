@@ -94,7 +94,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
                 If TLs = "" Then Return
             End If
 
-            For Each lg In TLs.Split(vbCrLf)
+            For Each lg In TLs.Split({vbCrLf}, StringSplitOptions.None)
                 If StopliveUpdate Then Return
                 If lg.StartsWith("ftp.") Then lg = "ftp://" & lg
                 If lg.ToLower.StartsWith("mes documents") Then
@@ -495,7 +495,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
                 End Try
             Next
             If TbFiles.Count > 0 Then
-                PolyReport.PDF.MergePDFFiles(Destination, TbFiles.ToArray(GetType(String)))
+                SQPZFunctions.PolyReport.PDF.MergePDFFiles(Destination, TbFiles.ToArray(GetType(String)))
                 If OpenDocument Then FollowHyperLink(Destination)
             End If
         End If
@@ -625,7 +625,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
     <StandardFunctionsAttribute("Recopie la procédure Flash dans le presse-papier avec l'ensemble de ses paramètres")>
     Public Sub SQ_GetFlashProcedure()
         Dim content As String = ReplaceAccodance(Pols.CurrentPol, Pols.CurrentDatarow, "{SYS_LISTE_ET$}")
-        Dim ContentToClipBoard As String = Appli.StandardFunctions.GetFlashProcedure(Pold, content.Split("','"))
+        Dim ContentToClipBoard As String = Appli.StandardFunctions.GetFlashProcedure(Pold, content.Split({"','"}, StringSplitOptions.None))
         Windows.Forms.Clipboard.SetText(ContentToClipBoard)
         PolyStatusInfos("Traitement Terminé", Nothing)
     End Sub
@@ -641,7 +641,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
     <StandardFunctionsAttribute("Permet de modifier la prcoédure")>
     Public Sub SQ_ModifyFlashProcedure()
         Dim SysListeEt As String = Pols.CurrentDatarow("SYS_LISTE_ET")
-        EditQuery(Pold.GetContentObject(SysListeEt).Replace("CREATE PROCEDURE ", "ALTER PROCEDURE "), "Modification procédure " & SysListeEt)
+        EditQuery(Pold.GetContentObject(SysListeEt).Replace("CREATE PROCEDURE ", "ALTER PROCEDURE "), "Modification procédure " & SysListeEt, False)
     End Sub
 
     <StandardFunctionsAttribute("Permet de transférer les factures format factur-x vers votre plateforme agréé")>
@@ -718,7 +718,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
                                            FROM POLYCONFIG3 
                                            WHERE UTILISATEUR = 'dbo'
                                            AND PARAMETRE NOT IN (SELECT PARAMETRE FROM POLYCONFIG3 WHERE UTILISATEUR = '" & UserName.Replace("'", "''") & "')")
-                    Pols.CurrentPol.RefreshCurrentData()
+                    Pols.CurrentPol.RefreshCurrentData(Nothing)
                 End If
                 Pold.ExecuteQuery("ALTER LOGIN [" & UserName.Replace("]", "]]") & "] WITH DEFAULT_DATABASE=[" & Pold.Database & "], DEFAULT_LANGUAGE=[Français], CHECK_EXPIRATION=OFF, CHECK_POLICY=OFF")
                 Return True
