@@ -129,7 +129,7 @@ Public Class GED
             Dr("NOM_COMPLET") = "opendir..."
             ' Indent 1 would give 5 leading spaces. All shown callers pass 0, so NOM is the bare
             ' folder name that opening, renaming and deleting join to DirActive.
-            Dr("NOM") = New String(" "c, Indent * 5) + SubDir.Substring(SubDir.LastIndexOf("\") + 1)
+            Dr("NOM") = New String(" "c, Indent * 5) + IO.Path.GetFileName(SubDir)
             Dr("__ForeColor__NOM") = "Gray"
             Dr("__Font__NOM") = "Arial,12,Underline"
             Dr("ICONE") = GetBytesFromImage(My.Resources.Open)

@@ -28,8 +28,8 @@ Public Class PolyPlanning
     Private Const HeadH As Single = 40
     Private Const RowH As Single = 36
     Private Const DayW As Single = 160
-    Friend WithEvents Hs As New HScrollBar With {.Dock = DockStyle.Bottom}
-    Friend WithEvents Vs As New VScrollBar With {.Dock = DockStyle.Right}
+    Friend WithEvents Hs As New HScrollBar With {.Dock = DockStyle.Bottom, .LargeChange = 1}
+    Friend WithEvents Vs As New VScrollBar With {.Dock = DockStyle.Right, .LargeChange = 1}
     Friend WithEvents CmnuPl As New ContextMenuStrip
     Friend WithEvents TSPrint As New ToolStripMenuItem With {.Text = "Imprimer le planning"}
 
