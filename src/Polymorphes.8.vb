@@ -56,9 +56,11 @@ Partial Public Class Polymorphes
             ' substituted and executed result before dispatch. printdoc and mergepdffiles apply
             ' only ReplaceAccodance, and only to their first value.
             If ({"exportimage", "setfilter", "googleagenda", "printdoc", "mergepdffiles", "facturex"}.Contains(Procedure.ToLower)) = False Then
+                Dim Cancel As Boolean = False
                 For Each drValue As DataRow In dt.Rows
                     If IsDBNull(drValue("VALUE")) = False Then
-                        drValue("VALUE") = ReplaceAccodanceAndExecuteSQL(CurrentPol, CurrentDatarow, CStr(drValue("VALUE")), True, True, Nothing, Nothing, False, False)
+                        drValue("VALUE") = ReplaceAccodanceAndExecuteSQL(CurrentPol, CurrentDatarow, CStr(drValue("VALUE")), True, Cancel, Nothing, Nothing, False, False)
+                        If Cancel Then Exit Sub
                     End If
                 Next
             End If
@@ -265,5 +267,13 @@ Partial Public Class Polymorphes
                     sqf.SQ_CreateGED()
             End Select
         End If
+    End Sub
+    ''' <summary>
+    ''' "planning" shows the planning of the current PLANNING_TACHES row, as "polyplanning" does.
+    ''' </summary>
+    Private Sub Polymorphes_ShowPlanning(PlanningName As String) Handles Me.ShowPlanning
+        Dim Dt As New DataTable
+        Dt.Columns.Add("PARAMETERS")
+        ActionStandard(Dt.Rows.Add("polyplanning¥"))
     End Sub
 End Class
