@@ -21,6 +21,11 @@ Friend Module SchemaInfo
         Return "nvarchar"
     End Function
 
+    Function ReportedName(C As DataColumn) As String
+        Dim N = TryCast(C.ExtendedProperties("Name"), String)
+        Return If(N, C.ColumnName)
+    End Function
+
     Function SchemaTable(T As DataTable) As DataTable
         Dim S As New DataTable("SchemaTable")
         S.Columns.Add("ColumnName", GetType(String))
@@ -54,12 +59,14 @@ Friend Module SchemaInfo
         For Each C As DataColumn In T.Columns
             Dim P = C.ExtendedProperties
             Dim R = S.NewRow()
-            Dim Sz = C.MaxLength
+            Dim Sz = CInt(If(P("MaxLength"), C.MaxLength))
+            Dim AutoInc = CBool(If(P("AutoIncrement"), C.AutoIncrement))
+            Dim AllowNull = CBool(If(P("AllowDBNull"), C.AllowDBNull))
             Dim BaseCol = TryCast(P("BaseColumnName"), String)
             Dim BaseTab = TryCast(P("BaseTableName"), String)
-            R("ColumnName") = C.ColumnName
+            R("ColumnName") = ReportedName(C)
             R("ColumnOrdinal") = C.Ordinal
-            R("ColumnSize") = If(Sz > 0, Sz, If(C.DataType Is GetType(String), Integer.MaxValue, 8))
+            R("ColumnSize") = If(Sz > 0, Sz, If(C.DataType Is GetType(String) OrElse C.DataType Is GetType(Byte()), Integer.MaxValue, 8))
             R("NumericPrecision") = CShort(If(P("Precision"), 255))
             R("NumericScale") = CShort(If(P("Scale"), 255))
             R("IsUnique") = False
@@ -70,20 +77,20 @@ Friend Module SchemaInfo
             R("BaseSchemaName") = If(BaseTab Is Nothing, DBNull.Value, CObj("dbo"))
             R("BaseTableName") = If(BaseTab, DBNull.Value)
             R("DataType") = C.DataType
-            R("AllowDBNull") = C.AllowDBNull
+            R("AllowDBNull") = AllowNull
             R("ProviderType") = CInt(TypeMap.SqlDbTypeOf(C.DataType))
             R("IsAliased") = BaseCol IsNot Nothing AndAlso Not String.Equals(BaseCol, C.ColumnName, StringComparison.OrdinalIgnoreCase)
             R("IsExpression") = BaseTab Is Nothing
-            R("IsIdentity") = C.AutoIncrement
-            R("IsAutoIncrement") = C.AutoIncrement
+            R("IsIdentity") = AutoInc
+            R("IsAutoIncrement") = AutoInc
             R("IsRowVersion") = False
             R("IsHidden") = False
             R("IsLong") = Sz = -1 OrElse C.DataType Is GetType(Byte())
-            R("IsReadOnly") = C.ReadOnly OrElse BaseTab Is Nothing OrElse C.AutoIncrement
+            R("IsReadOnly") = C.ReadOnly OrElse BaseTab Is Nothing OrElse AutoInc
             R("ProviderSpecificDataType") = C.DataType
             R("DataTypeName") = TypeName(C)
-            R("AutoIncrementSeed") = C.AutoIncrementSeed
-            R("AutoIncrementStep") = C.AutoIncrementStep
+            R("AutoIncrementSeed") = If(AutoInc, -1L, 0L)
+            R("AutoIncrementStep") = If(AutoInc, -1L, 1L)
             R("DefaultValue") = DBNull.Value
             S.Rows.Add(R)
         Next

@@ -114,7 +114,7 @@ Public NotInheritable Class SqlDataReader
     End Function
 
     Public Overrides Function GetName(ordinal As Integer) As String
-        Return Table.Columns(ordinal).ColumnName
+        Return SchemaInfo.ReportedName(Table.Columns(ordinal))
     End Function
 
     Public Overrides Function GetOrdinal(name As String) As Integer

@@ -1,0 +1,449 @@
+' Stands in for SQL Server: translates T-SQL expressions and DML statements into SQLite's dialect.
+
+Friend Enum OutKind
+    Atom
+    Str
+    Num
+    Keyword
+    Op
+    Open
+    Close
+    Comma
+End Enum
+
+Friend Structure OutTok
+    Public Kind As OutKind
+    Public Text As String
+    Sub New(K As OutKind, T As String)
+        Kind = K
+        Text = T
+    End Sub
+End Structure
+
+Friend Class Translator
+    Private ReadOnly T As List(Of Tok)
+    Private ReadOnly S As Session
+    Private ReadOnly Src As String
+    Public ReadOnly Catalogs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+    Public ReadOnly Used As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+
+    Function VarRef(Name As String) As String
+        Dim Sys = S.SystemVar(Name)
+        If Sys IsNot Nothing Then Return Sys
+        Dim V = S.FindVar(Name)
+        If V Is Nothing Then Throw New SqlException("Must declare the scalar variable """ & Name & """.", 137)
+        Used.Add(V.Name)
+        Return Session.ParamName(V.Name.ToUpperInvariant())
+    End Function
+
+    Private Shared ReadOnly Keywords As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
+        "SELECT", "FROM", "WHERE", "AND", "OR", "NOT", "IN", "IS", "LIKE", "GLOB", "BETWEEN", "EXISTS", "WHEN", "THEN", "ELSE", "END", "AS",
+        "ON", "JOIN", "INNER", "LEFT", "RIGHT", "OUTER", "FULL", "CROSS", "GROUP", "BY", "ORDER", "HAVING", "UNION", "ALL", "EXCEPT", "INTERSECT",
+        "DISTINCT", "INSERT", "INTO", "VALUES", "UPDATE", "SET", "DELETE", "LIMIT", "OFFSET", "ASC", "DESC", "ESCAPE", "COLLATE", "DEFAULT",
+        "PRIMARY", "KEY", "REFERENCES", "WITH", "OVER", "PARTITION", "CASE", "RETURNING", "CREATE", "TABLE", "VIEW", "INDEX", "UNIQUE", "DROP",
+        "IF", "TEMP", "ROWS", "RANGE", "PRECEDING", "FOLLOWING", "UNBOUNDED", "CURRENT", "ROW", "NATURAL", "USING", "REPLACE", "IGNORE", "CONFLICT", "DO", "NOTHING", "FILTER", "WITHIN"}
+
+    Sub New(Text As String, Toks As List(Of Tok), Sess As Session)
+        Src = Text
+        T = Toks
+        S = Sess
+    End Sub
+
+    Private Function At(I As Integer, J As Integer) As Tok
+        If I < J AndAlso I < T.Count Then Return T(I)
+        Return Nothing
+    End Function
+
+    ''' <summary>Index of the parenthesis that closes the one at I.</summary>
+    Function MatchParen(I As Integer, J As Integer) As Integer
+        Dim D = 0
+        For K = I To J - 1
+            If T(K).Kind = TokKind.Op Then
+                If T(K).Text = "(" Then
+                    D += 1
+                ElseIf T(K).Text = ")" Then
+                    D -= 1
+                    If D = 0 Then Return K
+                End If
+            End If
+        Next
+        Throw New SqlException("Incorrect syntax near '('.", 102)
+    End Function
+
+    ''' <summary>Splits [I, J) at commas of depth 0.</summary>
+    Function SplitCommas(I As Integer, J As Integer) As List(Of Integer())
+        Dim R As New List(Of Integer())
+        Dim D = 0, Start = I
+        For K = I To J - 1
+            Dim X = T(K)
+            If X.Kind = TokKind.Op Then
+                If X.Text = "(" Then
+                    D += 1
+                ElseIf X.Text = ")" Then
+                    D -= 1
+                ElseIf X.Text = "," AndAlso D = 0 Then
+                    R.Add({Start, K})
+                    Start = K + 1
+                End If
+            End If
+        Next
+        If J > Start OrElse R.Count > 0 Then R.Add({Start, J})
+        Return R
+    End Function
+
+    Function Source(I As Integer, J As Integer) As String
+        If J <= I Then Return ""
+        Return Src.Substring(T(I).Pos, T(J - 1).EndPos - T(I).Pos)
+    End Function
+
+    ''' <summary>Translates the tokens [I, J) into SQLite SQL.</summary>
+    Function Translate(I As Integer, J As Integer) As String
+        Dim O As New List(Of OutTok)
+        Emit(I, J, O)
+        Return Render(O, 0, O.Count)
+    End Function
+
+    Private Class Frame
+        Public Limit As String
+        Public CompoundOpen As Boolean
+    End Class
+
+    Private Sub Emit(I As Integer, J As Integer, O As List(Of OutTok))
+        Dim Frames As New Stack(Of Frame)
+        Frames.Push(New Frame())
+        Dim K = I
+        Dim LastName As String = Nothing
+        While K < J
+            Dim X = T(K)
+            Select Case X.Kind
+                Case TokKind.Str
+                    O.Add(New OutTok(OutKind.Str, QuoteStr(X.Text)))
+                    K += 1
+                Case TokKind.Num
+                    O.Add(New OutTok(OutKind.Num, X.Text))
+                    K += 1
+                Case TokKind.Blob
+                    O.Add(New OutTok(OutKind.Atom, "X'" & If(X.Text.Length Mod 2 = 1, "0", "") & X.Text & "'"))
+                    K += 1
+                Case TokKind.Var
+                    O.Add(New OutTok(OutKind.Atom, VarRef(X.Text)))
+                    K += 1
+                Case TokKind.Op
+                    Select Case X.Text
+                        Case "("
+                            O.Add(New OutTok(OutKind.Open, "("))
+                            Frames.Push(New Frame())
+                        Case ")"
+                            If Frames.Count > 1 Then CloseFrame(Frames.Pop(), O)
+                            O.Add(New OutTok(OutKind.Close, ")"))
+                        Case ","
+                            If Frames.Peek().CompoundOpen Then
+                                O.Add(New OutTok(OutKind.Close, ")"))
+                                Frames.Peek().CompoundOpen = False
+                            End If
+                            O.Add(New OutTok(OutKind.Comma, ","))
+                        Case ";"
+                        Case "!<"
+                            O.Add(New OutTok(OutKind.Op, ">="))
+                        Case "!>"
+                            O.Add(New OutTok(OutKind.Op, "<="))
+                        Case "+=", "-=", "*=", "/=", "%="
+                            O.Add(New OutTok(OutKind.Op, "="))
+                            O.Add(New OutTok(OutKind.Atom, If(LastName, "NULL")))
+                            O.Add(New OutTok(OutKind.Op, X.Text.Substring(0, 1)))
+                            O.Add(New OutTok(OutKind.Open, "("))
+                            Frames.Peek().CompoundOpen = True
+                        Case Else
+                            O.Add(New OutTok(OutKind.Op, X.Text))
+                    End Select
+                    K += 1
+                Case Else
+                    K = EmitName(K, J, O, Frames, LastName)
+            End Select
+        End While
+        While Frames.Count > 0
+            CloseFrame(Frames.Pop(), O)
+        End While
+    End Sub
+
+    Private Sub CloseFrame(F As Frame, O As List(Of OutTok))
+        If F.CompoundOpen Then O.Add(New OutTok(OutKind.Close, ")"))
+        F.CompoundOpen = False
+        If F.Limit IsNot Nothing Then
+            O.Add(New OutTok(OutKind.Keyword, "LIMIT"))
+            O.Add(New OutTok(OutKind.Atom, F.Limit))
+            F.Limit = Nothing
+        End If
+    End Sub
+
+    Private Function NextIsOpen(K As Integer, J As Integer) As Boolean
+        Dim N = At(K, J)
+        Return N IsNot Nothing AndAlso N.IsOp("(")
+    End Function
+
+    ''' <summary>Function call arguments [start, end) of the call whose "(" is at P.</summary>
+    Private Function Args(P As Integer, J As Integer, ByRef Close As Integer) As List(Of Integer())
+        Close = MatchParen(P, J)
+        If Close = P + 1 Then Return New List(Of Integer())
+        Return SplitCommas(P + 1, Close)
+    End Function
+
+    Private Function EmitName(K As Integer, J As Integer, O As List(Of OutTok), Frames As Stack(Of Frame), ByRef LastName As String) As Integer
+        Dim X = T(K)
+        Dim U = X.Up
+        Dim Cl As Integer
+        If X.Kind = TokKind.Word AndAlso Not (K + 1 < J AndAlso T(K + 1).IsOp(".")) Then
+            Select Case U
+                Case "TOP"
+                    Dim N = K + 1
+                    Dim Lim As String
+                    If NextIsOpen(N, J) Then
+                        Dim E = MatchParen(N, J)
+                        Lim = "(" & Translate(N + 1, E) & ")"
+                        N = E + 1
+                    Else
+                        Lim = T(N).Text
+                        N += 1
+                    End If
+                    If At(N, J) IsNot Nothing AndAlso At(N, J).Is_("PERCENT") Then N += 1
+                    If At(N, J) IsNot Nothing AndAlso At(N, J).Is_("WITH") AndAlso At(N + 1, J) IsNot Nothing AndAlso At(N + 1, J).Is_("TIES") Then N += 2
+                    Frames.Peek().Limit = Lim
+                    Return N
+                Case "USER", "CURRENT_USER", "SESSION_USER"
+                    If Not NextIsOpen(K + 1, J) Then
+                        O.Add(New OutTok(OutKind.Atom, "USER_NAME()"))
+                        Return K + 1
+                    End If
+                Case "SYSTEM_USER"
+                    O.Add(New OutTok(OutKind.Atom, "SUSER_SNAME()"))
+                    Return K + 1
+                Case "CURRENT_TIMESTAMP"
+                    O.Add(New OutTok(OutKind.Atom, "GETDATE()"))
+                    Return K + 1
+                Case "ISNULL", "LEFT", "RIGHT", "STRING_AGG", "SCOPE_IDENTITY", "DB_NAME", "CONVERT", "TRY_CONVERT", "CAST", "TRY_CAST", "DATEADD", "DATEDIFF", "DATEPART", "DATENAME", "UPPER", "LOWER", "FLOOR", "CEILING", "POWER", "SQRT", "LOG", "EXP", "PI", "SIGN"
+                    If NextIsOpen(K + 1, J) Then
+                        Dim A = Args(K + 1, J, Cl)
+                        Dim Sb As New StringBuilder()
+                        Select Case U
+                            Case "ISNULL" : Sb.Append("IFNULL(").Append(ArgList(A)).Append(")")
+                            Case "LEFT", "RIGHT", "UPPER", "LOWER", "FLOOR", "CEILING", "POWER", "SQRT", "LOG", "EXP", "PI", "SIGN" : Sb.Append("TSQL_").Append(U).Append("(").Append(ArgList(A)).Append(")")
+                            Case "STRING_AGG" : Sb.Append("group_concat(").Append(ArgList(A)).Append(")")
+                            Case "SCOPE_IDENTITY" : Sb.Append(If(S.LastIdentity Is Nothing, "NULL", S.LastIdentity.ToString()))
+                            Case "DB_NAME" : Sb.Append(QuoteStr(S.DatabaseName))
+                            Case "CONVERT", "TRY_CONVERT"
+                                Sb.Append("TSQL_CONVERT(").Append(QuoteStr(Source(A(0)(0), A(0)(1)))).Append(", ").Append(Translate(A(1)(0), A(1)(1)))
+                                Sb.Append(", ").Append(If(A.Count > 2, Translate(A(2)(0), A(2)(1)), "NULL")).Append(", ").Append(If(U = "CONVERT", "0", "1")).Append(")")
+                            Case "CAST", "TRY_CAST"
+                                Dim AsAt = -1, D = 0
+                                For Q = K + 2 To Cl - 1
+                                    If T(Q).IsOp("(") Then D += 1
+                                    If T(Q).IsOp(")") Then D -= 1
+                                    If D = 0 AndAlso T(Q).Is_("AS") Then AsAt = Q
+                                Next
+                                If AsAt < 0 Then Throw New SqlException("Incorrect syntax near 'CAST'.", 102)
+                                Sb.Append("TSQL_CONVERT(").Append(QuoteStr(Source(AsAt + 1, Cl))).Append(", ").Append(Translate(K + 2, AsAt)).Append(", NULL, ").Append(If(U = "CAST", "0", "1")).Append(")")
+                            Case Else
+                                Sb.Append("TSQL_").Append(U).Append("(").Append(QuoteStr(T(A(0)(0)).Text.ToLowerInvariant()))
+                                For Each R In A.Skip(1)
+                                    Sb.Append(", ").Append(Translate(R(0), R(1)))
+                                Next
+                                Sb.Append(")")
+                        End Select
+                        O.Add(New OutTok(OutKind.Atom, Sb.ToString()))
+                        Return Cl + 1
+                    End If
+                Case "WITH"
+                    If NextIsOpen(K + 1, J) AndAlso O.Count > 0 Then
+                        Return MatchParen(K + 1, J) + 1
+                    End If
+                Case "COLLATE"
+                    Return K + 2
+                Case "OPTION"
+                    If NextIsOpen(K + 1, J) Then Return MatchParen(K + 1, J) + 1
+                Case "NOLOCK"
+                    Return K + 1
+            End Select
+            If Keywords.Contains(U) Then
+                O.Add(New OutTok(OutKind.Keyword, X.Text))
+                Return K + 1
+            End If
+        End If
+        ' Name chain a.b.c
+        Dim Parts As New List(Of Tok)
+        Parts.Add(X)
+        Dim N2 = K + 1
+        While N2 < J AndAlso T(N2).IsOp(".")
+            If N2 + 1 < J AndAlso (T(N2 + 1).IsName OrElse T(N2 + 1).IsOp("*")) Then
+                Parts.Add(T(N2 + 1))
+                N2 += 2
+            ElseIf N2 + 1 < J AndAlso T(N2 + 1).IsOp(".") Then
+                Parts.Add(New Tok With {.Kind = TokKind.QIdent, .Text = ""})
+                N2 += 1
+            Else
+                Exit While
+            End If
+        End While
+        Dim Names = Parts.Select(Function(P) P.Text).ToList()
+        If NextIsOpen(N2, J) Then
+            Dim Fn = Names.Last()
+            If (Names.Count > 1 OrElse X.Kind = TokKind.QIdent) AndAlso S.IsFunction(Fn) Then
+                Dim A = Args(N2, J, Cl)
+                O.Add(New OutTok(OutKind.Atom, "TSQL_UDF(" & QuoteStr(Fn) & If(A.Count > 0, ", " & ArgList(A), "") & ")"))
+                Return Cl + 1
+            End If
+            If Names.Count = 1 AndAlso X.Kind = TokKind.Word Then
+                O.Add(New OutTok(OutKind.Atom, X.Text))
+                Return N2
+            End If
+        End If
+        Dim Cat = Catalog.Resolve(Names)
+        If Cat IsNot Nothing Then
+            Catalogs.Add(Cat)
+            O.Add(New OutTok(OutKind.Atom, Quote(Catalog.TableName(Cat))))
+            LastName = Nothing
+            Return N2
+        End If
+        ' Drop server, database and schema parts
+        Dim Keep As New List(Of Tok)(Parts)
+        Dim Cut = -1
+        For Q = 0 To Keep.Count - 2
+            If Keep(Q).Text = "" OrElse Keep(Q).Text.Equals("dbo", StringComparison.OrdinalIgnoreCase) Then Cut = Q
+        Next
+        If Cut < 0 AndAlso Keep.Count > 2 Then Cut = Keep.Count - 3
+        If Cut >= 0 Then Keep.RemoveRange(0, Cut + 1)
+        Dim Txt = String.Join(".", Keep.Select(Function(P) If(P.Kind = TokKind.QIdent OrElse P.Text.StartsWith("#") OrElse Keywords.Contains(P.Text), Quote(P.Text), P.Text)))
+        O.Add(New OutTok(OutKind.Atom, Txt))
+        LastName = Txt
+        Return N2
+    End Function
+
+    Private Function ArgList(A As List(Of Integer())) As String
+        Return String.Join(", ", A.Select(Function(R) Translate(R(0), R(1))))
+    End Function
+
+    ' ----- Rendering with "+" resolved (string concatenation or addition) -----
+
+    Private Function IsOperand(Tk As OutTok) As Boolean
+        Return Tk.Kind = OutKind.Atom OrElse Tk.Kind = OutKind.Str OrElse Tk.Kind = OutKind.Num
+    End Function
+
+    Private Shared ReadOnly BinOps As New HashSet(Of String) From {"+", "-", "*", "/", "%", "&", "|", "^", "||"}
+
+    Function Render(O As List(Of OutTok), I As Integer, J As Integer) As String
+        ' First fold groups, function calls and CASE..END into atoms.
+        Dim Items As New List(Of OutTok)
+        Dim K = I
+        While K < J
+            Dim X = O(K)
+            If X.Kind = OutKind.Open Then
+                Dim D = 0, E = K
+                For E = K To J - 1
+                    If O(E).Kind = OutKind.Open Then D += 1
+                    If O(E).Kind = OutKind.Close Then D -= 1
+                    If D = 0 Then Exit For
+                Next
+                If E >= J Then E = J - 1
+                Dim Inner = "(" & Render(O, K + 1, E) & ")"
+                If Items.Count > 0 AndAlso Items.Last().Kind = OutKind.Atom AndAlso Not Items.Last().Text.EndsWith(")") Then
+                    Dim L = Items.Last()
+                    Items(Items.Count - 1) = New OutTok(OutKind.Atom, L.Text & Inner)
+                ElseIf Items.Count > 0 AndAlso Items.Last().Kind = OutKind.Keyword AndAlso (Items.Last().Text.Equals("REPLACE", StringComparison.OrdinalIgnoreCase) OrElse Items.Last().Text.Equals("LEFT", StringComparison.OrdinalIgnoreCase) OrElse Items.Last().Text.Equals("RIGHT", StringComparison.OrdinalIgnoreCase)) Then
+                    Dim L = Items.Last()
+                    Items(Items.Count - 1) = New OutTok(OutKind.Atom, L.Text & Inner)
+                Else
+                    Items.Add(New OutTok(OutKind.Atom, Inner))
+                End If
+                K = E + 1
+            ElseIf X.Kind = OutKind.Keyword AndAlso X.Text.Equals("CASE", StringComparison.OrdinalIgnoreCase) Then
+                Dim D = 0, E = K
+                For E = K To J - 1
+                    If O(E).Kind = OutKind.Keyword AndAlso O(E).Text.Equals("CASE", StringComparison.OrdinalIgnoreCase) Then D += 1
+                    If O(E).Kind = OutKind.Keyword AndAlso O(E).Text.Equals("END", StringComparison.OrdinalIgnoreCase) Then D -= 1
+                    If D = 0 Then Exit For
+                Next
+                If E >= J Then E = J - 1
+                Items.Add(New OutTok(OutKind.Atom, "CASE " & Render(O, K + 1, E) & " END"))
+                K = E + 1
+            Else
+                Items.Add(X)
+                K += 1
+            End If
+        End While
+        ' Then resolve arithmetic chains.
+        Dim Sb As New StringBuilder()
+        K = 0
+        While K < Items.Count
+            Dim Prev = If(K > 0, Items(K - 1), New OutTok(OutKind.Keyword, ""))
+            Dim StartsOperand = IsOperand(Items(K)) OrElse (Items(K).Kind = OutKind.Op AndAlso (Items(K).Text = "-" OrElse Items(K).Text = "+" OrElse Items(K).Text = "~") AndAlso K + 1 < Items.Count AndAlso Not IsOperand(Prev))
+            If Not StartsOperand Then
+                Sb.Append(Items(K).Text).Append(" ")
+                K += 1
+                Continue While
+            End If
+            ' Collect a chain: operand (binop operand)*
+            Dim Terms As New List(Of String)
+            Dim Ops As New List(Of String)
+            Dim Kinds As New List(Of OutKind)
+            Dim Cur As New StringBuilder()
+            Dim CurKind As OutKind = OutKind.Atom
+            Dim Expect = True
+            While K < Items.Count
+                Dim X = Items(K)
+                If Expect Then
+                    If X.Kind = OutKind.Op AndAlso (X.Text = "-" OrElse X.Text = "+" OrElse X.Text = "~") Then
+                        Cur.Append(X.Text)
+                        CurKind = OutKind.Atom
+                        K += 1
+                        Continue While
+                    End If
+                    If Not IsOperand(X) Then Exit While
+                    If Cur.Length = 0 Then CurKind = X.Kind Else CurKind = OutKind.Atom
+                    Cur.Append(X.Text)
+                    Expect = False
+                    K += 1
+                Else
+                    If X.Kind = OutKind.Op AndAlso BinOps.Contains(X.Text) AndAlso K + 1 < Items.Count Then
+                        If X.Text = "*" OrElse X.Text = "/" OrElse X.Text = "%" Then
+                            Cur.Append(" ").Append(X.Text).Append(" ")
+                            CurKind = OutKind.Atom
+                        Else
+                            Terms.Add(Cur.ToString()) : Kinds.Add(CurKind) : Ops.Add(X.Text)
+                            Cur.Clear()
+                        End If
+                        Expect = True
+                        K += 1
+                    Else
+                        Exit While
+                    End If
+                End If
+            End While
+            Terms.Add(Cur.ToString()) : Kinds.Add(CurKind)
+            Dim Acc = Terms(0)
+            Dim AccKind = Kinds(0)
+            For Q = 0 To Ops.Count - 1
+                If Q + 1 >= Terms.Count Then
+                    Acc &= " " & Ops(Q)
+                    Exit For
+                End If
+                Dim Rt = Terms(Q + 1), RtKind = Kinds(Q + 1)
+                If Ops(Q) = "+" Then
+                    If AccKind = OutKind.Str AndAlso RtKind = OutKind.Str Then
+                        Acc = Acc & " || " & Rt
+                        AccKind = OutKind.Str
+                    ElseIf AccKind = OutKind.Num AndAlso RtKind = OutKind.Num Then
+                        Acc = Acc & " + " & Rt
+                    Else
+                        Acc = "TSQL_PLUS(" & Acc & ", " & Rt & ")"
+                        AccKind = If(AccKind = OutKind.Str OrElse RtKind = OutKind.Str, OutKind.Str, OutKind.Atom)
+                        If AccKind = OutKind.Str Then AccKind = OutKind.Atom
+                    End If
+                Else
+                    Acc = Acc & " " & Ops(Q) & " " & Rt
+                    AccKind = OutKind.Atom
+                End If
+            Next
+            Sb.Append(Acc).Append(" ")
+        End While
+        Return Sb.ToString().TrimEnd()
+    End Function
+End Class
