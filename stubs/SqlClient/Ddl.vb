@@ -6,18 +6,18 @@ Partial Friend Class Session
     Private ReadOnly TableCache As New Dictionary(Of String, TableDef)
 
     ''' <summary>The table's model read back from its SQLite definition; Nothing when there is no such table.</summary>
-    Function LoadTable(Name As String) As TableDef
+    Function LoadTable(Name As String, Optional Fresh As Boolean = False) As TableDef
         Dim Dt = Query("SELECT name, sql FROM sqlite_master WHERE type = 'table' AND name = @p0 COLLATE NOCASE UNION ALL SELECT name, sql FROM sqlite_temp_master WHERE type = 'table' AND name = @p0 COLLATE NOCASE", Name)
         If Dt.Rows.Count = 0 Then Return Nothing
         Dim Sql = CStr(Dt.Rows(0)(1))
         Dim D As TableDef = Nothing
-        If TableCache.TryGetValue(Sql, D) Then Return D
+        If Not Fresh AndAlso TableCache.TryGetValue(Sql, D) Then Return D
         Dim Toks = Lexer.Lex(Sql)
         Dim Open = Toks.FindIndex(Function(X) X.IsOp("("))
         Dim Tr As New Translator(Sql, Toks, Me)
         Dim Close = Tr.MatchParen(Open, Toks.Count)
         D = TableDef.Parse(CStr(Dt.Rows(0)(0)), Sql, Toks, Open + 1, Close, Me)
-        TableCache(Sql) = D
+        If Not Fresh Then TableCache(Sql) = D
         Return D
     End Function
 
@@ -39,15 +39,22 @@ Partial Friend Class Session
 
     ''' <summary>Rewrites a table after a change of its model, keeping rows, indexes and identity values.</summary>
     Sub Rebuild(D As TableDef)
-        Dim Old = LoadTable(D.Name)
-        Dim Common = D.Columns.Where(Function(Cd) Old.Col(Cd.Name) IsNot Nothing).Select(Function(Cd) Quote(Cd.Name)).ToList()
+        Dim Old = LoadTable(D.Name, True)
+        Dim OldCols = Query("SELECT name FROM pragma_table_info(@p0)", Old.Name).Rows.Cast(Of DataRow)().Select(Function(R) CStr(R(0))).ToList()
+        Dim Common = D.Columns.Where(Function(Cd) OldCols.Any(Function(X) X.Equals(Cd.Name, StringComparison.OrdinalIgnoreCase))).Select(Function(Cd) Quote(Cd.Name)).ToList()
         Dim Indexes = Query("SELECT sql FROM sqlite_master WHERE type = 'index' AND tbl_name = @p0 COLLATE NOCASE AND sql IS NOT NULL", D.Name)
         Dim Tmp = "__rebuild_" & D.Name
         NonQuery("PRAGMA foreign_keys = OFF")
         Try
             NonQuery("BEGIN")
             Try
+                For Each R As DataRow In Query("SELECT name FROM sqlite_master WHERE type = 'trigger' AND tbl_name = @p0 COLLATE NOCASE AND name LIKE '\_\_identity\_%' ESCAPE '\'", Old.Name).Rows
+                    NonQuery("DROP TRIGGER " & Quote(CStr(R(0))))
+                Next
                 NonQuery(D.ToSqlite(Tmp))
+                For Each Tg In D.IdentityTriggers(Tmp)
+                    NonQuery(Tg)
+                Next
                 If Common.Count > 0 Then NonQuery("INSERT INTO " & Quote(Tmp) & " (" & String.Join(", ", Common) & ") SELECT " & String.Join(", ", Common) & " FROM " & Quote(Old.Name))
                 NonQuery("DROP TABLE " & Quote(Old.Name))
                 NonQuery("ALTER TABLE " & Quote(Tmp) & " RENAME TO " & Quote(D.Name))
@@ -56,9 +63,6 @@ Partial Friend Class Session
                         NonQuery(CStr(R(0)))
                     Catch
                     End Try
-                Next
-                For Each Tg In D.IdentityTriggers()
-                    NonQuery(Tg)
                 Next
                 Dim Ic = D.IdentityCol
                 If Ic IsNot Nothing AndAlso D.IdentityIsRowId Then
@@ -175,7 +179,7 @@ Partial Friend Class Session
                 TableCache.Clear()
             Case "ALTER"
                 Dim Name = ReadChain(C, K, E).Last()
-                Dim D = LoadTable(Name)
+                Dim D = LoadTable(Name, True)
                 If D Is Nothing Then Throw New SqlException("Cannot find the object """ & Name & """ because it does not exist or you do not have permissions.", 4902)
                 AlterTable(C, D, K, E)
         End Select

@@ -465,6 +465,7 @@ Partial Friend Class Session
             For Q = A To ExEnd - 1
                 If Not (T(Q).IsName OrElse T(Q).IsOp(".")) Then IsChain = False
             Next
+            If ExEnd = A + 1 AndAlso T(A).Is_("USER", "CURRENT_USER", "SESSION_USER", "SYSTEM_USER", "CURRENT_TIMESTAMP", "NULL") Then IsChain = False
             If H.Name Is Nothing AndAlso Not IsChain Then H.Name = ""
             If ExEnd > A Then
                 Select Case T(A).Up
@@ -633,6 +634,7 @@ Partial Friend Class Session
                 Else
                     LastIdentity = Scalar("SELECT " & Quote(Def.IdentityCol.Name) & " FROM " & Quote(Def.Name) & " WHERE rowid = last_insert_rowid()", Nothing)
                 End If
+                ScopeIdentity = LastIdentity
             End If
         End If
         AddAffected(C, N)

@@ -204,7 +204,9 @@ Friend Module Lexer
         Return R
     End Function
 
+    ''' <summary>An SQLite identifier; brackets, so that SQLite never reads it as a string literal.</summary>
     Function Quote(Name As String) As String
+        If Not Name.Contains("]") Then Return "[" & Name & "]"
         Return """" & Name.Replace("""", """""") & """"
     End Function
 

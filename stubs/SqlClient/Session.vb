@@ -21,6 +21,7 @@ Partial Friend Class Session
     Public Sq As SqliteConnection
     Public IsClosed As Boolean
     Public LastIdentity As Object
+    Public ScopeIdentity As Object
     Public RowCount As Long
     Public TranCount As Integer
     Public NoCount As Boolean
@@ -205,6 +206,7 @@ Partial Friend Class Session
         Dim Old = Current
         Current = Me
         _Cancelled = False
+        ScopeIdentity = Nothing
         Dim SavedScope = CurrentScope
         CurrentScope = New Scope()
         If Params IsNot Nothing Then

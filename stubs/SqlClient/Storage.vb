@@ -64,9 +64,9 @@ Friend Module Storage
 
     Function OpenFile(FilePath As String) As SqliteConnection
         Functions.RegisterAll()
-        Dim C As New SqliteConnection("Data Source=" & FilePath & ";Version=3;Default Timeout=30;")
+        Dim C As New SqliteConnection("Data Source=" & FilePath & ";Version=3;Default Timeout=30;Journal Mode=Wal;")
         C.Open()
-        Using Cmd As New SqliteCommand("PRAGMA foreign_keys = ON; PRAGMA journal_mode = WAL; PRAGMA busy_timeout = 30000; PRAGMA recursive_triggers = OFF;", C)
+        Using Cmd As New SqliteCommand("PRAGMA foreign_keys = ON; PRAGMA busy_timeout = 30000; PRAGMA recursive_triggers = OFF;", C)
             Cmd.ExecuteNonQuery()
         End Using
         Return C

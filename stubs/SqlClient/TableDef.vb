@@ -69,7 +69,7 @@ Friend Class TableDef
 
     Private Shared Function SkipOptions(T As List(Of Tok), K As Integer, J As Integer, Tr As Translator) As Integer
         While K < J
-            If T(K).Is_("CLUSTERED", "NONCLUSTERED", "ASC", "DESC", "AUTOINCREMENT", "ROWGUIDCOL", "NOT", "FOR", "REPLICATION") Then
+            If T(K).Is_("CLUSTERED", "NONCLUSTERED", "ASC", "DESC", "ROWGUIDCOL", "FOR", "REPLICATION") OrElse (T(K).Is_("NOT") AndAlso K + 1 < J AndAlso T(K + 1).Is_("FOR")) Then
                 K += 1
             ElseIf T(K).Is_("WITH") AndAlso K + 1 < J AndAlso T(K + 1).IsOp("(") Then
                 K = Tr.MatchParen(K + 1, J) + 1
@@ -334,14 +334,15 @@ Friend Class TableDef
     End Function
 
     ''' <summary>Triggers that give identity values to identity columns that are not the row id.</summary>
-    Function IdentityTriggers() As List(Of String)
+    Function IdentityTriggers(Optional OnTable As String = Nothing) As List(Of String)
         Dim L As New List(Of String)
+        Dim Tb = If(OnTable, Name)
         Dim P = Pk
         For Each C In Columns
             If Not C.Identity Then Continue For
             If P IsNot Nothing AndAlso P.Cols.Count = 1 AndAlso P.Cols(0).Equals(C.Name, StringComparison.OrdinalIgnoreCase) AndAlso C.IsRowId Then Continue For
-            L.Add("CREATE TRIGGER " & Quote("__identity_" & Name & "_" & C.Name) & " AFTER INSERT ON " & Quote(Name) & " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NULL BEGIN UPDATE " & Quote(Name) & " SET " & Quote(C.Name) &
-                  " = (SELECT IFNULL(MAX(" & Quote(C.Name) & ") + " & C.Incr & ", " & C.Seed & ") FROM " & Quote(Name) & ") WHERE rowid = NEW.rowid; END")
+            L.Add("CREATE TRIGGER " & Quote("__identity_" & Name & "_" & C.Name) & " AFTER INSERT ON " & Quote(Tb) & " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NULL BEGIN UPDATE " & Quote(Tb) & " SET " & Quote(C.Name) &
+                  " = (SELECT IFNULL(MAX(" & Quote(C.Name) & ") + " & C.Incr & ", " & C.Seed & ") FROM " & Quote(Tb) & ") WHERE rowid = NEW.rowid; END")
         Next
         Return L
     End Function

@@ -228,7 +228,7 @@ Friend Class Translator
                             Case "ISNULL" : Sb.Append("IFNULL(").Append(ArgList(A)).Append(")")
                             Case "LEFT", "RIGHT", "UPPER", "LOWER", "FLOOR", "CEILING", "POWER", "SQRT", "LOG", "EXP", "PI", "SIGN" : Sb.Append("TSQL_").Append(U).Append("(").Append(ArgList(A)).Append(")")
                             Case "STRING_AGG" : Sb.Append("group_concat(").Append(ArgList(A)).Append(")")
-                            Case "SCOPE_IDENTITY" : Sb.Append(If(S.LastIdentity Is Nothing, "NULL", S.LastIdentity.ToString()))
+                            Case "SCOPE_IDENTITY" : Sb.Append(If(S.ScopeIdentity Is Nothing OrElse TypeOf S.ScopeIdentity Is DBNull, "NULL", S.ScopeIdentity.ToString()))
                             Case "DB_NAME" : Sb.Append(QuoteStr(S.DatabaseName))
                             Case "CONVERT", "TRY_CONVERT"
                                 Sb.Append("TSQL_CONVERT(").Append(QuoteStr(Source(A(0)(0), A(0)(1)))).Append(", ").Append(Translate(A(1)(0), A(1)(1)))
