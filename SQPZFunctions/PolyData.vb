@@ -121,6 +121,8 @@ Public Class PolyData
                 If LoadSchema Or SchemaOnly Then Da.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 If SchemaOnly Then Da.FillSchema(Dt, SchemaType.Source) Else Da.Fill(Dt)
             End Using
+            ' NoMessage marks a probe: no rows gives Nothing as an error does (SYS_COULEUR of a new user, SMTP settings).
+            If NoMessage AndAlso Not SchemaOnly AndAlso Dt.Rows.Count = 0 Then Return Nothing
             Return Dt
         Catch ex As Exception
             Failed(ex, SQL, Not NoMessage)
