@@ -108,3 +108,12 @@ BEGIN
     RETURN
 END
 GO
+CREATE PROCEDURE QueryGetDepedency @MOT NVARCHAR(255)
+AS
+BEGIN
+    SELECT O.name NOM, O.type TYPE FROM sys.objects O INNER JOIN sys.sql_modules M ON M.object_id = O.object_id WHERE M.definition LIKE '%' + @MOT + '%' AND O.name <> @MOT
+    UNION SELECT ID, 'Polymorphe' FROM POLYMORPHE3 WHERE XML LIKE '%' + @MOT + '%'
+    UNION SELECT ID, 'PolyReport' FROM POLYREPORT WHERE XML LIKE '%' + @MOT + '%'
+    ORDER BY 2, 1
+END
+GO
