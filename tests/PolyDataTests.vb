@@ -35,6 +35,7 @@ Public Class PolyDataTests
         Assert.True(Colors.Columns.Contains("HeaderColor1"))
         Assert.Equal("<polymenus></polymenus>", Pd.GetDataScalar("SELECT XML FROM POLYMENU3 WHERE ID = 'General'"))
         Assert.NotEqual(-2, Pd.ExecuteQuery("EXEC AutoStart"))
+        Assert.NotEqual(-2, Pd.ExecuteQuery("EXEC Specif_Validation_Configuration '12'", False, 0))
     End Sub
 
     <Fact>
