@@ -662,7 +662,7 @@ Friend Module Catalog
         S.NonQuery("SAVEPOINT __cat")
         Try
             S.NonQuery("DROP TABLE IF EXISTS temp." & Quote(Name))
-            S.NonQuery("CREATE TEMP TABLE " & Quote(Name) & " (" & String.Join(", ", T.Cols.Select(Function(C) Quote(C(0)) & " " & C(1).Replace("(MAX)", "(-1)") & If(TypeMap.IsText(C(1)), " COLLATE NOCASE", ""))) & ")")
+            S.NonQuery("CREATE TEMP TABLE " & Quote(Name) & " (" & String.Join(", ", T.Cols.Select(Function(C) Quote(C(0)) & " " & C(1).Replace("(MAX)", "(-1)") & If(TypeMap.IsText(C(1)), " COLLATE TSQL_CI", ""))) & ")")
             Dim Ins = "INSERT INTO temp." & Quote(Name) & " VALUES (" & String.Join(", ", Enumerable.Range(0, T.Cols.Count).Select(Function(I) "@p" & I)) & ")"
             Using Cmd As New SqliteCommand(Ins, S.Sq)
                 Dim Ps = Enumerable.Range(0, T.Cols.Count).Select(Function(I) Cmd.Parameters.Add("@p" & I, DbType.Object)).ToList()

@@ -281,6 +281,14 @@ Friend Module Functions
     End Function
 End Module
 
+<SqliteFunction(Name:="TSQL_CI", FuncType:=FunctionType.Collation)>
+Friend Class CollationCi
+    Inherits SqliteFunction
+    Public Overrides Function Compare(param1 As String, param2 As String) As Integer
+        Return CultureInfo.InvariantCulture.CompareInfo.Compare(param1, param2, CompareOptions.IgnoreCase)
+    End Function
+End Class
+
 <SqliteFunction(Name:="like", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Friend Class FnLike2
     Inherits SqliteFunction

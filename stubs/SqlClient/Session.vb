@@ -150,7 +150,10 @@ Partial Friend Class Session
     Sub Cancel()
         _Cancelled = True
         Try
-            _RunningCmd?.Cancel()
+            ' sqlite3_interrupt on the running connection (SqliteCommand.Cancel does not reach it).
+            Dim Flags = Global.System.Reflection.BindingFlags.NonPublic Or Global.System.Reflection.BindingFlags.Public Or Global.System.Reflection.BindingFlags.Instance
+            Dim Base = GetType(SqliteConnection).GetField("_sql", Flags)?.GetValue(Sq)
+            Base?.GetType().GetMethod("Cancel", Flags, Nothing, Type.EmptyTypes, Nothing)?.Invoke(Base, Nothing)
         Catch
         End Try
     End Sub
@@ -232,6 +235,7 @@ Partial Friend Class Session
     End Function
 
     Public Timeout As Integer = 30
+    Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") = "1"
 
     Shared Function Translate(ex As SqliteException) As SqlException
         Dim M = ex.Message
@@ -269,6 +273,7 @@ Partial Friend Class Session
     ''' <summary>Runs one SQLite statement; returns its rows (as a table) or Nothing and the rows changed.</summary>
     Function RunSqlite(Sql As String, Used As IEnumerable(Of String), WantTable As Boolean, ByRef Changed As Integer, Optional Hints As List(Of ColHint) = Nothing, Optional KeyInfo As Boolean = False) As DataTable
         CheckCancel()
+        If Trace Then Console.Error.WriteLine("[sqlite] " & Sql)
         Using Cmd As New SqliteCommand(Sql, Sq)
             Cmd.CommandTimeout = Timeout
             If Used IsNot Nothing Then

@@ -310,7 +310,7 @@ Friend Class TableDef
             Else
                 L.Append(C.TypeDecl.Replace("(MAX)", "(-1)"))
                 If C.Identity Then L.Append(" IDENTITY(").Append(C.Seed).Append(",").Append(C.Incr).Append(")")
-                If TypeMap.IsText(C.TypeDecl) Then L.Append(" COLLATE NOCASE")
+                If TypeMap.IsText(C.TypeDecl) Then L.Append(" COLLATE TSQL_CI")
                 If C.NotNull AndAlso Not C.Identity Then L.Append(" NOT NULL")
             End If
             If C.DefExpr IsNot Nothing Then L.Append(" CONSTRAINT ").Append(Quote(C.DefName)).Append(" DEFAULT ").Append(C.DefExpr)

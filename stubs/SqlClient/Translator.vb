@@ -105,6 +105,7 @@ Friend Class Translator
 
     Private Class Frame
         Public Limit As String
+        Public TopAt As Integer = -1
         Public CompoundOpen As Boolean
     End Class
 
@@ -117,7 +118,12 @@ Friend Class Translator
             Dim X = T(K)
             Select Case X.Kind
                 Case TokKind.Str
-                    O.Add(New OutTok(OutKind.Str, QuoteStr(X.Text)))
+                    Dim Lt = If(O.Count > 0, O(O.Count - 1), New OutTok(OutKind.Keyword, ""))
+                    If Lt.Kind = OutKind.Atom OrElse Lt.Kind = OutKind.Str OrElse Lt.Kind = OutKind.Num OrElse Lt.Kind = OutKind.Close OrElse (Lt.Kind = OutKind.Keyword AndAlso Lt.Text.Equals("AS", StringComparison.OrdinalIgnoreCase)) Then
+                        O.Add(New OutTok(OutKind.Keyword, Quote(X.Text)))
+                    Else
+                        O.Add(New OutTok(OutKind.Str, QuoteStr(X.Text) & " COLLATE TSQL_CI"))
+                    End If
                     K += 1
                 Case TokKind.Num
                     O.Add(New OutTok(OutKind.Num, X.Text))
@@ -208,6 +214,7 @@ Friend Class Translator
                     If At(N, J) IsNot Nothing AndAlso At(N, J).Is_("PERCENT") Then N += 1
                     If At(N, J) IsNot Nothing AndAlso At(N, J).Is_("WITH") AndAlso At(N + 1, J) IsNot Nothing AndAlso At(N + 1, J).Is_("TIES") Then N += 2
                     Frames.Peek().Limit = Lim
+                    Frames.Peek().TopAt = O.FindLastIndex(Function(Z) Z.Kind = OutKind.Keyword AndAlso Z.Text.Equals("SELECT", StringComparison.OrdinalIgnoreCase))
                     Return N
                 Case "USER", "CURRENT_USER", "SESSION_USER"
                     If Not NextIsOpen(K + 1, J) Then
@@ -263,6 +270,16 @@ Friend Class Translator
                 Case "NOLOCK"
                     Return K + 1
             End Select
+            If (U = "UNION" OrElse U = "EXCEPT" OrElse U = "INTERSECT") AndAlso Frames.Peek().Limit IsNot Nothing AndAlso Frames.Peek().TopAt >= 0 Then
+                ' TOP of the first SELECT of a compound applies to that SELECT only
+                Dim F = Frames.Peek()
+                O.InsertRange(F.TopAt, {New OutTok(OutKind.Keyword, "SELECT"), New OutTok(OutKind.Op, "*"), New OutTok(OutKind.Keyword, "FROM"), New OutTok(OutKind.Open, "(")})
+                O.Add(New OutTok(OutKind.Keyword, "LIMIT"))
+                O.Add(New OutTok(OutKind.Atom, F.Limit))
+                O.Add(New OutTok(OutKind.Close, ")"))
+                F.Limit = Nothing
+                F.TopAt = -1
+            End If
             If Keywords.Contains(U) Then
                 O.Add(New OutTok(OutKind.Keyword, X.Text))
                 Return K + 1
