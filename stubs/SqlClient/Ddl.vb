@@ -205,7 +205,7 @@ Partial Friend Class Session
                         Dim Col = D.Col(T(ForAt + 1).Text)
                         If Col Is Nothing Then Throw New SqlException("Invalid column name '" & T(ForAt + 1).Text & "'.", 207)
                         If Col.DefExpr IsNot Nothing Then Throw New SqlException("Column already has a DEFAULT bound to it.", 1781)
-                        Dim Ex = Tr(C).Translate(A + 1, ForAt)
+                        Dim Ex = Tr(C).Translate(A + 1, ForAt).Replace(" COLLATE TSQL_CI", "")
                         If Not Ex.StartsWith("(") Then Ex = "(" & Ex & ")"
                         Col.DefExpr = Ex
                         Col.DefName = If(CName, "DF__" & D.Name & "__" & Col.Name)

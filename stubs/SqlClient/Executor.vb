@@ -497,6 +497,8 @@ Partial Friend Class Session
                         H.Type = GetType(String)
                 End Select
                 If T(A).Kind = TokKind.Var AndAlso T(A).Text.ToUpperInvariant() = "@@IDENTITY" Then H.Type = GetType(Decimal)
+                If ExEnd = A + 1 AndAlso T(A).Kind = TokKind.Num Then H.Type = If(T(A).Text.Contains(".") OrElse T(A).Text.ToUpperInvariant().Contains("E"), GetType(Decimal), GetType(Integer))
+                If ExEnd = A + 1 AndAlso T(A).Kind = TokKind.Str Then H.Type = GetType(String)
                 If T(A).Kind = TokKind.Var AndAlso ExEnd = A + 1 Then
                     Dim V = FindVar(T(A).Text)
                     If V IsNot Nothing Then

@@ -224,7 +224,7 @@ Friend Class TableDef
                     Else
                         E = K + 1
                     End If
-                    Dim Ex = Tr.Translate(K, E)
+                    Dim Ex = Tr.Translate(K, E).Replace(" COLLATE TSQL_CI", "")
                     If Not Ex.StartsWith("(") Then Ex = "(" & Ex & ")"
                     Cd.DefExpr = Ex
                     Cd.DefName = PendingName
