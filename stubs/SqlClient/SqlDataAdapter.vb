@@ -55,6 +55,13 @@ Public NotInheritable Class SqlDataAdapter
         End Set
     End Property
 
+    Friend Builder As SqlCommandBuilder
+
+    Protected Overrides Sub OnRowUpdating(value As RowUpdatingEventArgs)
+        If Builder IsNot Nothing Then Builder.Updating(value)
+        MyBase.OnRowUpdating(value)
+    End Sub
+
     Public Function Clone() As Object Implements ICloneable.Clone
         Return New SqlDataAdapter(SelectCommand) With {.MissingSchemaAction = MissingSchemaAction, .MissingMappingAction = MissingMappingAction}
     End Function
@@ -110,5 +117,11 @@ Public NotInheritable Class SqlCommandBuilder
     End Function
 
     Protected Overrides Sub SetRowUpdatingHandler(adapter As DbDataAdapter)
+        Dim A = CType(adapter, SqlDataAdapter)
+        A.Builder = If(A.Builder Is Me, Nothing, Me)
+    End Sub
+
+    Friend Sub Updating(e As RowUpdatingEventArgs)
+        RowUpdatingHandler(e)
     End Sub
 End Class
