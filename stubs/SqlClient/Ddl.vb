@@ -21,6 +21,27 @@ Partial Friend Class Session
         Return D
     End Function
 
+    Private DateCols As HashSet(Of String)
+    Private DateColsVersion As Long = -1
+
+    ''' <summary>Whether a column of this name in some table of the database has a date type.</summary>
+    Function IsDateColumn(Name As String) As Boolean
+        If String.IsNullOrEmpty(Name) Then Return False
+        Dim V = Convert.ToInt64(Query("PRAGMA schema_version").Rows(0)(0))
+        If DateCols Is Nothing OrElse V <> DateColsVersion Then
+            DateCols = New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            For Each Tn In Catalog.UserTables(Me)
+                Dim D = LoadTable(Tn)
+                If D Is Nothing Then Continue For
+                For Each C In D.Columns
+                    If TypeMap.NetType(C.TypeDecl) Is GetType(Date) Then DateCols.Add(C.Name)
+                Next
+            Next
+            DateColsVersion = V
+        End If
+        Return DateCols.Contains(Name)
+    End Function
+
     Function ObjectExists(Name As String) As Boolean
         If Convert.ToInt64(Query("SELECT COUNT(*) FROM sqlite_master WHERE type IN ('table','view') AND name = @p0 COLLATE NOCASE", Name).Rows(0)(0)) > 0 Then Return True
         Return GetModuleRow(Name) IsNot Nothing
@@ -30,7 +51,7 @@ Partial Friend Class Session
         Dim Sql = D.ToSqlite(D.Name)
         If Temp Then Sql = "CREATE TEMP TABLE" & Sql.Substring("CREATE TABLE".Length)
         NonQuery(Sql)
-        For Each Tg In D.IdentityTriggers()
+        For Each Tg In D.IdentityTriggers().Concat(D.DateTriggers())
             NonQuery(If(Temp, "CREATE TEMP TRIGGER" & Tg.Substring("CREATE TRIGGER".Length), Tg))
         Next
         Dim Ic = D.IdentityCol
@@ -48,11 +69,11 @@ Partial Friend Class Session
         Try
             NonQuery("BEGIN")
             Try
-                For Each R As DataRow In Query("SELECT name FROM sqlite_master WHERE type = 'trigger' AND tbl_name = @p0 COLLATE NOCASE AND name LIKE '\_\_identity\_%' ESCAPE '\'", Old.Name).Rows
+                For Each R As DataRow In Query("SELECT name FROM sqlite_master WHERE type = 'trigger' AND tbl_name = @p0 COLLATE NOCASE AND (name LIKE '\_\_identity\_%' ESCAPE '\' OR name LIKE '\_\_datenorm\_%' ESCAPE '\')", Old.Name).Rows
                     NonQuery("DROP TRIGGER " & Quote(CStr(R(0))))
                 Next
                 NonQuery(D.ToSqlite(Tmp))
-                For Each Tg In D.IdentityTriggers(Tmp)
+                For Each Tg In D.IdentityTriggers(Tmp).Concat(D.DateTriggers(Tmp))
                     NonQuery(Tg)
                 Next
                 If Common.Count > 0 Then NonQuery("INSERT INTO " & Quote(Tmp) & " (" & String.Join(", ", Common) & ") SELECT " & String.Join(", ", Common) & " FROM " & Quote(Old.Name))

@@ -74,11 +74,23 @@ Friend Module Functions
             Case 101 : Fmts = {"MM/dd/yyyy", "M/d/yyyy"}
             Case 104 : Fmts = {"dd.MM.yyyy", "d.M.yyyy"}
             Case 105 : Fmts = {"dd-MM-yyyy", "d-M-yyyy"}
-            Case Else : Fmts = {"dd/MM/yyyy", "d/M/yyyy", "dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy HH:mm", "yyyyMMdd", "yyyy-MM-ddTHH:mm:ss.fffK", "yyyy/MM/dd", "dd.MM.yyyy", "yyyyMMdd HH:mm:ss"}
+            Case Else : Fmts = {"dd/MM/yyyy", "d/M/yyyy", "dd/MM/yyyy HH:mm:ss", "dd/MM/yyyy HH:mm", "dd/MM/yy", "dd/MM/yy HH:mm", "dd/MM/yy HH:mm:ss", "yyyyMMdd", "yyyy-MM-ddTHH:mm:ss.fffK", "yyyy/MM/dd", "dd.MM.yyyy", "yyyyMMdd HH:mm:ss"}
         End Select
         If Date.TryParseExact(S, Fmts, Inv, DateTimeStyles.None, D) Then Return D
         If Date.TryParse(S, CultureInfo.GetCultureInfo("fr-FR"), DateTimeStyles.None, D) Then Return D
         Throw New SqlException("Conversion failed when converting date and/or time from character string.", 241)
+    End Function
+
+    ''' <summary>A value written to a date column as SQL Server converts it (text in the stand-in's ISO form); unchanged when it is no date.</summary>
+    Function NormDate(V As Object, DateOnly As Boolean) As Object
+        If IsNull(V) OrElse TypeOf V Is Byte() Then Return V
+        Try
+            Dim D = ToDate(V)
+            If DateOnly Then D = D.Date
+            Return TypeMap.DateText(D)
+        Catch
+            Return V
+        End Try
     End Function
 
     Function DateStyle(D As Date, Style As Integer) As String
@@ -312,6 +324,14 @@ Friend Class FnUdf
     Inherits SqliteFunction
     Public Overrides Function Invoke(args() As Object) As Object
         Return Sess().CallFunction(CStr(args(0)), args.Skip(1).ToArray())
+    End Function
+End Class
+
+<SqliteFunction(Name:="TSQL_DATENORM", Arguments:=2, FuncType:=FunctionType.Scalar)>
+Friend Class FnDateNorm
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(args() As Object) As Object
+        Return NormDate(args(0), Convert.ToInt64(args(1)) <> 0)
     End Function
 End Class
 

@@ -14,6 +14,7 @@ End Enum
 Friend Structure OutTok
     Public Kind As OutKind
     Public Text As String
+    Public Raw As String
     Sub New(K As OutKind, T As String)
         Kind = K
         Text = T
@@ -119,10 +120,16 @@ Friend Class Translator
             Select Case X.Kind
                 Case TokKind.Str
                     Dim Lt = If(O.Count > 0, O(O.Count - 1), New OutTok(OutKind.Keyword, ""))
+                    Dim Col = ComparedColumn(O)
+                    If Col IsNot Nothing AndAlso S.IsDateColumn(Col) Then
+                        O.Add(New OutTok(OutKind.Str, QuoteStr(CStr(Functions.NormDate(X.Text, False)))) With {.Raw = X.Text})
+                        K += 1
+                        Continue While
+                    End If
                     If Lt.Kind = OutKind.Atom OrElse Lt.Kind = OutKind.Str OrElse Lt.Kind = OutKind.Num OrElse Lt.Kind = OutKind.Close OrElse (Lt.Kind = OutKind.Keyword AndAlso Lt.Text.Equals("AS", StringComparison.OrdinalIgnoreCase)) Then
                         O.Add(New OutTok(OutKind.Keyword, Quote(X.Text)))
                     Else
-                        O.Add(New OutTok(OutKind.Str, QuoteStr(X.Text) & " COLLATE TSQL_CI"))
+                        O.Add(New OutTok(OutKind.Str, QuoteStr(X.Text) & " COLLATE TSQL_CI") With {.Raw = X.Text})
                     End If
                     K += 1
                 Case TokKind.Num
@@ -171,6 +178,22 @@ Friend Class Translator
             CloseFrame(Frames.Pop(), O)
         End While
     End Sub
+
+    Private Shared ReadOnly Cmp As New HashSet(Of String) From {"=", "<", ">", "<=", ">=", "<>", "!="}
+
+    ''' <summary>Column name that the next literal is compared with ("col =", "col BETWEEN", "col BETWEEN 'x' AND"), or Nothing.</summary>
+    Private Function ComparedColumn(O As List(Of OutTok)) As String
+        Dim N = O.Count
+        If N >= 2 AndAlso O(N - 2).Kind = OutKind.Atom AndAlso ((O(N - 1).Kind = OutKind.Op AndAlso Cmp.Contains(O(N - 1).Text)) OrElse (O(N - 1).Kind = OutKind.Keyword AndAlso O(N - 1).Text.Equals("BETWEEN", StringComparison.OrdinalIgnoreCase))) Then Return ColName(O(N - 2).Text)
+        If N >= 4 AndAlso O(N - 4).Kind = OutKind.Atom AndAlso O(N - 3).Kind = OutKind.Keyword AndAlso O(N - 3).Text.Equals("BETWEEN", StringComparison.OrdinalIgnoreCase) AndAlso O(N - 2).Kind = OutKind.Str AndAlso O(N - 1).Text.Equals("AND", StringComparison.OrdinalIgnoreCase) Then Return ColName(O(N - 4).Text)
+        Return Nothing
+    End Function
+
+    Private Shared Function ColName(Atom As String) As String
+        If Atom.EndsWith(")") Then Return Nothing
+        Dim P = Atom.Split("."c).Last()
+        Return P.Trim("["c, "]"c, """"c)
+    End Function
 
     Private Sub CloseFrame(F As Frame, O As List(Of OutTok))
         If F.CompoundOpen Then O.Add(New OutTok(OutKind.Close, ")"))
@@ -328,6 +351,9 @@ Friend Class Translator
         Next
         If Cut < 0 AndAlso Keep.Count > 2 Then Cut = Keep.Count - 3
         If Cut >= 0 Then Keep.RemoveRange(0, Cut + 1)
+        If O.Count >= 2 AndAlso O(O.Count - 2).Kind = OutKind.Str AndAlso O(O.Count - 2).Raw IsNot Nothing AndAlso O(O.Count - 1).Kind = OutKind.Op AndAlso Cmp.Contains(O(O.Count - 1).Text) AndAlso S.IsDateColumn(Keep.Last().Text) Then
+            O(O.Count - 2) = New OutTok(OutKind.Str, QuoteStr(CStr(Functions.NormDate(O(O.Count - 2).Raw, False))))
+        End If
         Dim Txt = String.Join(".", Keep.Select(Function(P) If(P.Kind = TokKind.QIdent OrElse P.Text.StartsWith("#") OrElse Keywords.Contains(P.Text), Quote(P.Text), P.Text)))
         O.Add(New OutTok(OutKind.Atom, Txt))
         LastName = Txt

@@ -143,7 +143,7 @@ Friend Module TypeMap
                 If TypeOf V Is String Then
                     Dim D As Date
                     If ParseDate(V, D) Then Return D
-                    Return Date.Parse(V, Globalization.CultureInfo.InvariantCulture)
+                    Return Functions.ToDate(V)
                 End If
                 If TypeOf V Is Double OrElse TypeOf V Is Long Then Return New Date(1900, 1, 1).AddDays(Convert.ToDouble(V))
             ElseIf T Is GetType(Boolean) Then
