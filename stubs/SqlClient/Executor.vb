@@ -411,8 +411,52 @@ Partial Friend Class Session
             AddAffected(C, CInt(Scalar("SELECT COUNT(*) FROM " & Quote(Tb), Nothing)))
             Return
         End If
-        RunQuery(C, I, E, SelectHints(C, I, E))
+        Dim C2 = AliasEquals(C, I, E)
+        If C2 IsNot Nothing Then
+            RunQuery(C2, 0, C2.Toks.Count, SelectHints(C2, 0, C2.Toks.Count))
+        Else
+            RunQuery(C, I, E, SelectHints(C, I, E))
+        End If
     End Sub
+
+    ''' <summary>The statement with select items "alias = expr" written "expr AS alias", or Nothing when it has none.</summary>
+    Function AliasEquals(C As RunContext, I As Integer, E As Integer) As RunContext
+        Dim T = C.Toks
+        Dim K = I + 1
+        If K < E AndAlso T(K).Is_("ALL", "DISTINCT") Then K += 1
+        If K < E AndAlso T(K).Is_("TOP") Then
+            K += 1
+            If K < E AndAlso T(K).IsOp("(") Then K = Tr(C).MatchParen(K, E) + 1 Else K += 1
+            If K < E AndAlso T(K).Is_("PERCENT") Then K += 1
+            If K + 1 < E AndAlso T(K).Is_("WITH") AndAlso T(K + 1).Is_("TIES") Then K += 2
+        End If
+        Dim ListEnd = FindTop(C, K, E, "FROM", "INTO", "WHERE", "GROUP", "ORDER", "UNION", "EXCEPT", "INTERSECT", "HAVING")
+        If ListEnd < 0 Then ListEnd = E
+        Dim Items = Tr(C).SplitCommas(K, ListEnd)
+        If Not Items.Any(Function(R) R(1) - R(0) >= 3 AndAlso (T(R(0)).IsName OrElse T(R(0)).Kind = TokKind.Str) AndAlso T(R(0) + 1).IsOp("=")) Then Return Nothing
+        Dim L As New List(Of Tok)
+        For Q = I To K - 1
+            L.Add(T(Q))
+        Next
+        For Each R In Items
+            If R IsNot Items(0) Then L.Add(New Tok With {.Kind = TokKind.Op, .Text = ",", .Pos = T(R(0)).Pos, .EndPos = T(R(0)).Pos})
+            If R(1) - R(0) >= 3 AndAlso (T(R(0)).IsName OrElse T(R(0)).Kind = TokKind.Str) AndAlso T(R(0) + 1).IsOp("=") Then
+                For Q = R(0) + 2 To R(1) - 1
+                    L.Add(T(Q))
+                Next
+                L.Add(New Tok With {.Kind = TokKind.Word, .Text = "AS", .Pos = T(R(1) - 1).EndPos, .EndPos = T(R(1) - 1).EndPos})
+                L.Add(New Tok With {.Kind = TokKind.QIdent, .Text = T(R(0)).Text, .Pos = T(R(0)).Pos, .EndPos = T(R(0)).EndPos})
+            Else
+                For Q = R(0) To R(1) - 1
+                    L.Add(T(Q))
+                Next
+            End If
+        Next
+        For Q = ListEnd To E - 1
+            L.Add(T(Q))
+        Next
+        Return New RunContext With {.Text = C.Text, .Toks = L, .Result = C.Result, .KeyInfo = C.KeyInfo}
+    End Function
 
     Sub RunQuery(C As RunContext, I As Integer, E As Integer, Hints As List(Of ColHint))
         Dim X = Tr(C)
