@@ -28,7 +28,11 @@ Friend Class Translator
     Public ReadOnly Catalogs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
     Public ReadOnly Used As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
+    Public Subst As Dictionary(Of String, String)
+
     Function VarRef(Name As String) As String
+        Dim Sv As String = Nothing
+        If Subst IsNot Nothing AndAlso Subst.TryGetValue(Engine.ParamKey(Name), Sv) Then Return Sv
         Dim Sys = S.SystemVar(Name)
         If Sys IsNot Nothing Then Return Sys
         Dim V = S.FindVar(Name)
@@ -329,6 +333,30 @@ Friend Class Translator
             If (Names.Count > 1 OrElse X.Kind = TokKind.QIdent) AndAlso S.IsFunction(Fn) Then
                 Dim A = Args(N2, J, Cl)
                 O.Add(New OutTok(OutKind.Atom, "TSQL_UDF(" & QuoteStr(Fn) & If(A.Count > 0, ", " & ArgList(A), "") & ")"))
+                Return Cl + 1
+            End If
+            Dim Md = If(Names.Count > 1 OrElse X.Kind = TokKind.QIdent, S.GetModule(Fn), Nothing)
+            If Md IsNot Nothing AndAlso Md.Kind = "IF" Then
+                ' inline table-valued function: its SELECT with the arguments in place of the parameters
+                Dim A = Args(N2, J, Cl)
+                Dim Inner As New Translator(Md.Text, Md.Toks, S) With {.Subst = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)}
+                For Q = 0 To Md.Params.Count - 1
+                    Dim P = Md.Params(Q)
+                    If Q < A.Count AndAlso Not (A(Q)(1) = A(Q)(0) + 1 AndAlso T(A(Q)(0)).Is_("DEFAULT")) Then
+                        Inner.Subst(P.Name) = "(" & Translate(A(Q)(0), A(Q)(1)) & ")"
+                    ElseIf P.DefStart >= 0 Then
+                        Inner.Subst(P.Name) = "(" & Inner.Translate(P.DefStart, P.DefEnd) & ")"
+                    Else
+                        Throw New SqlException("An insufficient number of arguments were supplied for the procedure or function " & Fn & ".", 313)
+                    End If
+                Next
+                Dim Bs = Md.BodyStart, Be = Md.BodyEnd
+                If Bs < Be AndAlso Md.Toks(Bs).Is_("RETURN") Then Bs += 1
+                Dim Body = Inner.Translate(Bs, Be).Trim()
+                If Not Body.StartsWith("(") Then Body = "(" & Body & ")"
+                Used.UnionWith(Inner.Used)
+                Catalogs.UnionWith(Inner.Catalogs)
+                O.Add(New OutTok(OutKind.Atom, Body))
                 Return Cl + 1
             End If
             If Names.Count = 1 AndAlso X.Kind = TokKind.Word Then
