@@ -89,6 +89,8 @@ Partial Friend Class Session
                 If Ic IsNot Nothing AndAlso D.IdentityIsRowId Then
                     NonQuery("INSERT INTO sqlite_sequence(name, seq) SELECT @p0, IFNULL(MAX(" & Quote(Ic.Name) & "), @p1) FROM " & Quote(D.Name) & " WHERE NOT EXISTS (SELECT 1 FROM sqlite_sequence WHERE name = @p0)", D.Name, Ic.Seed - 1)
                 End If
+                TableCache.Clear()
+                EnsureTriggerCollectors(D.Name)
                 NonQuery("COMMIT")
             Catch
                 NonQuery("ROLLBACK")
@@ -394,6 +396,8 @@ Partial Friend Class Session
                     Throw New SqlException("Cannot drop the " & Word & " '" & Nm & "', because it does not exist or you do not have permission.", 3701)
                 End If
                 NonQuery("DELETE FROM __modules WHERE name = @p0", Nm)
+                ModuleCache.Clear()
+                If Kind = "TR" AndAlso Not TypeOf Row(3) Is DBNull Then EnsureTriggerCollectors(CStr(Row(3)))
             Next
             ModuleCache.Clear()
             Return
@@ -405,8 +409,15 @@ Partial Friend Class Session
         Dim Def = Definition(C, I, E)
         Dim M = ModuleInfo.Parse(Def, Me)
         Dim Parent As String = Nothing
-        If Kind = "TR" Then Parent = M.Parent
+        If Kind = "TR" Then
+            Parent = M.Parent
+            Dim Pd = LoadTable(Parent)
+            If Pd Is Nothing Then Throw New SqlException("Invalid object name '" & Parent & "'.", 208)
+            If M.InsteadOf Then Throw New SqlException("INSTEAD OF triggers are not supported by the SQL Server stand-in (SQLite).", 102)
+            Parent = Pd.Name
+        End If
         SaveModule(Name, M.Kind, Def, Parent)
+        If Kind = "TR" Then EnsureTriggerCollectors(Parent)
     End Sub
 
     Sub SaveModule(Name As String, Kind As String, Def As String, Parent As String)

@@ -671,18 +671,22 @@ Partial Friend Class Session
         Dim Sql = "INSERT INTO " & X.Translate(K0, E)
         BuildCatalogs(X)
         Dim N As Integer
-        RunSqlite(Sql, X.Used, False, N)
-        If N > 0 Then
-            Dim Def = LoadTable(Tb)
-            If Def IsNot Nothing AndAlso Def.IdentityCol IsNot Nothing Then
-                If Def.IdentityIsRowId Then
-                    LastIdentity = Scalar("SELECT last_insert_rowid()", Nothing)
-                Else
-                    LastIdentity = Scalar("SELECT " & Quote(Def.IdentityCol.Name) & " FROM " & Quote(Def.Name) & " WHERE rowid = last_insert_rowid()", Nothing)
-                End If
-                ScopeIdentity = LastIdentity
-            End If
-        End If
+        Dim Ident As Object = Nothing
+        WithTriggers(Tb, "I", Sub()
+                                  RunSqlite(Sql, X.Used, False, N)
+                                  If N > 0 Then
+                                      Dim Def = LoadTable(Tb)
+                                      If Def IsNot Nothing AndAlso Def.IdentityCol IsNot Nothing Then
+                                          If Def.IdentityIsRowId Then
+                                              Ident = Scalar("SELECT last_insert_rowid()", Nothing)
+                                          Else
+                                              Ident = Scalar("SELECT " & Quote(Def.IdentityCol.Name) & " FROM " & Quote(Def.Name) & " WHERE rowid = last_insert_rowid()", Nothing)
+                                          End If
+                                          LastIdentity = Ident
+                                      End If
+                                  End If
+                              End Sub)
+        If Ident IsNot Nothing Then ScopeIdentity = Ident
         AddAffected(C, N)
     End Sub
 
@@ -723,6 +727,7 @@ Partial Friend Class Session
         Dim WhereAt = FindTop(C, SetAt + 1, E, "WHERE")
         Dim X = Tr(C)
         Dim Sql As String
+        Dim UpdTable = Target
         If FromAt < 0 Then
             Dim ListEnd = If(WhereAt < 0, E, WhereAt)
             Dim Sets = SetList(C, X, SetAt + 1, ListEnd, Nothing)
@@ -730,6 +735,7 @@ Partial Friend Class Session
         Else
             Dim Found As Boolean
             Dim Tb = ResolveAlias(C, FromAt + 1, E, Target, Found)
+            UpdTable = Tb
             Dim Sets = SetList(C, X, SetAt + 1, FromAt, Target)
             Dim Inner As New StringBuilder("SELECT " & Quote(Target) & ".rowid AS __rid")
             For Q = 0 To Sets.Count - 1
@@ -745,7 +751,7 @@ Partial Friend Class Session
         End If
         BuildCatalogs(X)
         Dim N As Integer
-        RunSqlite(Sql, X.Used, False, N)
+        WithTriggers(UpdTable, "U", Sub() RunSqlite(Sql, X.Used, False, N))
         AddAffected(C, N)
     End Sub
 
@@ -759,6 +765,7 @@ Partial Friend Class Session
         Dim X = Tr(C)
         Dim FromAt = FindTop(C, K, E, "FROM")
         Dim Sql As String
+        Dim DelTable = Target
         If FromAt < 0 Then
             Dim Rest = K
             If Rest < E AndAlso Not T(Rest).Is_("WHERE", "OUTPUT", "OPTION") Then
@@ -769,12 +776,13 @@ Partial Friend Class Session
         Else
             Dim Found As Boolean
             Dim Tb = ResolveAlias(C, FromAt + 1, E, Target, Found)
+            DelTable = Tb
             Sql = "DELETE FROM " & Quote(Tb) & " WHERE rowid IN (SELECT " & Quote(Target) & ".rowid " &
                   If(Found, X.Translate(FromAt, E), "FROM " & Quote(Tb) & ", " & X.Translate(FromAt + 1, E)) & ")"
         End If
         BuildCatalogs(X)
         Dim N As Integer
-        RunSqlite(Sql, X.Used, False, N)
+        WithTriggers(DelTable, "D", Sub() RunSqlite(Sql, X.Used, False, N))
         AddAffected(C, N)
     End Sub
 End Class

@@ -335,6 +335,16 @@ Friend Class FnDateNorm
     End Function
 End Class
 
+<SqliteFunction(Name:="TSQL_TRIGROW", Arguments:=-1, FuncType:=FunctionType.Scalar)>
+Friend Class FnTrigRow
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(args() As Object) As Object
+        Dim S = Session.Current
+        If S IsNot Nothing Then S.RecordTriggerRow(CStr(args(0)), CStr(args(1)), args(2), args.Skip(3).ToArray())
+        Return DBNull.Value
+    End Function
+End Class
+
 <SqliteFunction(Name:="TSQL_PLUS", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Friend Class FnPlus
     Inherits SqliteFunction

@@ -18,6 +18,8 @@ Friend Class ModuleInfo
     Public BodyStart As Integer
     Public BodyEnd As Integer
     Public Parent As String
+    Public Events As String = ""
+    Public InsteadOf As Boolean
 
     Shared Function Parse(Def As String, S As Session) As ModuleInfo
         Dim M As New ModuleInfo With {.Text = Def, .Toks = Lexer.Lex(Def)}
@@ -48,6 +50,10 @@ Friend Class ModuleInfo
                 End If
                 Dim AsAt = K
                 While AsAt < N AndAlso Not T(AsAt).Is_("AS")
+                    If T(AsAt).Is_("INSTEAD") Then M.InsteadOf = True
+                    If T(AsAt).Is_("INSERT") Then M.Events &= "I"
+                    If T(AsAt).Is_("UPDATE") Then M.Events &= "U"
+                    If T(AsAt).Is_("DELETE") Then M.Events &= "D"
                     AsAt += 1
                 End While
                 M.BodyStart = AsAt + 1
@@ -204,6 +210,7 @@ Partial Friend Class Session
         If M Is Nothing OrElse M.Kind <> "FN" Then Throw New SqlException("Cannot find either column ""dbo"" or the user-defined function or aggregate ""dbo." & Name & """, or the name is ambiguous.", 4121)
         Dim Sc = BindParams(M, Args.ToList(), Nothing)
         Dim Saved = CurrentScope
+        Dim SavedNoCount = NoCount
         CurrentScope = Sc
         Try
             Dim C As New RunContext With {.Text = M.Text, .Toks = M.Toks, .Result = New ExecResult()}
@@ -216,6 +223,7 @@ Partial Friend Class Session
             Return TypeMap.ToStorage(V)
         Finally
             CurrentScope = Saved
+            NoCount = SavedNoCount
         End Try
     End Function
 
@@ -330,12 +338,14 @@ Partial Friend Class Session
         If M Is Nothing OrElse M.Kind <> "P" Then Throw New SqlException("Could not find stored procedure '" & Name & "'.", 2812)
         Dim Scope1 = BindParams(M, Positional, Named)
         Dim Saved = CurrentScope
+        Dim SavedNoCount = NoCount
         CurrentScope = Scope1
         Dim PC As New RunContext With {.Text = M.Text, .Toks = M.Toks, .Result = C.Result, .KeyInfo = C.KeyInfo}
         Try
             RunBlock(PC, M.BodyStart, M.BodyEnd)
         Finally
             CurrentScope = Saved
+            NoCount = SavedNoCount
         End Try
         For Each O In Outputs
             Dim P As ParamDef = Nothing
@@ -352,12 +362,14 @@ Partial Friend Class Session
 
     Sub RunDynamic(C As RunContext, Sql As String, Sc As Scope)
         Dim Saved = CurrentScope
+        Dim SavedNoCount = NoCount
         CurrentScope = Sc
         Try
             Dim D As New RunContext With {.Text = Sql, .Toks = Lexer.Lex(Sql), .Result = C.Result, .KeyInfo = C.KeyInfo}
             RunBlock(D, 0, D.Toks.Count)
         Finally
             CurrentScope = Saved
+            NoCount = SavedNoCount
         End Try
     End Sub
 End Class

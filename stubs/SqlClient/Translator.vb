@@ -371,6 +371,12 @@ Friend Class Translator
             LastName = Nothing
             Return N2
         End If
+        If S.PseudoTables.Count > 0 AndAlso (Parts.Count = 1 OrElse Parts.Count = 2) Then
+            Dim Pt As String = Nothing
+            If S.PseudoTables.Peek().TryGetValue(Parts(0).Text, Pt) AndAlso Not (Parts.Count = 1 AndAlso NextIsOpen(N2, J)) Then
+                Parts(0) = New Tok With {.Kind = TokKind.QIdent, .Text = Pt}
+            End If
+        End If
         ' Drop server, database and schema parts
         Dim Keep As New List(Of Tok)(Parts)
         Dim Cut = -1
