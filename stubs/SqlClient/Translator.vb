@@ -111,6 +111,7 @@ Friend Class Translator
     Private Class Frame
         Public Limit As String
         Public TopAt As Integer = -1
+        Public XmlWrap As Boolean
         Public CompoundOpen As Boolean
     End Class
 
@@ -160,6 +161,12 @@ Friend Class Translator
                             End If
                             O.Add(New OutTok(OutKind.Comma, ","))
                         Case ";"
+                        Case "."
+                            If O.Count > 0 AndAlso O(O.Count - 1).Kind = OutKind.Close AndAlso At(K + 2, J) IsNot Nothing AndAlso At(K + 1, J).Is_("VALUE", "QUERY") AndAlso At(K + 2, J).IsOp("(") Then
+                                K = MatchParen(K + 2, J)
+                            Else
+                                O.Add(New OutTok(OutKind.Op, X.Text))
+                            End If
                         Case "!<"
                             O.Add(New OutTok(OutKind.Op, ">="))
                         Case "!>"
@@ -207,7 +214,23 @@ Friend Class Translator
             O.Add(New OutTok(OutKind.Atom, F.Limit))
             F.Limit = Nothing
         End If
+        If F.XmlWrap Then O.Add(New OutTok(OutKind.Close, ")"))
+        F.XmlWrap = False
     End Sub
+
+    ''' <summary>Index in O of the last keyword W at the current parenthesis level, or -1.</summary>
+    Private Shared Function LastAtLevel(O As List(Of OutTok), W As String) As Integer
+        Dim D = 0
+        For I = O.Count - 1 To 0 Step -1
+            If O(I).Kind = OutKind.Close Then D += 1
+            If O(I).Kind = OutKind.Open Then
+                If D = 0 Then Return -1
+                D -= 1
+            End If
+            If D = 0 AndAlso O(I).Kind = OutKind.Keyword AndAlso O(I).Text.Equals(W, StringComparison.OrdinalIgnoreCase) Then Return I
+        Next
+        Return -1
+    End Function
 
     Private Function NextIsOpen(K As Integer, J As Integer) As Boolean
         Dim N = At(K, J)
@@ -289,6 +312,37 @@ Friend Class Translator
                 Case "WITH"
                     If NextIsOpen(K + 1, J) AndAlso O.Count > 0 Then
                         Return MatchParen(K + 1, J) + 1
+                    End If
+                Case "FOR"
+                    If At(K + 2, J) IsNot Nothing AndAlso At(K + 1, J).Is_("XML") AndAlso At(K + 2, J).Is_("PATH", "RAW") Then
+                        ' FOR XML PATH(''): the rows' text joined into one value
+                        Dim N = K + 3
+                        If NextIsOpen(N, J) Then N = MatchParen(N, J) + 1
+                        While N + 1 < J AndAlso T(N).IsOp(",") AndAlso T(N + 1).Is_("TYPE", "ELEMENTS")
+                            N += 2
+                        End While
+                        Dim Sel = LastAtLevel(O, "SELECT")
+                        If Sel >= 0 Then
+                            Dim Frm = -1, D = 0
+                            For Q = Sel + 1 To O.Count - 1
+                                If O(Q).Kind = OutKind.Open Then D += 1
+                                If O(Q).Kind = OutKind.Close Then D -= 1
+                                If D = 0 AndAlso O(Q).Kind = OutKind.Keyword AndAlso O(Q).Text.Equals("FROM", StringComparison.OrdinalIgnoreCase) Then
+                                    Frm = Q
+                                    Exit For
+                                End If
+                            Next
+                            If Frm < 0 Then Frm = O.Count
+                            If Frm >= 2 AndAlso O(Frm - 2).Kind = OutKind.Keyword AndAlso O(Frm - 2).Text.Equals("AS", StringComparison.OrdinalIgnoreCase) Then
+                                O(Frm - 1) = New OutTok(OutKind.Atom, "[__x]")
+                            Else
+                                O.InsertRange(Frm, {New OutTok(OutKind.Keyword, "AS"), New OutTok(OutKind.Atom, "[__x]")})
+                            End If
+                            O.InsertRange(Sel, {New OutTok(OutKind.Keyword, "SELECT"), New OutTok(OutKind.Atom, "group_concat([__x], '')"), New OutTok(OutKind.Keyword, "FROM"), New OutTok(OutKind.Open, "(")})
+                            If Frames.Peek().TopAt >= Sel Then Frames.Peek().TopAt += 4
+                            Frames.Peek().XmlWrap = True
+                        End If
+                        Return N
                     End If
                 Case "COLLATE"
                     Return K + 2
