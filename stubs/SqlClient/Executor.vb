@@ -314,6 +314,13 @@ Partial Friend Class Session
     Function ReadChain(C As RunContext, ByRef K As Integer, E As Integer) As List(Of String)
         Dim T = C.Toks
         Dim L As New List(Of String)
+        If K < E AndAlso T(K).Kind = TokKind.Var Then
+            Dim V = FindVar(T(K).Text)
+            If V Is Nothing OrElse V.TableName Is Nothing Then Throw New SqlException("Must declare the table variable """ & T(K).Text & """.", 1087)
+            K += 1
+            L.Add(V.TableName)
+            Return L
+        End If
         If K >= E OrElse Not T(K).IsName Then Throw New SqlException("Incorrect syntax near '" & If(K < E, T(K).Text, "") & "'.", 102)
         L.Add(T(K).Text)
         K += 1
@@ -590,10 +597,34 @@ Partial Friend Class Session
                 K += 1
             End While
             Dim Decl = X.Source(TypeStart, K)
-            If Decl.Trim().ToUpperInvariant().StartsWith("TABLE") OrElse Decl.Trim().ToUpperInvariant().StartsWith("CURSOR") Then Throw New SqlException("Table variables and cursors are not supported by the SQL Server stand-in.", 102)
+            If T(TypeStart).Is_("TABLE") AndAlso TypeStart + 1 < It(1) AndAlso T(TypeStart + 1).IsOp("(") Then
+                ' table variable: a temporary table for the batch or module
+                TableVarCount += 1
+                Dim Tn = "@" & Name & "#" & TableVarCount
+                Dim Close = X.MatchParen(TypeStart + 1, It(1))
+                Dim D = TableDef.Parse(Tn, C.Text, T, TypeStart + 2, Close, Me)
+                CreateTable(D, True)
+                CurrentScope.Vars(Name) = New VarSlot With {.Name = Name, .TypeDecl = "TABLE", .TableName = Tn}
+                Continue For
+            End If
+            If Decl.Trim().ToUpperInvariant().StartsWith("CURSOR") Then Throw New SqlException("Cursors are not supported by the SQL Server stand-in.", 102)
             Dim V As New VarSlot With {.Name = Name, .TypeDecl = Decl}
             CurrentScope.Vars(Name) = V
             If K < It(1) Then Assign(V, Eval(C, K + 1, It(1)))
+        Next
+    End Sub
+
+    Private TableVarCount As Integer
+
+    ''' <summary>Drops the temporary tables behind the table variables of a scope that ends.</summary>
+    Sub EndScope(Sc As Scope)
+        For Each V In Sc.Vars.Values
+            If V.TableName IsNot Nothing AndAlso Not IsClosed Then
+                Try
+                    NonQuery("DROP TABLE IF EXISTS temp." & Quote(V.TableName))
+                Catch
+                End Try
+            End If
         Next
     End Sub
 

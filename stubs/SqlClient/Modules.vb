@@ -222,6 +222,7 @@ Partial Friend Class Session
             End If
             Return TypeMap.ToStorage(V)
         Finally
+            EndScope(Sc)
             CurrentScope = Saved
             NoCount = SavedNoCount
         End Try
@@ -344,6 +345,7 @@ Partial Friend Class Session
         Try
             RunBlock(PC, M.BodyStart, M.BodyEnd)
         Finally
+            EndScope(Scope1)
             CurrentScope = Saved
             NoCount = SavedNoCount
         End Try
@@ -368,6 +370,7 @@ Partial Friend Class Session
             Dim D As New RunContext With {.Text = Sql, .Toks = Lexer.Lex(Sql), .Result = C.Result, .KeyInfo = C.KeyInfo}
             RunBlock(D, 0, D.Toks.Count)
         Finally
+            EndScope(Sc)
             CurrentScope = Saved
             NoCount = SavedNoCount
         End Try

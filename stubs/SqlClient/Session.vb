@@ -5,6 +5,7 @@ Friend Class VarSlot
     Public Name As String
     Public TypeDecl As String
     Public Value As Object = DBNull.Value
+    Public TableName As String
 End Class
 
 Friend Class Scope
@@ -228,6 +229,7 @@ Partial Friend Class Session
         Catch ex As SqliteException
             Throw Translate(ex)
         Finally
+            EndScope(CurrentScope)
             CurrentScope = SavedScope
             Current = Old
         End Try

@@ -37,6 +37,7 @@ Friend Class Translator
         If Sys IsNot Nothing Then Return Sys
         Dim V = S.FindVar(Name)
         If V Is Nothing Then Throw New SqlException("Must declare the scalar variable """ & Name & """.", 137)
+        If V.TableName IsNot Nothing Then Return Quote(V.TableName)
         Used.Add(V.Name)
         Return Session.ParamName(V.Name.ToUpperInvariant())
     End Function

@@ -103,7 +103,11 @@ Partial Friend Class Session
             For Each M In Mods
                 CurrentScope = New Scope()
                 Dim C As New RunContext With {.Text = M.Text, .Toks = M.Toks, .Result = New ExecResult()}
-                RunBlock(C, M.BodyStart, M.BodyEnd)
+                Try
+                    RunBlock(C, M.BodyStart, M.BodyEnd)
+                Finally
+                    EndScope(CurrentScope)
+                End Try
             Next
         Finally
             CurrentScope = SavedScope
