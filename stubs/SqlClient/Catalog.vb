@@ -329,10 +329,6 @@ Friend Module Catalog
                         T.Add(H(O.Name), O.Definition, 1, 1, 0, 1, 0, 0, Nothing)
                     End If
                 Next
-                If Key <> "syscomments" Then
-                    For Each O In AllObjects(S).Where(Function(X) X.XType = "D" OrElse X.XType = "C")
-                    Next
-                End If
             Case "syscolumns", "sys.columns", "information_schema.columns", "sys.identity_columns"
                 Select Case Key
                     Case "syscolumns"

@@ -247,7 +247,6 @@ Partial Friend Class Session
             ' EXEC @procname
             Dim V = FindVar(T(K).Text)
             If V Is Nothing Then Throw New SqlException("Must declare the scalar variable """ & T(K).Text & """.", 137)
-            Dim Toks = Lexer.Lex(Convert.ToString(V.Value))
             Throw New SqlException("EXEC @variable is not supported by the SQL Server stand-in.", 102)
         End If
         Dim Name = ReadChain(C, K, E).Last()

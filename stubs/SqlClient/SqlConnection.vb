@@ -71,8 +71,6 @@ Public NotInheritable Class SqlConnection
         End Get
     End Property
 
-    Public Event InfoMessage As EventHandler
-
     Public Overrides Sub Open()
     If _State = ConnectionState.Open Then Throw New InvalidOperationException("The connection was not closed. The connection's current state is open.")
         Dim Old = _State
