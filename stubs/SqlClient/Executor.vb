@@ -747,7 +747,12 @@ Partial Friend Class Session
     Sub RunUpdate(C As RunContext, I As Integer, E As Integer)
         Dim T = C.Toks
         Dim K = I + 1
-        If K < E AndAlso T(K).Is_("TOP") Then K = Tr(C).MatchParen(K + 1, E) + 1
+        Dim TopN As String = Nothing
+        If K < E AndAlso T(K).Is_("TOP") Then
+            Dim Tc = Tr(C).MatchParen(K + 1, E)
+            TopN = Tr(C).Translate(K + 2, Tc)
+            K = Tc + 1
+        End If
         Dim Parts = ReadChain(C, K, E)
         Dim Target = Parts.Last()
         While K < E AndAlso Not T(K).Is_("SET")
@@ -762,7 +767,9 @@ Partial Friend Class Session
         If FromAt < 0 Then
             Dim ListEnd = If(WhereAt < 0, E, WhereAt)
             Dim Sets = SetList(C, X, SetAt + 1, ListEnd, Nothing)
-            Sql = "UPDATE " & Quote(Target) & " SET " & String.Join(", ", Sets.Select(Function(P) Quote(P.Key) & " = " & P.Value)) & If(WhereAt < 0, "", " " & X.Translate(WhereAt, E))
+            Dim Cond = If(WhereAt < 0, "", " " & X.Translate(WhereAt, E))
+            If TopN IsNot Nothing Then Cond = " WHERE rowid IN (SELECT rowid FROM " & Quote(Target) & Cond & " LIMIT " & TopN & ")"
+            Sql = "UPDATE " & Quote(Target) & " SET " & String.Join(", ", Sets.Select(Function(P) Quote(P.Key) & " = " & P.Value)) & Cond
         Else
             Dim Found As Boolean
             Dim Tb = ResolveAlias(C, FromAt + 1, E, Target, Found)
@@ -777,6 +784,7 @@ Partial Friend Class Session
             Else
                 Inner.Append(" FROM ").Append(Quote(Tb)).Append(", ").Append(X.Translate(FromAt + 1, E))
             End If
+            If TopN IsNot Nothing Then Inner.Append(" LIMIT ").Append(TopN)
             Sql = "UPDATE " & Quote(Tb) & " SET " & String.Join(", ", Sets.Select(Function(P, Q) Quote(P.Key) & " = __sub.__v" & Q)) &
                   " FROM (" & Inner.ToString() & ") AS __sub WHERE " & Quote(Tb) & ".rowid = __sub.__rid"
         End If
@@ -789,7 +797,12 @@ Partial Friend Class Session
     Sub RunDelete(C As RunContext, I As Integer, E As Integer)
         Dim T = C.Toks
         Dim K = I + 1
-        If K < E AndAlso T(K).Is_("TOP") Then K = Tr(C).MatchParen(K + 1, E) + 1
+        Dim TopN As String = Nothing
+        If K < E AndAlso T(K).Is_("TOP") Then
+            Dim Tc = Tr(C).MatchParen(K + 1, E)
+            TopN = Tr(C).Translate(K + 2, Tc)
+            K = Tc + 1
+        End If
         If K < E AndAlso T(K).Is_("FROM") Then K += 1
         Dim Parts = ReadChain(C, K, E)
         Dim Target = Parts.Last()
@@ -803,13 +816,18 @@ Partial Friend Class Session
                 If T(Rest).Is_("AS") Then Rest += 1
                 Rest += 1
             End If
-            Sql = "DELETE FROM " & Quote(Target) & If(Rest > K, " AS " & Quote(T(Rest - 1).Text), "") & " " & X.Translate(Rest, E)
+            Dim Alias1 = If(Rest > K, " AS " & Quote(T(Rest - 1).Text), "")
+            If TopN IsNot Nothing Then
+                Sql = "DELETE FROM " & Quote(Target) & " WHERE rowid IN (SELECT rowid FROM " & Quote(Target) & Alias1 & " " & X.Translate(Rest, E) & " LIMIT " & TopN & ")"
+            Else
+                Sql = "DELETE FROM " & Quote(Target) & Alias1 & " " & X.Translate(Rest, E)
+            End If
         Else
             Dim Found As Boolean
             Dim Tb = ResolveAlias(C, FromAt + 1, E, Target, Found)
             DelTable = Tb
             Sql = "DELETE FROM " & Quote(Tb) & " WHERE rowid IN (SELECT " & Quote(Target) & ".rowid " &
-                  If(Found, X.Translate(FromAt, E), "FROM " & Quote(Tb) & ", " & X.Translate(FromAt + 1, E)) & ")"
+                  If(Found, X.Translate(FromAt, E), "FROM " & Quote(Tb) & ", " & X.Translate(FromAt + 1, E)) & If(TopN Is Nothing, "", " LIMIT " & TopN) & ")"
         End If
         BuildCatalogs(X)
         Dim N As Integer
