@@ -345,6 +345,18 @@ Friend Class FnTrigRow
     End Function
 End Class
 
+<SqliteFunction(Name:="TSQL_VALUENORM", Arguments:=2, FuncType:=FunctionType.Scalar)>
+Friend Class FnValueNorm
+    Inherits SqliteFunction
+    Public Overrides Function Invoke(args() As Object) As Object
+        Try
+            Return ConvertTo(CStr(args(1)), args(0), Nothing, False)
+        Catch
+            Return args(0)
+        End Try
+    End Function
+End Class
+
 <SqliteFunction(Name:="TSQL_PLUS", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Friend Class FnPlus
     Inherits SqliteFunction

@@ -347,13 +347,20 @@ Friend Class TableDef
         Return L
     End Function
 
-    ''' <summary>Triggers that store what is written to date columns in one text form, as SQL Server converts it.</summary>
+    ''' <summary>Triggers that store what is written to date, bit and uniqueidentifier columns in one form, as SQL Server converts it.</summary>
     Function DateTriggers(Optional OnTable As String = Nothing) As List(Of String)
         Dim L As New List(Of String)
         Dim Tb = If(OnTable, Name)
         For Each C In Columns
-            If TypeMap.NetType(C.TypeDecl) IsNot GetType(Date) Then Continue For
-            Dim Norm = "TSQL_DATENORM(NEW." & Quote(C.Name) & ", " & If(TypeMap.BaseName(C.TypeDecl) = "date", 1, 0) & ")"
+            Dim Ty = TypeMap.NetType(C.TypeDecl)
+            Dim Norm As String
+            If Ty Is GetType(Date) Then
+                Norm = "TSQL_DATENORM(NEW." & Quote(C.Name) & ", " & If(TypeMap.BaseName(C.TypeDecl) = "date", 1, 0) & ")"
+            ElseIf Ty Is GetType(Boolean) OrElse Ty Is GetType(Guid) Then
+                Norm = "TSQL_VALUENORM(NEW." & Quote(C.Name) & ", " & QuoteStr(TypeMap.BaseName(C.TypeDecl)) & ")"
+            Else
+                Continue For
+            End If
             Dim Body = " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NOT NULL AND NEW." & Quote(C.Name) & " IS NOT " & Norm & " BEGIN UPDATE " & Quote(Tb) & " SET " & Quote(C.Name) & " = " & Norm & " WHERE rowid = NEW.rowid; END"
             L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_i") & " AFTER INSERT ON " & Quote(Tb) & Body)
             L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_u") & " AFTER UPDATE OF " & Quote(C.Name) & " ON " & Quote(Tb) & Body)
