@@ -221,7 +221,7 @@ Partial Friend Class Session
         End If
         Dim Res As New ExecResult()
         Try
-            If Command IsNot Nothing Then Timeout = Command.CommandTimeout
+            If Command IsNot Nothing Then Timeout = If(Command.CommandTimeout <= 0, 3600, Command.CommandTimeout)
             For Each B In Lexer.SplitBatches(Text)
                 Dim Ctx As New RunContext With {.Text = B, .Toks = Lexer.Lex(B), .Result = Res, .KeyInfo = KeyInfo}
                 RunBlock(Ctx, 0, Ctx.Toks.Count)
