@@ -259,6 +259,12 @@ Partial Friend Class Session
         ElseIf M.Contains("no such column") Then
             N = 207
             M = "Invalid column name '" & M.Substring(M.LastIndexOf(":"c) + 1).Trim() & "'."
+        ElseIf M.Contains("no such function") Then
+            N = 195
+            M = "'" & M.Substring(M.LastIndexOf(":"c) + 1).Trim() & "' is not a recognized built-in function name."
+        ElseIf M.Contains("ambiguous column name") Then
+            N = 209
+            M = "Ambiguous column name '" & M.Substring(M.LastIndexOf(":"c) + 1).Trim() & "'."
         ElseIf M.Contains("interrupted") Then
             N = 0
             M = "Operation cancelled by user."
