@@ -5,25 +5,11 @@ Imports SQPZFunctions.Appli
 Public Class PolyDataTests
     Implements IDisposable
 
-    Private ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "polydata-" & Guid.NewGuid.ToString("N"))
-    Private ReadOnly Pd As PolyData
-
-    Public Sub New()
-        IO.Directory.CreateDirectory(Folder)
-        Environment.SetEnvironmentVariable("SQLSTANDIN_DATA", Folder)
-        Dim Master As New PolyData("127.0.0.1", "master", "sa", "Secret1", False)
-        Master.ExecuteQuery("CREATE DATABASE SQPX_TEST", True)
-        Pd = New PolyData("127.0.0.1", "SQPX_TEST", "sa", "Secret1", False)
-        General.Pold = Pd
-        App.Update_DataBase()
-    End Sub
+    Private ReadOnly Db As New TestDatabase
+    Private ReadOnly Pd As PolyData = Db.Pd
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        General.Pold = Nothing
-        Try
-            IO.Directory.Delete(Folder, True)
-        Catch
-        End Try
+        Db.Dispose()
     End Sub
 
     <Fact>
