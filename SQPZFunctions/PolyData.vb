@@ -111,9 +111,10 @@ Public Class PolyData
         Return If(Name.Contains("[") OrElse Name.Contains("."), Name, Q(Name))
     End Function
 
-    Public Function GetDataQuery(SQL As String, Optional TableName As String = "", Optional LoadSchema As Boolean = False, Optional SchemaOnly As Boolean = False, Optional NoMessage As Boolean = False, Optional Dt As DataTable = Nothing, Optional Timeout As Integer = 30000, Optional p8 As Boolean = False, Optional p9 As Boolean = False) As DataTable
+    ''' <summary>Parameters (here, in GetDataScalar and ExecuteQuery) are the values of @p0, @p1… in SQL.</summary>
+    Public Function GetDataQuery(SQL As String, Optional TableName As String = "", Optional LoadSchema As Boolean = False, Optional SchemaOnly As Boolean = False, Optional NoMessage As Boolean = False, Optional Dt As DataTable = Nothing, Optional Timeout As Integer = 30000, Optional p8 As Boolean = False, Optional p9 As Boolean = False, Optional Parameters As Object() = Nothing) As DataTable
         Try
-            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout), Da As New SqlDataAdapter(Cmd)
+            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout, If(Parameters, {})), Da As New SqlDataAdapter(Cmd)
                 Cn.Open()
                 RunningCommand = Cmd
                 If Dt Is Nothing Then Dt = New DataTable
@@ -132,9 +133,9 @@ Public Class PolyData
         End Try
     End Function
 
-    Public Function GetDataScalar(SQL As String, Optional NoMessage As Boolean = False, Optional ThrowError As Boolean = False, Optional Timeout As Integer = 30000) As Object
+    Public Function GetDataScalar(SQL As String, Optional NoMessage As Boolean = False, Optional ThrowError As Boolean = False, Optional Timeout As Integer = 30000, Optional Parameters As Object() = Nothing) As Object
         Try
-            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout)
+            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout, If(Parameters, {}))
                 Cn.Open()
                 RunningCommand = Cmd
                 Dim R As Object = Cmd.ExecuteScalar()
@@ -151,9 +152,9 @@ Public Class PolyData
     End Function
 
     ''' <summary>Rows affected (-1 for DDL), -2 on error; Alert shows the error through Warning.</summary>
-    Public Function ExecuteQuery(SQL As String, Optional Alert As Boolean = False, Optional Timeout As Integer = 0) As Integer
+    Public Function ExecuteQuery(SQL As String, Optional Alert As Boolean = False, Optional Timeout As Integer = 0, Optional Parameters As Object() = Nothing) As Integer
         Try
-            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout)
+            Using Cn As New SqlConnection(ConnectionString), Cmd As SqlCommand = NewCommand(SQL, Cn, Timeout, If(Parameters, {}))
                 Cn.Open()
                 RunningCommand = Cmd
                 Return Cmd.ExecuteNonQuery()
