@@ -270,8 +270,8 @@ Namespace Appli
             Catch ex As Exception
             End Try
             Dim Nom As String = If(PolymorpheId, "") & " : " & Field & If(Key = "", "", " (" & Key & ")")
-            General.Pold.ExecuteQuery("INSERT SYS_JOURNAL_EVT (NOM_CHAMP, ANCIENNE_VALEUR, NOUVELLE_VALEUR, CREATEUR) SELECT '" & Nom.Replace("'", "''") & "','" &
-                                      If(OldValue, "").Replace("'", "''") & "','" & If(NewValue, "").Replace("'", "''") & "', USER", False, 0)
+            General.Pold.ExecuteQuery("INSERT SYS_JOURNAL_EVT (NOM_CHAMP, ANCIENNE_VALEUR, NOUVELLE_VALEUR, CREATEUR) SELECT @p0, @p1, @p2, USER", False, 0,
+                                      {Nom, If(OldValue, ""), If(NewValue, "")})
         End Sub
 
 #End Region
@@ -279,7 +279,7 @@ Namespace Appli
 #Region "Copier / coller des polymorphes et polyreports"
 
         Private Function CopyItem(Table As String, Id As String) As XElement
-            Dim Xml As String = CStr(General.Isnull(General.Pold.GetDataScalar("SELECT XML FROM " & Table & " WHERE ID = '" & Id.Replace("'", "''") & "'"), ""))
+            Dim Xml As String = CStr(General.Isnull(General.Pold.GetDataScalar("SELECT XML FROM " & Table & " WHERE ID = @p0", Parameters:={Id}), ""))
             If Xml = "" Then Return Nothing
             Return New XElement("item", New XAttribute("table", Table), New XAttribute("id", Id), Xml)
         End Function
@@ -339,16 +339,16 @@ Namespace Appli
                     If Not {"POLYMORPHE3", "POLYMENU3", "POLYREPORT"}.Contains(Table) Then Continue For
                     Dim Id As String = CStr(It.Attribute("id"))
                     If Overwrite Then
-                        General.Pold.ExecuteQuery("DELETE " & Table & " WHERE ID = '" & Id.Replace("'", "''") & "'", False, 0)
+                        General.Pold.ExecuteQuery("DELETE " & Table & " WHERE ID = @p0", False, 0, {Id})
                     Else
                         Dim Base As String = Id
                         Dim N As Integer = 1
-                        While CInt(General.Pold.GetDataScalar("SELECT COUNT(*) FROM " & Table & " WHERE ID = '" & Id.Replace("'", "''") & "'")) > 0
+                        While CInt(General.Pold.GetDataScalar("SELECT COUNT(*) FROM " & Table & " WHERE ID = @p0", Parameters:={Id})) > 0
                             Id = Base & "_COPIE" & If(N = 1, "", N.ToString)
                             N += 1
                         End While
                     End If
-                    If General.Pold.ExecuteQuery("INSERT " & Table & "(ID, XML) SELECT '" & Id.Replace("'", "''") & "','" & It.Value.Replace("'", "''") & "'", True, 0) < 0 Then Return ""
+                    If General.Pold.ExecuteQuery("INSERT " & Table & "(ID, XML) SELECT @p0, @p1", True, 0, {Id, It.Value}) < 0 Then Return ""
                     If Result = "" Then Result = Id
                 Next
             Catch ex As Exception

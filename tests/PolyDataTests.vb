@@ -117,4 +117,12 @@ Public Class PolyDataTests
         Assert.Equal("Mot", Pd.GetDataScalar("SELECT dbo.TRAD('Mot','EN')"))
         Assert.Equal(Now.Year, Pd.GetDate.Year)
     End Sub
+
+    <Fact>
+    Public Sub CopyPoly_PastesUnderANewIdWithParameters()
+        Pd.ExecuteQuery("INSERT POLYMORPHE3(ID, XML) SELECT @p0, @p1", False, 0, {"L'article", "<polymorphe/>"})
+        Dim Copy As String = App.GetCopyPoly("Polymorphe", "L'article", False, Nothing)
+        Assert.Equal("L'article_COPIE", App.UpdatePolys("Polymorphe", Copy, False))
+        Assert.Equal("<polymorphe/>", Pd.GetDataScalar("SELECT XML FROM POLYMORPHE3 WHERE ID = @p0", Parameters:={"L'article_COPIE"}))
+    End Sub
 End Class
