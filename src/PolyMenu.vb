@@ -74,7 +74,7 @@ Public Class PolyMenu
         ElseIf Id = "" Then
             _Xml = Nothing
         ElseIf ForceReload OrElse Id <> Me.Id OrElse _Xml Is Nothing Then
-            Dim Dt As DataTable = General.Pold.GetDataQuery("SELECT XML FROM POLYMENU3 WHERE ID = '" & Id.Replace("'", "''") & "'", "POLYMENU3", False, False, True, Nothing, 30000, False, False)
+            Dim Dt As DataTable = General.Pold.GetDataQuery("SELECT XML FROM POLYMENU3 WHERE ID = @p0", "POLYMENU3", False, False, True, Nothing, 30000, False, False, {Id})
             _Xml = If(Dt Is Nothing OrElse Dt.Rows.Count = 0, Nothing, General.GetXmlElementFromString(General.Isnull(Dt.Rows(0)("XML"), "")))
         End If
         Me.Id = Id
@@ -356,7 +356,7 @@ Public Class PolyMenu
     ''' Writes the whole menu document (sub-menus share it) to POLYMENU3 under Id, then redraws.
     ''' </summary>
     Private Sub SaveMenu()
-        Dim Dt As DataTable = General.Pold.GetDataQuery("SELECT ID, XML FROM POLYMENU3 WHERE ID = '" & Id.Replace("'", "''") & "'", "POLYMENU3", False, False, False, Nothing, 30000, False, False)
+        Dim Dt As DataTable = General.Pold.GetDataQuery("SELECT ID, XML FROM POLYMENU3 WHERE ID = @p0", "POLYMENU3", False, False, False, Nothing, 30000, False, False, {Id})
         If Dt Is Nothing Then Exit Sub
         If Dt.Rows.Count = 0 Then Dt.Rows.Add({Id})
         Dt.Rows(0)("XML") = _Xml.OwnerDocument.DocumentElement.OuterXml
