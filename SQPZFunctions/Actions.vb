@@ -26,8 +26,8 @@ Namespace Appli
         Public Function PolyReport(Smtp As SmtpImapConnect, DrReport As DataRow, RDatas As List(Of DataRow)) As String
             Try
                 Dim Id As String = Value(DrReport, "ID")
-                Dim Reports As DataTable = Pold.GetDataQuery("SELECT ID, XML FROM POLYREPORT", "", False, False, True)
-                Dim Xml As String = If(Reports Is Nothing, "", General.Isnull(Reports.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) r("ID").ToString = Id)?("XML"), "").ToString)
+                Dim Reports As DataTable = Pold.GetDataQuery("SELECT XML FROM POLYREPORT WHERE ID = @p0", "", False, False, True, Parameters:={Id})
+                Dim Xml As String = If(Reports Is Nothing, "", General.Isnull(Reports.Rows(0)("XML"), "").ToString)
                 If Xml = "" Then Return "ERR: l'état " & Id & " n'existe pas."
                 Dim Doc As New XmlDocument
                 Doc.LoadXml(Xml)
