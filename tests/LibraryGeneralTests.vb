@@ -1,6 +1,7 @@
 Imports System.Xml
 Imports SQPZFunctions.Appli
 
+<Collection("Database")>
 Public Class LibraryGeneralTests
 
     <Fact>

@@ -7,6 +7,7 @@ Imports DocumentFormat.OpenXml.Packaging
 Imports SQPZFunctions.Polymorphe
 Imports W = DocumentFormat.OpenXml.Wordprocessing
 
+<Collection("Database")>
 Public Class LibraryServicesTests
 
     Private Shared Function TempDir() As String
