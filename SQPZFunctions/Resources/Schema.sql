@@ -117,9 +117,16 @@ GO
 CREATE PROCEDURE QueryGetDepedency @MOT NVARCHAR(255)
 AS
 BEGIN
-    SELECT O.name NOM, O.type TYPE FROM sys.objects O INNER JOIN sys.sql_modules M ON M.object_id = O.object_id WHERE M.definition LIKE '%' + @MOT + '%' AND O.name <> @MOT
-    UNION SELECT ID, 'Polymorphe' FROM POLYMORPHE3 WHERE XML LIKE '%' + @MOT + '%'
-    UNION SELECT ID, 'PolyReport' FROM POLYREPORT WHERE XML LIKE '%' + @MOT + '%'
-    ORDER BY 2, 1
+    SELECT 'SQL Server' Type, CONVERT(NVARCHAR(255), O.object_id) __ID, O.name name FROM sys.objects O INNER JOIN sys.sql_modules M ON M.object_id = O.object_id WHERE M.definition LIKE '%' + @MOT + '%' AND O.name <> @MOT
+    UNION SELECT 'Polymorphe SQL Source', ID, ID FROM POLYMORPHE3 WHERE XML LIKE '%' + @MOT + '%'
+    UNION SELECT 'PolyReport', ID, ID FROM POLYREPORT WHERE XML LIKE '%' + @MOT + '%'
+    ORDER BY 1, 3
+END
+GO
+CREATE PROCEDURE Sys_Optimisation @Table NVARCHAR(255)
+AS
+BEGIN
+    EXEC('ALTER INDEX ALL ON [' + @Table + '] REBUILD')
+    EXEC('UPDATE STATISTICS [' + @Table + ']')
 END
 GO

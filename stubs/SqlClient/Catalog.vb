@@ -289,7 +289,7 @@ Friend Module Catalog
             Case "sysobjects"
                 T = Def("name NVARCHAR(128)", "id INT", "xtype NCHAR(2)", "uid SMALLINT", "info SMALLINT", "status INT", "base_schema_ver INT", "replinfo INT", "parent_obj INT", "crdate DATETIME", "ftcatid SMALLINT", "schema_ver INT", "stats_schema_ver INT", "type NCHAR(2)", "userstat SMALLINT", "sysstat SMALLINT", "indexdel SMALLINT", "refdate DATETIME", "version INT", "deltrig INT", "instrig INT", "updtrig INT", "seltrig INT", "category INT", "cache SMALLINT")
                 For Each O In AllObjects(S)
-                    T.Add(O.Name, H(O.Name), O.XType, 1, 0, 0, 0, 0, If(O.Parent Is Nothing, 0L, H(O.Parent)), O.Created, 0, 0, 0, O.XType, 0, 0, 0, O.Created, 0, 0, 0, 0, 0, 0, 0)
+                    T.Add(O.Name, H(O.Name), O.XType.PadRight(2), 1, 0, 0, 0, 0, If(O.Parent Is Nothing, 0L, H(O.Parent)), O.Created, 0, 0, 0, O.XType.PadRight(2), 0, 0, 0, O.Created, 0, 0, 0, 0, 0, 0, 0)
                 Next
             Case "sys.objects", "sys.all_objects", "sys.tables", "sys.views", "sys.procedures"
                 T = Def("name NVARCHAR(128)", "object_id INT", "principal_id INT", "schema_id INT", "parent_object_id INT", "type NCHAR(2)", "type_desc NVARCHAR(60)", "create_date DATETIME", "modify_date DATETIME", "is_ms_shipped BIT", "is_published BIT", "is_schema_published BIT")

@@ -66,6 +66,7 @@ Partial Friend Class Session
         Dim Indexes = Query("SELECT sql FROM sqlite_master WHERE type = 'index' AND tbl_name = @p0 COLLATE NOCASE AND sql IS NOT NULL", D.Name)
         Dim Tmp = "__rebuild_" & D.Name
         NonQuery("PRAGMA foreign_keys = OFF")
+        NonQuery("PRAGMA legacy_alter_table = ON")
         Try
             NonQuery("BEGIN")
             Try
@@ -97,6 +98,7 @@ Partial Friend Class Session
                 Throw
             End Try
         Finally
+            NonQuery("PRAGMA legacy_alter_table = OFF")
             NonQuery("PRAGMA foreign_keys = ON")
         End Try
         TableCache.Clear()
@@ -360,7 +362,11 @@ Partial Friend Class Session
             Next
             Return
         End If
-        If Verb = "ALTER" Then Return
+        If Verb = "ALTER" Then
+            K = FindTop(C, K, E, "ON") + 1
+            If K > 0 AndAlso FindTop(C, K, E, "REBUILD") > 0 Then NonQuery("REINDEX " & Quote(ReadChain(C, K, E).Last()))
+            Return
+        End If
         Dim Name = T(K).Text
         K += 1
         If Not T(K).Is_("ON") Then Throw New SqlException("Incorrect syntax near '" & T(K).Text & "'.", 102)

@@ -240,7 +240,13 @@ Partial Friend Class Session
             Case "SELECT" : RunSelect(C, I, E)
             Case "WITH" : RunQuery(C, I, E, Nothing)
             Case "INSERT" : RunInsert(C, I, E)
-            Case "UPDATE" : RunUpdate(C, I, E)
+            Case "UPDATE"
+                If I + 2 < E AndAlso T(I + 1).Is_("STATISTICS") Then
+                    Dim K = I + 2
+                    NonQuery("ANALYZE " & Quote(ReadChain(C, K, E).Last()))
+                Else
+                    RunUpdate(C, I, E)
+                End If
             Case "DELETE" : RunDelete(C, I, E)
             Case "DECLARE" : RunDeclare(C, I, E)
             Case "SET" : RunSet(C, I, E)

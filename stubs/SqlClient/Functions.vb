@@ -297,7 +297,7 @@ End Module
 Friend Class CollationCi
     Inherits SqliteFunction
     Public Overrides Function Compare(param1 As String, param2 As String) As Integer
-        Return CultureInfo.InvariantCulture.CompareInfo.Compare(param1, param2, CompareOptions.IgnoreCase)
+        Return CultureInfo.InvariantCulture.CompareInfo.Compare(param1.TrimEnd(" "c), param2.TrimEnd(" "c), CompareOptions.IgnoreCase)
     End Function
 End Class
 
