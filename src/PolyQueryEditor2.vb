@@ -769,7 +769,9 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
         ' the button or F5, cancels the running query instead of starting a new one. The caption
         ' itself is the running flag, so keep the two caption texts in step.
         If TSExecute.Text = "Annuler" Then
-            PoldExec?.CancelQuery()
+            ' Detached first: the cancelled query's error is no warning to show.
+            Dim Running As PolyData = PoldExec : PoldExec = Nothing
+            Running?.CancelQuery()
             TSExecute.Text = "Executer"
             TSExecute.Image = My.Resources.Execute
             SST_Infos.Text = "Requête annulée par l'utilisateur."
@@ -1122,7 +1124,7 @@ Fin:
             CurrentPg.CurrentDt = DtExec
             CurrentPg.IsReadOnly = True
             CurrentPg.LoadData(DtExec, True, True, True, 0)
-            CurrentPg.AdjustAllColumnsWidth(100)
+            If DtExec IsNot Nothing Then CurrentPg.AdjustAllColumnsWidth(100)
             ' A Nothing result, as on query failure, hides the result pane instead of showing an
             ' empty grid.
             If CurrentPg.CurrentDt Is Nothing Then

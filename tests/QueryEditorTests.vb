@@ -10,6 +10,7 @@ Public Class QueryEditorTests
     Private ReadOnly Pd As PolyData = Db.Pd
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalFunctions.Pold = Nothing
         Db.Dispose()
     End Sub
 
@@ -22,6 +23,30 @@ Public Class QueryEditorTests
     Private Sub Exec(SQL As String)
         Assert.True(Pd.ExecuteQuery(SQL, False, 0) <> -2, Pd.LastError & " : " & SQL)
     End Sub
+
+    Private Shared Sub TypeKeys(Pq As PolyQuery, ParamArray Ks As Windows.Forms.Keys())
+        Dim M = GetType(PolyQuery).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each K In Ks
+            M.Invoke(Pq, {New Windows.Forms.Message, K})
+        Next
+    End Sub
+
+    Private Shared Sub WaitFor(Done As Func(Of Boolean), Optional Seconds As Integer = 10)
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        Do Until Done() OrElse Now > Until
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    Private Function NewEditor(SQL As String) As PolyQueryEditor2
+        GlobalFunctions.Pold = Pd
+        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
+        Pd.ExecuteQuery("CREATE TABLE SPECIF_T([ID] Int IDENTITY (1,1) NOT NULL PRIMARY KEY, [CODE] Nvarchar(50) NULL CONSTRAINT [SPECIF_T_CODE] DEFAULT ('A')) INSERT SPECIF_T(CODE) SELECT 'B' INSERT SPECIF_T DEFAULT VALUES")
+        Dim Ed As New PolyQueryEditor2(SQL, "Requête")
+        Ed.Show()
+        Return Ed
+    End Function
 
     <Fact>
     Public Sub CatalogQueries_RunOnTheServer()
@@ -52,5 +77,110 @@ Public Class QueryEditorTests
         Exec("EXEC Sys_Optimisation 'SPECIF_T'")
         Exec("ALTER TABLE [SPECIF_T] DROP CONSTRAINT [SPECIF_T_CODE]")
         Exec("ALTER TABLE SPECIF_T ALTER COLUMN [CODE] Nvarchar(255) NOT NULL")
+    End Sub
+    <Fact>
+    Public Sub TypedText_IsColouredAsSql()
+        Using Ed = NewEditor("")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            TypeKeys(Pq, Windows.Forms.Keys.S, Windows.Forms.Keys.E, Windows.Forms.Keys.L, Windows.Forms.Keys.E, Windows.Forms.Keys.C, Windows.Forms.Keys.T, Windows.Forms.Keys.Space, Windows.Forms.Keys.Shift Or Windows.Forms.Keys.D1)
+            Assert.Equal("SELECT 1", Pq.Text)
+            Using Bmp As New Drawing.Bitmap(Pq.Width, Pq.Height)
+                Pq.DrawToBitmap(Bmp, New Drawing.Rectangle(0, 0, Pq.Width, Pq.Height))
+                Dim Blue As Integer = 0
+                For X = 0 To Bmp.Width - 1
+                    For Y = 0 To Bmp.Height - 1
+                        Dim C As Drawing.Color = Bmp.GetPixel(X, Y)
+                        If C.B > 200 AndAlso C.R < 80 AndAlso C.G < 80 Then Blue += 1
+                    Next
+                Next
+                Assert.True(Blue > 10, Blue.ToString)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TypingAliasDot_ListsTheTableColumns()
+        Using Ed = NewEditor("SELECT * FROM SPECIF_T T WHERE T")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.SelectionStart = Pq.Text.Length
+            TypeKeys(Pq, Windows.Forms.Keys.Decimal)
+            Assert.True(Pq.LB.Visible)
+            Assert.Equal("COL", Pq.LB.Tag)
+            Assert.Equal({"ID", "CODE"}, Pq.LB.Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0))).ToArray)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchBox_FindsNextAndReplaces()
+        Using Ed = NewEditor("SELECT CODE FROM SPECIF_T WHERE CODE = 'A'")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.ViewSearch("code")
+            Assert.Equal(7, Pq.SelectionStart)
+            Pq.SearchForm.BtnNext.PerformClick()
+            Assert.Equal(32, Pq.SelectionStart)
+            Assert.Equal(2, Pq.Find("CODE", 0, "LIBELLE"))
+            Assert.Equal("SELECT LIBELLE FROM SPECIF_T WHERE LIBELLE = 'A'", Pq.Text)
+            Pq.SearchForm.Close()
+            Assert.Null(Pq.SearchForm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Execute_ShowsTheRows()
+        Using Ed = NewEditor("SELECT * FROM SPECIF_T")
+            Ed.ExecuteQuery("")
+            WaitFor(Function() Ed.TSExecute.Text = "Executer")
+            Assert.Equal(2, Ed.CurrentPg.CurrentDt.Rows.Count)
+            Assert.False(Ed.CurrentSp.Panel2Collapsed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Execute_AgainCancelsTheRunningQuery()
+        Using Ed = NewEditor("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:30'" & vbCr & "SELECT 1 A")
+            Dim Start As Date = Now
+            Ed.ExecuteQuery("")
+            Assert.Equal("Annuler", Ed.TSExecute.Text)
+            WaitFor(Function() False, 1)
+            Ed.ExecuteQuery("")
+            Assert.Equal("Requête annulée par l'utilisateur.", Ed.SST_Infos.Text)
+            WaitFor(Function() False, 2)
+            Assert.True(Ed.CurrentSp.Panel2Collapsed)
+            Assert.Empty(Windows.Forms.Application.OpenForms.OfType(Of PolyMsg))
+            Assert.True((Now - Start).TotalSeconds < 20)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TableDesigner_OpensANewAndAnExistingTable()
+        Using Ed = NewEditor("")
+            Ed.TSNewTable.PerformClick()
+            Dim P As PolyGrid = Ed.CurrentPolyQuery
+            Assert.Equal("Nouvelle Table", Ed.Tc.SelectedTab.Text)
+            Assert.True(P.CurrentDt.Columns.Contains("FIELDNAME"))
+            Ed.TableCreateMode("SPECIF_T")
+            P = Ed.CurrentPolyQuery
+            Assert.Equal("SPECIF_T", P.Tag)
+            Dim Id As DataRow = P.CurrentDt.Select("FIELDNAME = 'ID'").Single
+            Assert.True(CBool(Id!PRIMARYKEY) AndAlso CBool(Id!IDENTITY))
+            Assert.Equal("('A')", P.CurrentDt.Select("FIELDNAME = 'CODE'").Single!DEFAULTVALUE)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QueryAction_SavesItsParameters()
+        Dim Dt As New DataTable
+        Dt.Columns.Add("PARAMETERS")
+        Dim Dr As DataRow = Dt.Rows.Add("")
+        Using Aq As New ActionQuery
+            Aq.LoadData(Dr, Nothing)
+            Aq.Pg.CurrentDr("SQL") = "UPDATE SPECIF_T SET CODE = 'C'"
+            Aq.Pg.EventValueValidate(Aq.Pg.CurrentDr("SQL"))
+        End Using
+        Using Aq As New ActionQuery
+            Aq.LoadData(Dr, Nothing)
+            Assert.Equal("UPDATE SPECIF_T SET CODE = 'C'", Aq.Pg.CurrentDr("SQL"))
+            Assert.Equal("Exécuter", Aq.Pg.CurrentDr("TYPE"))
+        End Using
     End Sub
 End Class
