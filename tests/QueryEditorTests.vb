@@ -58,6 +58,8 @@ Public Class QueryEditorTests
         Assert.Equal("u", Rows("SELECT REPLACE(LOWER(xtype),' ',''), id FROM SysObjects WHERE name ='SPECIF_T'").Rows(0)(0))
         Assert.Equal("U ", Rows("SELECT xtype, id FROM SysObjects WHERE name ='SPECIF_T'").Rows(0)(0))
         Assert.Equal(1, Rows("SELECT NAME FROM dbo.sysobjects WHERE XTYPE  = 'V' AND Category = 0 ORDER BY 1").Rows.Count)
+        Exec("CREATE TRIGGER TG_SPECIF_T ON SPECIF_T AFTER INSERT AS BEGIN RETURN END")
+        Assert.Equal("TG_SPECIF_T", Rows("SELECT O.NAME, O.ID FROM SYSOBJECTS O INNER JOIN SYSOBJECTS OO ON O.PARENT_OBJ = OO.ID WHERE OO.NAME = 'SPECIF_T' AND O.XTYPE = 'TR'").Rows(0)(0))
         Assert.Equal(1, Rows("SELECT S.NAME, S.ID FROM SYSINDEXES S INNER JOIN SYSOBJECTS O ON S.ID = O.ID WHERE O.TYPE = 'U' AND S.ROWS > 0 AND O.NAME = 'SPECIF_T'").Rows.Count)
         Dim Id As Integer = CInt(Pd.GetDataScalar("SELECT ID FROM dbo.sysobjects WHERE NAME = 'V_SPECIF_T'", False, False, 30000))
         Assert.Contains("CREATE VIEW", CStr(Rows("SELECT DEFINITION FROM sys.sql_modules WHERE OBJECT_ID = " & Id).Rows(0)(0)))
@@ -72,11 +74,11 @@ Public Class QueryEditorTests
         Assert.Equal("@MOT", Rows("SELECT PARAMETER_NAME FROM INFORMATION_SCHEMA.PARAMETERS WHERE SPECIFIC_NAME = 'QueryGetDepedency' AND ISNULL(PARAMETER_NAME,'') <> ''").Rows(0)(0))
         Dim Dep As DataTable = Rows("EXEC QueryGetDepedency 'SPECIF_T'")
         Assert.Equal("SQL Server", Dep.Rows(0)("Type"))
-        Assert.Equal(Id, CInt(Dep.Rows(0)("__ID")))
-        Assert.Equal("V_SPECIF_T", Dep.Rows(0)("name"))
+        Assert.Equal(Id, CInt(Dep.Select("name = 'V_SPECIF_T'").Single()("__ID")))
         Exec("EXEC Sys_Optimisation 'SPECIF_T'")
         Exec("ALTER TABLE [SPECIF_T] DROP CONSTRAINT [SPECIF_T_CODE]")
         Exec("ALTER TABLE SPECIF_T ALTER COLUMN [CODE] Nvarchar(255) NOT NULL")
+        Assert.Equal(2, Rows("SELECT NAME FROM dbo.sysobjects WHERE NAME IN ('TG_SPECIF_T', 'V_SPECIF_T')").Rows.Count)
     End Sub
     <Fact>
     Public Sub TypedText_IsColouredAsSql()
@@ -152,7 +154,7 @@ Public Class QueryEditorTests
     End Sub
 
     <Fact>
-    Public Sub TableDesigner_OpensANewAndAnExistingTable()
+    Public Sub TableDesigner_OpensATableAndShapesANewColumn()
         Using Ed = NewEditor("")
             Ed.TSNewTable.PerformClick()
             Dim P As PolyGrid = Ed.CurrentPolyQuery
@@ -164,6 +166,12 @@ Public Class QueryEditorTests
             Dim Id As DataRow = P.CurrentDt.Select("FIELDNAME = 'ID'").Single
             Assert.True(CBool(Id!PRIMARYKEY) AndAlso CBool(Id!IDENTITY))
             Assert.Equal("('A')", P.CurrentDt.Select("FIELDNAME = 'CODE'").Single!DEFAULTVALUE)
+            P.CurrentDr = P.CurrentDt.Rows.Add()
+            P.CurrentDr!FIELDNAME = "code client"
+            P.CurrentDr!DATATYPE = "nvarchar(50)"
+            P.CurrentDr!IDENTITY = True
+            P.EventValueValidate(True)
+            Assert.Equal({"CODE_CLIENT", "int", "False", "True"}, {P.CurrentDr!FIELDNAME, P.CurrentDr!DATATYPE, P.CurrentDr!NULLAUTHORIZED.ToString, P.CurrentDr!__Modify__.ToString})
         End Using
     End Sub
 
