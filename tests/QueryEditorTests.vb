@@ -1,6 +1,6 @@
 Imports SQPZFunctions.Appli
 Imports Sequoia_PX_NET
-
+' The SQL editor (PolyQuery, PolyQueryEditor2, SearchReplace, ActionQuery) and its catalog queries on the SQL Server stand-in.
 ' The SQL editor (PolyQuery, PolyQueryEditor2, PolyQueryProperty, ActionQuery) on the SQL Server stand-in.
 <Collection("Database")>
 Public Class QueryEditorTests
