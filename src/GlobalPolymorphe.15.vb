@@ -556,9 +556,9 @@ Partial Public Module GlobalPolymorphe
             Else
                 If My.Computer.Keyboard.CtrlKeyDown = False Then P.Bs.Sort = ""
                 ' Holding Ctrl adds a sort key. Any earlier key on the same bracketed column is
-                ' removed and the new key goes last. For example, "[Nom] ASC,[Date] DESC" plus Nom
-                ' DESC becomes "[Date] DESC,[Nom] DESC".
-                Dim NewSort As String = "[" & P.ColumnHeaderClick.DisplayWithoutAccodance & "] " & SortMode
+                ' removed and the new key goes last. For example, "Nom ASC,Date DESC" plus Nom
+                ' DESC becomes "Date DESC,Nom DESC". Mono's BindingSource takes no [brackets].
+                Dim NewSort As String = P.ColumnHeaderClick.DisplayWithoutAccodance & " " & SortMode
 
                 If Not My.Computer.Keyboard.CtrlKeyDown = True Or P.Bs.Sort = "" Then
                     P.Bs.Sort = NewSort
@@ -566,7 +566,7 @@ Partial Public Module GlobalPolymorphe
                     Dim Z As String
                     Dim FSort As String = ""
                     For Each Z In P.Bs.Sort.Split(CChar(","))
-                        If Not Z.StartsWith(NewSort.Substring(0, NewSort.IndexOf("]") + 1)) Then FSort &= Z & ","
+                        If Not Z.StartsWith(NewSort.Substring(0, NewSort.LastIndexOf(" ") + 1)) Then FSort &= Z & ","
                     Next
 
                     If Not FSort = "" Then

@@ -588,14 +588,14 @@ Partial Public Module GlobalPolymorphe
             If DrawRowState = DrawRowType.DrawColumnTitle And P.Bs.Sort <> "" Then
                 ' The sort arrow is shown with the 1-based position of this column in the sort
                 ' list; any direction other than exactly "ASC" shows the descending icon.
-                If P.Bs.Sort.Contains("[" & Pc.FieldNameWithoutAccodance & "]") Then
+                If P.Bs.Sort.Contains(Pc.FieldNameWithoutAccodance & " ") Then
 
                     Dim Sort() As String = P.Bs.Sort.Split(",")
                     Dim SortDefinition As String
                     For i As Int16 = 0 To Sort.Length - 1
                         SortDefinition = Sort(i)
-                        If SortDefinition.StartsWith("[" & Pc.FieldNameWithoutAccodance & "]") Then
-                            SortDefinition = SortDefinition.Replace("[" & Pc.FieldNameWithoutAccodance & "]", "").Trim
+                        If SortDefinition.StartsWith(Pc.FieldNameWithoutAccodance & " ") Then
+                            SortDefinition = SortDefinition.Substring(Pc.FieldNameWithoutAccodance.Length).Trim
                             g.DrawImage(If(SortDefinition = "ASC", My.Resources.AZ, My.Resources.ZA), New Point(Pc.Left + Pc.Width - 12, Top + 2))
                             g.DrawString((i + 1).ToString, fnt, New SolidBrush(Color.Maroon), New PointF(Pc.Left + Pc.Width - 24, Top + 2))
 

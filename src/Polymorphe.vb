@@ -141,7 +141,7 @@ Public Class Polymorphe
         End If
         If XmlString <> "" Or xmlstructure IsNot Nothing Then
             '-----Initialisation des composants XML qui constitue la Mini Def
-            If Xml Is Nothing Then
+            If Xml Is Nothing And xmlstructure Is Nothing Then
                 Xml = New XmlDocument
                 Xml.LoadXml(XmlString)
                 If Xml.ChildNodes(0).SelectSingleNode("polygrid/pivots") IsNot Nothing Then _Pivot = Xml.ChildNodes(0).SelectSingleNode("polygrid/pivots").ChildNodes.Count > 0

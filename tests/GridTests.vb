@@ -1,0 +1,208 @@
+Imports System.Windows.Forms
+Imports System.Xml
+Imports Sequoia_PX_NET
+Imports SQPZFunctions.Appli
+
+' The PolyGrid control and the GlobalPolymorphe module on a table held in memory.
+<Collection("Database")>
+Public Class GridTests
+    Implements IDisposable
+
+    Private ReadOnly Frm As New Form With {.Width = 900, .Height = 500}
+    Private ReadOnly Pg As New PolyGrid With {.Dock = DockStyle.Fill}
+
+    Public Sub New()
+        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
+        If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New ToolStripStatusLabel
+        Frm.Controls.Add(Pg)
+        Frm.Show()
+        Pg.LoadData(Layout(), Articles(), True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Frm.Dispose()
+    End Sub
+
+    Private Shared Function Articles() As DataTable
+        Dim Dt As New DataTable("ARTICLE")
+        Dt.Columns.Add("ARTICLE", GetType(String))
+        Dt.Columns.Add("QTE", GetType(Int16))
+        Dt.Columns.Add("PRIX", GetType(Double))
+        Dt.Rows.Add("Vis", 10, 1.5)
+        Dt.Rows.Add("Clou", 5, 0.25)
+        Dt.Rows.Add("Boulon", 20, 2.0)
+        Dt.AcceptChanges()
+        Return Dt
+    End Function
+
+    Private Shared Function Layout() As XElement
+        Return <polygrid><columns>
+                   <column field="{ARTICLE}" title="Article" width="200"/>
+                   <column field="{QTE}" title="Quantité" width="100"/>
+                   <column field="{PRIX}" title="Prix" width="100"/>
+               </columns></polygrid>
+    End Function
+
+    Private Sub GoTo_(Row As Integer, Column As Integer)
+        Pg.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pg, Row, Column)
+        Pg.CurrentDr = Pg.Bs(Row).Row
+    End Sub
+
+    <Fact>
+    Public Sub LoadData_FromXeltLayout()
+        Dim Dt As DataTable = TablesDefinition.GetPivot
+        Dt.Rows.Add("QTE", "Quantité", "ARTICLE")
+        Pg.LoadData(App.Xelt("xPivot"), Dt)
+        Assert.Equal(1, Pg.Bs.Count)
+        Assert.Equal({"CHAMP", "DESCRIPTION", "SOURCE"}, Pg.Columns.Select(Function(c) c.FieldNameWithoutAccodance).ToArray)
+        Assert.Equal("Champ", Pg.Columns(0).Title)
+        Assert.Equal(0, Pg.CurrentCell.Row)
+    End Sub
+
+    <Fact>
+    Public Sub Sort_SetsBindingSort()
+        Pg.ColumnHeaderClick = Pg.Columns(1)
+        GlobalPolymorphe.DgOrder(Pg, "DESC")
+        Assert.Equal("QTE DESC", Pg.Bs.Sort)
+        Assert.Equal("Boulon", Pg.Bs(0)("ARTICLE"))
+    End Sub
+
+    <Fact>
+    Public Sub ComplexFilter_EtGivesAnd()
+        Dim Cf As DataTable = TablesDefinition.GetComplexFilter
+        Cf.TableName = "COMPLEX_FILTER"
+        Cf.Rows.Add("Ou", "supérieur à", "4")
+        Cf.Rows.Add("Et", "inférieur à", "15")
+        Pg.CurrentFilter.Add("QTE", Cf)
+        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
+        Assert.Equal(2, Pg.Bs.Count)
+    End Sub
+
+    <Fact>
+    Public Sub FilterBar_OperatorsPerColumnType()
+        Pg.CurrentFilter.Add("ARTICLE", "*o")
+        Pg.CurrentFilter.Add("QTE", ">= 10")
+        Pg.CurrentFilter.Add("PRIX", "<2,5")
+        Dim F As String = GlobalPolymorphe.GetFilter(Pg)
+        Assert.Contains("[QTE]>=10", F)
+        Assert.Contains("[PRIX]<2.5", F)
+        GlobalPolymorphe.SetFilter(Pg, F)
+        Assert.Equal("Boulon", Pg.Bs.Cast(Of DataRowView).Single()("ARTICLE"))
+    End Sub
+
+    <Fact>
+    Public Sub Totals_OnInt16AndDouble()
+        Pg.ViewTotal = True
+        GlobalPolymorphe.CalculatePolygridTotal(Pg)
+        Assert.Equal(35D, Pg.Columns(1).TSum)
+        Assert.Equal(3.75D, Pg.Columns(2).TSum)
+        Assert.Equal(20D, Pg.Columns(1).TMax)
+    End Sub
+
+    <Fact>
+    Public Sub ExportXls_WritesTheFile()
+        Dim Dir As String = IO.Path.Combine(Application.StartupPath, "Temp")
+        Dim Before As Integer = If(IO.Directory.Exists(Dir), IO.Directory.GetFiles(Dir, "*.xlsx").Length, 0)
+        Pg.TSExportXls.PerformClick()
+        Assert.Equal(Before + 1, IO.Directory.GetFiles(Dir, "*.xlsx").Length)
+    End Sub
+End Class
+
+' A Polymorphe screen on the MESSAGE table of the test database: the edits go through PolyData.
+<Collection("Database")>
+Public Class GridDatabaseTests
+    Implements IDisposable
+
+    Private ReadOnly Db As New TestDatabase
+    Private ReadOnly Frm As New Form With {.Width = 900, .Height = 500}
+    Private ReadOnly Pol As Polymorphe
+
+    Private Const Head As String = "<head><sql>SELECT ID, UTILISATEUR, MESSAGE, CREATEUR FROM MESSAGE ORDER BY ID</sql><tablemain>MESSAGE</tablemain><primarykey>ID</primarykey></head>"
+
+    Public Sub New()
+        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
+        If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New ToolStripStatusLabel
+        GlobalFunctions.Pold = Db.Pd
+        Db.Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE, CREATEUR) VALUES ('dbo', 'Bonjour', 'Paul'), ('dbo', 'Salut', NULL)")
+        Pol = New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Fill}
+        Frm.Controls.Add(Pol)
+        Frm.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Frm.Dispose()
+        GlobalFunctions.Pold = Nothing
+        Db.Dispose()
+    End Sub
+
+    Private Sub Build(Columns As String)
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe>" & Head & "<polygrid><columns>" & Columns & "</columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+    End Sub
+
+    Private Sub EditMessage(Row As Integer, Value As String)
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, Row, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(Row).Row
+        GlobalPolymorphe.EditCell(Pol.Gr, Value.Substring(0, 1))
+        Assert.NotNull(Pol.Gr.Txt)
+        GlobalPolymorphe.ValueValidate(Pol.Gr, Value)
+    End Sub
+
+    Private Function Messages() As String
+        Return String.Join(",", Db.Pd.GetDataQuery("SELECT MESSAGE FROM MESSAGE ORDER BY ID", "").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+    End Function
+
+    <Fact>
+    Public Sub EditCell_ValueValidate_SavesThroughPolyData()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Assert.Equal(2, Pol.Gr.Bs.Count)
+        EditMessage(0, "Au revoir")
+        Assert.Equal("Au revoir,Salut", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub Undo_RestoresTheSavedValue()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        EditMessage(1, "Adieu")
+        Pol.Gr.TSUndo.PerformClick()
+        Assert.Equal("Bonjour,Salut", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub InsertRow_SavedOnFirstValidatedCell()
+        Build("<column field=""{MESSAGE}"" /><column field=""{UTILISATEUR}"" />")
+        GlobalPolymorphe.InitNewDatarow(Pol.Gr)
+        Assert.Equal(DataRowState.Detached, Pol.Gr.CurrentDr.RowState)
+        GlobalPolymorphe.ValueValidate(Pol.Gr, "Nouveau")
+        Assert.Equal("Bonjour,Salut,Nouveau", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub CopyPaste_CellToCell()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
+        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, False))
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 1, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
+        GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
+        GlobalPolymorphe.PasteData(Pol.Gr)
+        Assert.Equal("Bonjour,Bonjour", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub Pivot_OneColumnPerValue_NullMakesNone()
+        Dim Xml As String = "<polymorphe><head><sql>SELECT UTILISATEUR, CREATEUR, MESSAGE FROM MESSAGE</sql><tablemain /></head>" &
+            "<polygrid><pivots><CREATEUR mappage=""MESSAGE"" /></pivots><columns><column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" pivot=""CREATEUR"" /></columns></polygrid><polyrows /></polymorphe>"
+        Dim Cmd As String = "INSERT POLYMORPHE3(ID, XML) VALUES ('TEST_PIVOT', '" & Xml & "')"
+        Db.Pd.ExecuteQuery(Cmd)
+        Dim Pv As New Polymorphe("TEST_PIVOT") With {.Dock = DockStyle.Fill}
+        Frm.Controls.Add(Pv)
+        Pv.Build("TEST_PIVOT", "", Nothing, "Pivot", "", True, True, True, False, False, False, False, False)
+        Assert.Equal(1, Pv.Gr.Bs.Count)
+        Assert.Equal("Bonjour", Pv.Gr.Bs(0)("@@Paul@@MESSAGE"))
+        Assert.Equal({"UTILISATEUR", "@@Paul@@MESSAGE"}, Pv.Gr.Columns.Select(Function(c) c.FieldNameWithoutAccodance).ToArray)
+    End Sub
+End Class
