@@ -91,6 +91,15 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub FilterPopup_Int16GetsNumericOperators()
+        Using Pf As New PolyFilter
+            Pf.LoadDataFilter(Pg.CurrentDt.Columns("QTE"), Nothing)
+            Dim Condition As PolyCellStructure = Pf.Pg.Columns.Single(Function(c) c.FieldNameWithoutAccodance = "CONDITION")
+            Assert.StartsWith("LIST:Egal à;Supérieur à", CType(Condition.Xml.SelectSingleNode("list"), XmlElement).GetAttribute("sql"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Totals_OnInt16AndDouble()
         Pg.ViewTotal = True
         GlobalPolymorphe.CalculatePolygridTotal(Pg)
