@@ -28,9 +28,11 @@ Public Class GridTests
         Dt.Columns.Add("ARTICLE", GetType(String))
         Dt.Columns.Add("QTE", GetType(Int16))
         Dt.Columns.Add("PRIX", GetType(Double))
-        Dt.Rows.Add("Vis", 10, 1.5)
-        Dt.Rows.Add("Clou", 5, 0.25)
-        Dt.Rows.Add("Boulon", 20, 2.0)
+        Dt.Columns.Add("LIVRAISON", GetType(Date))
+        Dt.Columns.Add("ACTIF", GetType(Boolean))
+        Dt.Rows.Add("Vis", 10, 1.5, New Date(2026, 3, 2, 10, 30, 0), True)
+        Dt.Rows.Add("Clou", 5, 0.25, New Date(2026, 12, 31), False)
+        Dt.Rows.Add("Boulon", 20, 2.0, New Date(2026, 12, 31, 8, 0, 0), True)
         Dt.AcceptChanges()
         Return Dt
     End Function
@@ -40,6 +42,8 @@ Public Class GridTests
                    <column field="{ARTICLE}" title="Article" width="200"/>
                    <column field="{QTE}" title="Quantité" width="100"/>
                    <column field="{PRIX}" title="Prix" width="100"/>
+                   <column field="{LIVRAISON}" title="Livraison" width="100"/>
+                   <column field="{ACTIF}" title="Actif" width="50"/>
                </columns></polygrid>
     End Function
 
@@ -80,9 +84,13 @@ Public Class GridTests
 
     <Fact>
     Public Sub FilterBar_OperatorsPerColumnType()
+        Pg.CurrentFilter.Add("LIVRAISON", "31/12/2026")
+        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
+        Assert.Equal(2, Pg.Bs.Count)
         Pg.CurrentFilter.Add("ARTICLE", "*o")
         Pg.CurrentFilter.Add("QTE", ">= 10")
         Pg.CurrentFilter.Add("PRIX", "<2,5")
+        Pg.CurrentFilter.Add("ACTIF", "1")
         Dim F As String = GlobalPolymorphe.GetFilter(Pg)
         Assert.Contains("[QTE]>=10", F)
         Assert.Contains("[PRIX]<2.5", F)
