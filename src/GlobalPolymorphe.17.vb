@@ -184,7 +184,8 @@ Partial Public Module GlobalPolymorphe
             Ld.Add(Dv.Row)
         Next
 
-        Return PolymorpheFunctions.GetDedoubleValue(Ld, FieldName)
+        GetDedoubleValue = PolymorpheFunctions.GetDedoubleValue(Ld, FieldName)
+        GetDedoubleValue.Columns.Add("SELECTED", GetType(Boolean))
     End Function
 
     Public Function GetActionImage() As DataTable

@@ -141,7 +141,7 @@ Public Class GridDatabaseTests
         If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New ToolStripStatusLabel
         GlobalFunctions.Pold = Db.Pd
         Db.Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE, CREATEUR) VALUES ('dbo', 'Bonjour', 'Paul'), ('dbo', 'Salut', NULL)")
-        Pol = New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Fill}
+        Pol = New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Fill, .Idp = "TEST_MSG"}
         Frm.Controls.Add(Pol)
         Frm.Show()
     End Sub
@@ -207,6 +207,30 @@ Public Class GridDatabaseTests
         GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
         GlobalPolymorphe.PasteData(Pol.Gr)
         Assert.Equal("Bonjour,Bonjour", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub ValueListFilter_SavedAndRestored()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Using Pf As New PolyFilter
+            Pf.LoadDataDedoubl(Pol.Gr.Bs, "MESSAGE", Nothing, False)
+            Pf.Dt.Rows.Cast(Of DataRow).Single(Function(r) r(0) = "Salut")("SELECTED") = True
+            Pol.Gr.CurrentFilter.Add("MESSAGE", Pf.Dt)
+        End Using
+        Using Save As New ParamFilter
+            Save.Init(Pol.Gr, True)
+            Save.Show()
+            Save.TxtTitle.Text = "Saluts"
+            Save.BtnApply.PerformClick()
+        End Using
+        Pol.Gr.CurrentFilter.Clear()
+        Using Restore As New ParamFilter
+            Restore.Init(Pol.Gr, False)
+            Restore.Show()
+            Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Rows(0)
+            Restore.BtnApply.PerformClick()
+        End Using
+        Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
     End Sub
 
     <Fact>
