@@ -356,7 +356,7 @@ Partial Public Class PolyGrid
 
     Private Sub PolyGrid_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown
         ' The grid is made current before mouse handling, so the shared state points here.
-        If GlobalFunctions.Pols.CurrentPolyGrid IsNot Me Then PolyGrid_Enter(sender, New EventArgs())
+        If GlobalFunctions.Pols?.CurrentPolyGrid IsNot Me Then PolyGrid_Enter(sender, New EventArgs())
         GlobalPolymorphe.PolyGrid_MouseDown(Me, e)
     End Sub
 
