@@ -1,0 +1,59 @@
+Imports System.Xml
+Imports SQPZFunctions.Appli
+Imports Sequoia_PX_NET
+
+' The start path: connection dialog, schema, main menu bar.
+<Collection("Database")>
+Public Class StartTests
+    Implements IDisposable
+
+    Private ReadOnly Db As New TestDatabase
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalFunctions.Pols = Nothing
+        GlobalFunctions.Pold = Nothing
+        Db.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub Init_LoadsTheGeneralMenuIntoPMnu()
+        Db.Pd.ExecuteQuery("UPDATE POLYMENU3 SET XML = '<polymenus><actions title=""Tiers"" /></polymenus>' WHERE ID = 'General'")
+        GlobalFunctions.Pold = Db.Pd
+        Using P As New Polymorphes
+            GlobalFunctions.Pols = P
+            P.Init()
+            Assert.Equal("General", P.PMnu.Id)
+            Assert.Equal("Tiers", P.PMnu.DtMenu.Rows.Cast(Of DataRow).Single()("TITLE"))
+            Assert.Equal("XD", GlobalFunctions.DtXD.Rows(0)("ID"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Connect_RemembersTheConnectionFirst()
+        Using Pc As New PolyConnect
+            Assert.True(Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1"))
+        End Using
+        Assert.Equal("dbo", General.Pold.Username)
+        Using Pc As New PolyConnect
+            Assert.Equal({"127.0.0.1", "SQPX_TEST", "sa", "False"}, Pc.Connections(0))
+            Assert.Equal("sa", Pc.TxtUser.Text)
+            Assert.Equal("", Pc.TxtPwd.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadData_BuildsOneButtonPerEntryAndShortCutRunsIt()
+        Db.Pd.ExecuteQuery("INSERT POLYMENU3(ID, XML) SELECT 'Ventes', '<polymenus><actions title=""&amp;Factures"" /><actions title=""Devis""><subactions /></actions></polymenus>'")
+        Using M As New PolyMenu
+            Dim Run As New List(Of String)
+            AddHandler M.Action, Sub(X As XmlElement, Origin As String) Run.Add(X.GetAttribute("title"))
+            M.LoadData("Ventes", Nothing, True, True)
+            Assert.Equal(2, M.MenuCount)
+            Assert.Equal({"&Factures", "Devis"}, M.Controls.OfType(Of Windows.Forms.Button).Select(Function(B) B.Text))
+            Assert.True(M.ShortCut("F"))
+            Assert.Equal({"&Factures"}, Run)
+            Assert.False(M.ShortCut("X"))
+        End Using
+    End Sub
+
+End Class
