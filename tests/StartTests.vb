@@ -12,6 +12,7 @@ Public Class StartTests
     Public Sub Dispose() Implements IDisposable.Dispose
         GlobalFunctions.Pols = Nothing
         GlobalFunctions.Pold = Nothing
+        App.Config = Nothing
         Db.Dispose()
     End Sub
 
@@ -30,15 +31,23 @@ Public Class StartTests
 
     <Fact>
     Public Sub Connect_RemembersTheConnectionFirst()
-        Using Pc As New PolyConnect
-            Assert.True(Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1"))
-        End Using
-        Assert.Equal("dbo", General.Pold.Username)
-        Using Pc As New PolyConnect
-            Assert.Equal({"127.0.0.1", "SQPX_TEST", "sa", "False"}, Pc.Connections(0))
-            Assert.Equal("sa", Pc.TxtUser.Text)
-            Assert.Equal("", Pc.TxtPwd.Text)
-        End Using
+        ' The local configuration goes to the test folder, not to the user's.
+        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+        Try
+            Using Pc As New PolyConnect
+                Assert.True(Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1"))
+            End Using
+            Assert.Equal("dbo", General.Pold.Username)
+            App.Config = Nothing
+            Using Pc As New PolyConnect
+                Assert.Equal({"127.0.0.1", "SQPX_TEST", "sa", "False"}, Pc.Connections(0))
+                Assert.Equal("sa", Pc.TxtUser.Text)
+                Assert.Equal("", Pc.TxtPwd.Text)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
+        End Try
     End Sub
 
     <Fact>
