@@ -1,4 +1,7 @@
 Imports Sequoia_PX_NET
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Drawing
 Imports System.Reflection
 Imports System.Xml
 Imports SQPZFunctions.Appli
@@ -92,5 +95,75 @@ Public Class ActionTests
         F.Close()
         Assert.Equal("CHAMP_TEST.SPECIF_REMISE_CLIENT", Added)
         Assert.NotNull(Db.Pd.GetDataQuery("SELECT SPECIF_REMISE_CLIENT FROM CHAMP_TEST"))
+    End Sub
+
+    <Fact>
+    Public Sub MailActionSendsThroughTheLocalSmtpServer()
+        Dim L As New TcpListener(IPAddress.Loopback, 0)
+        L.Start()
+        Dim Received As String = ""
+        Dim Server = Task.Run(
+            Sub()
+                Using C = L.AcceptTcpClient, S = C.GetStream, R As New IO.StreamReader(S), Wr As New IO.StreamWriter(S) With {.AutoFlush = True, .NewLine = vbCrLf}
+                    Wr.WriteLine("220 localhost")
+                    Dim InData As Boolean = False
+                    Do
+                        Dim Line As String = R.ReadLine
+                        If Line Is Nothing Then Exit Do
+                        Received &= Line & vbLf
+                        If InData Then
+                            If Line = "." Then InData = False : Wr.WriteLine("250 OK")
+                        ElseIf Line.StartsWith("DATA") Then
+                            InData = True : Wr.WriteLine("354 go")
+                        ElseIf Line.StartsWith("QUIT") Then
+                            Wr.WriteLine("221 bye") : Exit Do
+                        Else
+                            Wr.WriteLine("250 OK")
+                        End If
+                    Loop
+                End Using
+            End Sub)
+        Db.Pd.ExecuteQuery("DELETE SMTP; DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Messagerie smtp Obligatoire'")
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & CType(L.LocalEndpoint, IPEndPoint).Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Dim Dr As DataRow = ActionRow("Mail")
+        Dim Ed As New ActionMail
+        Ed.LoadData(Dr, Nothing)
+        Ed.Pg.CurrentDr("MAIL_AD") = "client@exemple.fr"
+        Ed.Pg.CurrentDr("MAIL_SUBJECT") = "Relance"
+        Ed.Pg.CurrentDr("MAIL_BODY") = "Merci de régler la facture."
+        Ed.Pg.CurrentDr("MAIL_DIRECTSEND") = True
+        Save(Ed)
+        Run(Dr)
+        Server.Wait(10000)
+        L.Stop()
+        Assert.Contains("RCPT TO:<client@exemple.fr>", Received)
+        Assert.Contains("Subject: Relance", Received)
+    End Sub
+
+    <Fact>
+    Public Sub PlanningDrawsTheLoadedTasks()
+        Dim Tasks As New DataTable("PLANNING_TACHES")
+        Tasks.Columns.Add("PLANNING") : Tasks.Columns.Add("TACHE") : Tasks.Columns.Add("RESSOURCE")
+        Tasks.Columns.Add("DEBUT", GetType(Date)) : Tasks.Columns.Add("FIN", GetType(Date))
+        Dim Monday As New Date(2026, 12, 14)
+        Tasks.Rows.Add("P1", "Montage", "Atelier", Monday.AddHours(9), Monday.AddDays(1).AddHours(12))
+        Tasks.Rows.Add("P2", "Autre", "Bureau", Monday.AddHours(9), Monday.AddHours(12))
+        Dim F As New Planning(Nothing, "P1")
+        F.Pp.Init(Monday, 1, True, "8;18", Tasks)
+        Assert.Equal(Monday.AddDays(6), F.Pp.EndDate)
+        Using B As New Bitmap(800, 400), G As Graphics = Graphics.FromImage(B)
+            G.Clear(Color.White)
+            Dim W As Single = F.Pp.Print(G, 800, 400, Monday, Monday.AddDays(7))
+            Assert.InRange(W, 1, 800)
+            Dim Bar As Integer = 0
+            For X = 0 To B.Width - 1 Step 2
+                For Y = 0 To B.Height - 1 Step 2
+                    If B.GetPixel(X, Y).ToArgb = Color.LightSteelBlue.ToArgb Then Bar += 1
+                Next
+            Next
+            Assert.True(Bar > 0)
+        End Using
+        F.Dispose()
     End Sub
 End Class
