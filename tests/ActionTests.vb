@@ -3,6 +3,9 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Drawing
 Imports System.Reflection
+Imports ClosedXML.Excel
+Imports DocumentFormat.OpenXml.Packaging
+Imports W = DocumentFormat.OpenXml.Wordprocessing
 Imports System.Xml
 Imports SQPZFunctions.Appli
 
@@ -165,5 +168,74 @@ Public Class ActionTests
             Assert.True(Bar > 0)
         End Using
         F.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub XlsLinkFillsTheTemplateCells()
+        Dim Tpl As String = IO.Path.Combine(Db.Folder, "modele.xlsx")
+        Using Wb As New XLWorkbook
+            Wb.AddWorksheet("Devis").Cell("A1").Value = "Client"
+            Wb.SaveAs(Tpl)
+        End Using
+        Dim Dr As DataRow = ActionRow("Fusion Excel")
+        Dim Ed As New ActionXlsLink
+        Ed.LoadData(Dr, Nothing)
+        Ed.PgParam.CurrentDr("TEMPLATE") = Tpl
+        Ed.PgParam.CurrentDr("OUTPUT") = IO.Path.Combine(Db.Folder, "devis.xlsx")
+        Ed.PgParam.CurrentDr("SQL") = "SELECT 'Alice' NOM, 12.5 MONTANT"
+        Ed.PgParam.CurrentDr("OPEN") = False
+        Ed.PgLink.CurrentDt.Rows.Add("B1", "NOM")
+        Ed.PgLink.CurrentDt.Rows.Add("B2", "MONTANT")
+        Save(Ed)
+        Run(Dr)
+        Using Wb As New XLWorkbook(IO.Path.Combine(Db.Folder, "devis.xlsx"))
+            Assert.Equal("Alice", Wb.Worksheet("Devis").Cell("B1").GetString)
+            Assert.Equal(12.5, Wb.Worksheet("Devis").Cell("B2").GetDouble)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenXmlMergeWritesOnePagePerRow()
+        Dim Tpl As String = IO.Path.Combine(Db.Folder, "lettre.docx")
+        Using Doc = WordprocessingDocument.Create(Tpl, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart.Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("Bonjour {NOM}")))))
+        End Using
+        Dim Dr As DataRow = ActionRow("Publipostage")
+        Dim Ed As New ActionOpenXml
+        Ed.LoadData(Dr, Nothing)
+        Ed.TxtHyperlink.Text = Tpl
+        Ed.TxtQuery.Text = "SELECT 'Alice' NOM UNION ALL SELECT 'Bob'"
+        Ed.TxtFileName.Text = IO.Path.Combine(Db.Folder, "lettres.docx")
+        Ed.Ch_DontOpen.Checked = True
+        Run(Dr)
+        Using Doc = WordprocessingDocument.Open(IO.Path.Combine(Db.Folder, "lettres.docx"), False)
+            Assert.Contains("Bonjour Alice", Doc.MainDocumentPart.Document.Body.InnerText)
+            Assert.Contains("Bonjour Bob", Doc.MainDocumentPart.Document.Body.InnerText)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ArticleIsDuplicatedUnderTheProposedCode()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('VIS', 'Vis inox')")
+        Db.Pd.ExecuteQuery("CREATE PROCEDURE Duplique_Article @ARTICLE_BASE NVARCHAR(50), @ARTICLE NVARCHAR(50), @TARIF BIT, @NOMENCLATURE BIT, @DESIGNATION NVARCHAR(255), @CONFIG BIT, @INDICE BIT AS INSERT ARTICLE (ARTICLE, DESIGNATION, CONFIGURABLE_BASE) SELECT @ARTICLE, @DESIGNATION, ARTICLE FROM ARTICLE WHERE ARTICLE = @ARTICLE_BASE")
+        Dim F As New Duplique_Article
+        F.LoadData("VIS")
+        Assert.Equal("VIS-1", F.TxtArticle.Text)
+        F.Show()
+        F.BtnValider.PerformClick()
+        F.Close()
+        Assert.Equal("Vis inox", Db.Pd.GetDataScalar("SELECT DESIGNATION FROM ARTICLE WHERE ARTICLE = 'VIS-1' AND CONFIGURABLE_BASE = 'VIS'"))
+    End Sub
+
+    <Fact>
+    Public Sub BarcodeScanRunsTheProcedure()
+        Db.Pd.ExecuteQuery("CREATE TABLE SCAN_TEST (CB NVARCHAR(50))")
+        Db.Pd.ExecuteQuery("CREATE PROCEDURE Flash_Test @CB NVARCHAR(50) AS BEGIN INSERT SCAN_TEST (CB) VALUES (@CB); SELECT 'Lu : ' + @CB END")
+        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
+        Dim F As New FlashCB(FlashCB.TypeFlash.CbOnly) With {.ExecProcedure = "Flash_Test", .ControlFunction = "", .RefreshAllData = "false"}
+        F.Txt_CB.Text = "3012345678901"
+        GetType(FlashCB).GetMethod("Txt_CB_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Txt_CB, New Windows.Forms.KeyEventArgs(Windows.Forms.Keys.Enter)})
+        Assert.Equal("Lu : 3012345678901", F.Lbl_Infos.Text)
+        Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM SCAN_TEST WHERE CB = '3012345678901'")))
     End Sub
 End Class
