@@ -18,6 +18,9 @@ Public Class ActionTests
     Public Sub New(Db As TestDatabase)
         Me.Db = Db
         GlobalFunctions.Pold = Db.Pd
+        ' The main window's status bar labels.
+        If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
+        If GlobalFunctions.StOperations Is Nothing Then GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
         Environment.SetEnvironmentVariable("OUTLOOK_STUB_FOLDER", IO.Path.Combine(Db.Folder, "outlook"))
     End Sub
 
@@ -237,5 +240,20 @@ Public Class ActionTests
         GetType(FlashCB).GetMethod("Txt_CB_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Txt_CB, New Windows.Forms.KeyEventArgs(Windows.Forms.Keys.Enter)})
         Assert.Equal("Lu : 3012345678901", F.Lbl_Infos.Text)
         Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM SCAN_TEST WHERE CB = '3012345678901'")))
+    End Sub
+
+    <Fact>
+    Public Sub PolymorpheActionOpensTheView()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('ECROU', 'Ecrou M8')")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Articles', '<polymorphe><head><sql>SELECT ARTICLE, DESIGNATION FROM ARTICLE</sql><tablemain>ARTICLE</tablemain><primarykey>ARTICLE</primarykey></head><polygrid><columns><column field=""{ARTICLE}"" title=""Article""/><column field=""{DESIGNATION}"" title=""Désignation""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe")
+        Dim Ed As New ActionPolymorphe
+        Ed.LoadData(Dr, Nothing)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = "Articles"
+        Ed.Pg.CurrentDr("FILTER") = "ARTICLE = 'ECROU'"
+        Save(Ed)
+        Dim P As Polymorphes = Run(Dr)
+        Assert.Equal("Articles", P.CurrentPol.Id)
+        Assert.Equal("Ecrou M8", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("DESIGNATION"))
     End Sub
 End Class
