@@ -242,18 +242,43 @@ Public Class ActionTests
         Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM SCAN_TEST WHERE CB = '3012345678901'")))
     End Sub
 
-    <Fact>
-    Public Sub PolymorpheActionOpensTheView()
-        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('ECROU', 'Ecrou M8')")
+    ' Opens view Articles on one article through a "Polymorphe" step saved by its editor.
+    Private Function OpenArticle(Article As String) As Polymorphes
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('" & Article & "', 'Article " & Article & "')")
+        Db.Pd.ExecuteQuery("DELETE POLYMORPHE3 WHERE ID = 'Articles'")
         Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Articles', '<polymorphe><head><sql>SELECT ARTICLE, DESIGNATION FROM ARTICLE</sql><tablemain>ARTICLE</tablemain><primarykey>ARTICLE</primarykey></head><polygrid><columns><column field=""{ARTICLE}"" title=""Article""/><column field=""{DESIGNATION}"" title=""Désignation""/></columns></polygrid><polyrows /></polymorphe>')")
         Dim Dr As DataRow = ActionRow("Polymorphe")
         Dim Ed As New ActionPolymorphe
         Ed.LoadData(Dr, Nothing)
         Ed.Pg.CurrentDr("POLYMORPHEID") = "Articles"
-        Ed.Pg.CurrentDr("FILTER") = "ARTICLE = 'ECROU'"
+        Ed.Pg.CurrentDr("FILTER") = "ARTICLE = '" & Article & "'"
+        Save(Ed)
+        Return Run(Dr)
+    End Function
+
+    <Fact>
+    Public Sub PolymorpheActionOpensTheView()
+        Dim P As Polymorphes = OpenArticle("ECROU")
+        Assert.Equal("Articles", P.CurrentPol.Id)
+        Assert.Equal("Article ECROU", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("DESIGNATION"))
+    End Sub
+
+    <Fact>
+    Public Sub SecondaryPolymorpheOpensTheLinkedRows()
+        Dim Main As Polymorphes = OpenArticle("RONDELLE")
+        Db.Pd.ExecuteQuery("CREATE TABLE TARIF_TEST (ID INT PRIMARY KEY, ARTICLE NVARCHAR(50), PRIX DECIMAL(18,2))")
+        Db.Pd.ExecuteQuery("INSERT TARIF_TEST VALUES (1, 'RONDELLE', 0.5), (2, 'AUTRE', 9)")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Tarifs', '<polymorphe><head><sql>SELECT ID, ARTICLE, PRIX FROM TARIF_TEST</sql><tablemain>TARIF_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ARTICLE}""/><column field=""{PRIX}""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
+        Dr("PARAMETERS") = "¥"
+        Dim Ed As New ActionPolymorpheSec
+        Ed.LoadData(Dr, Main.CurrentPolyGrid)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = "Tarifs"
+        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
         Save(Ed)
         Dim P As Polymorphes = Run(Dr)
-        Assert.Equal("Articles", P.CurrentPol.Id)
-        Assert.Equal("Ecrou M8", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("DESIGNATION"))
+        Assert.Contains("ARTICLE¶ARTICLE", Dr("PARAMETERS"))
+        Assert.Equal("Tarifs", P.CurrentPol.Id)
+        Assert.Equal(0.5D, P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("PRIX"))
     End Sub
 End Class
