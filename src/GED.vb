@@ -423,7 +423,7 @@ Public Class GED
     Private Sub PasteFiles(Files() As String)
         Dim PathCible As String
         For Each PathSource As String In Files
-            PathCible = DirActive & "\" & PathSource.Substring(PathSource.LastIndexOf("\") + 1)
+            PathCible = Path.Combine(DirActive, Path.GetFileName(PathSource))
             If Directory.Exists(PathCible) Then
                 Me.TopMost = False
                 If PolyMessage("Attention, vous avez un répertoire qui porte le même nom," _
@@ -458,7 +458,7 @@ Public Class GED
                     My.Computer.FileSystem.CopyDirectory(PathSource, PathCible, False)
                 Else
                     ' Recreates DirActive if it is missing, so the copy has somewhere to go.
-                    If Not Directory.Exists(PathCible.Substring(0, PathCible.LastIndexOf("\"))) Then Directory.CreateDirectory(PathCible.Substring(0, PathCible.LastIndexOf("\")))
+                    If Not Directory.Exists(DirActive) Then Directory.CreateDirectory(DirActive)
                     File.Copy(PathSource, PathCible, False)
                 End If
 
@@ -486,8 +486,8 @@ Public Class GED
     Friend Sub Pg_GedRefresh() Handles Pg.GedRefresh
         ' The cell is restored by row and column index after the reload, so it can land on another
         ' item when the list has changed.
-        Dim C As Short = CShort(Pg.CurrentCell.Column)
-        Dim L As Short = CShort(Pg.CurrentCell.Row)
+        Dim C As Short = CShort(If(Pg.CurrentCell?.Column, 0))
+        Dim L As Short = CShort(If(Pg.CurrentCell?.Row, 0))
         AddFiles(DirActive, 0)
         Pg.CurrentCell = GetCellByRowColum(Pg, L, C)
         Pg.Refresh()

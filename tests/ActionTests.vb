@@ -281,4 +281,19 @@ Public Class ActionTests
         Assert.Equal("Tarifs", P.CurrentPol.Id)
         Assert.Equal(0.5D, P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("PRIX"))
     End Sub
+
+    <Fact>
+    Public Sub GedStoresAndListsAFile()
+        Db.Pd.ExecuteQuery("DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Chemin_GED'")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Chemin_GED', '" & IO.Path.Combine(Db.Folder, "ged") & "')")
+        OpenArticle("CLOU")
+        Dim Doc As String = IO.Path.Combine(Db.Folder, "plan.txt")
+        IO.File.WriteAllText(Doc, "plan")
+        Dim G As New GED
+        G.LoadData(True)
+        G.DragDropEvent(New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(Windows.Forms.DataFormats.FileDrop, {Doc}), 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy))
+        Assert.True(IO.File.Exists(IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "CLOU", "plan.txt")))
+        Assert.Contains("plan", G.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("NOM").ToString))
+        G.Dispose()
+    End Sub
 End Class
