@@ -296,4 +296,22 @@ Public Class ActionTests
         Assert.Contains("plan", G.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("NOM").ToString))
         G.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub ConfiguratorSavesTheAnswers()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
+        Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('PORTE', 1)")
+        Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui')")
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", 'Vitrée', MAX(ID) FROM ARTICLE_CONFIGURABLE")
+        Dim F As New Configurateur
+        F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
+        F.Show()
+        F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
+        F.BtnOk.PerformClick()
+        F.Close()
+        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin)
+        Assert.Equal("True", Dt.Rows(0)("VALEUR"))
+        Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
+    End Sub
 End Class
