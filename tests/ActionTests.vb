@@ -148,20 +148,25 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub PlanningDrawsTheLoadedTasks()
-        Dim Tasks As New DataTable("PLANNING_TACHES")
-        Tasks.Columns.Add("PLANNING") : Tasks.Columns.Add("TACHE") : Tasks.Columns.Add("RESSOURCE")
-        Tasks.Columns.Add("DEBUT", GetType(Date)) : Tasks.Columns.Add("FIN", GetType(Date))
+    Public Sub PlanningLoadsTheTasksAndPrintsThem()
         Dim Monday As New Date(2026, 12, 14)
-        Tasks.Rows.Add("P1", "Montage", "Atelier", Monday.AddHours(9), Monday.AddDays(1).AddHours(12))
-        Tasks.Rows.Add("P2", "Autre", "Bureau", Monday.AddHours(9), Monday.AddHours(12))
-        Dim F As New Planning(Nothing, "P1")
-        F.Pp.Init(Monday, 1, True, "8;18", Tasks)
+        Db.Pd.ExecuteQuery("CREATE TABLE PLANNING_TACHES (ID INT PRIMARY KEY, PLANNING NVARCHAR(255), TACHE NVARCHAR(255), RESSOURCE NVARCHAR(255), DEBUT DATETIME, FIN DATETIME)")
+        Db.Pd.ExecuteQuery("INSERT PLANNING_TACHES VALUES (1, 'P1', 'Montage', 'Atelier', '2026-12-14 09:00:00', '2026-12-15 12:00:00')")
+        Db.Pd.ExecuteQuery("INSERT PLANNING_PLANNINGS (PLANNING, HORIZON, VOIR_WEEKEND, PLAGE_VISIBLE) VALUES ('P1', 1, 0, '8;18')")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Taches', '<polymorphe><head><sql>SELECT * FROM PLANNING_TACHES</sql><tablemain>PLANNING_TACHES</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{TACHE}""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe")
+        Dr("PARAMETERS") = "Taches¶"
+        Run(Dr)
+        GlobalFunctions.Plannings = New List(Of Planning)
+        Dr = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "PolyPlanning¥Date¶String¶" & Monday.ToString("dd/MM/yyyy")
+        Run(Dr)
+        Dim F As Planning = GlobalFunctions.Plannings.Single
+        Assert.Equal("P1", F.Id)
         Assert.Equal(Monday.AddDays(6), F.Pp.EndDate)
         Using B As New Bitmap(800, 400), G As Graphics = Graphics.FromImage(B)
             G.Clear(Color.White)
-            Dim W As Single = F.Pp.Print(G, 800, 400, Monday, Monday.AddDays(7))
-            Assert.InRange(W, 1, 800)
+            Assert.InRange(F.Pp.Print(G, 800, 400, Monday, Monday.AddDays(7)), 1, 800)
             Dim Bar As Integer = 0
             For X = 0 To B.Width - 1 Step 2
                 For Y = 0 To B.Height - 1 Step 2
@@ -170,7 +175,7 @@ Public Class ActionTests
             Next
             Assert.True(Bar > 0)
         End Using
-        F.Dispose()
+        F.Close()
     End Sub
 
     <Fact>
