@@ -319,4 +319,13 @@ Public Class ActionTests
         Assert.Equal("True", Dt.Rows(0)("VALEUR"))
         Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
     End Sub
+
+    <Fact>
+    Public Sub StandardFunctionCreatesAnOutlookAppointment()
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "Outlook_CreateAppointment¥" & String.Join("¦", {"14/12/2026 10:00", "14/12/2026 11:00", "False", "60", "Visite chantier", "1", "Lyon", "", "Relevé des cotes", "False", ""}.Select(Function(v, i) "P" & i & "¶String¶" & v))
+        Run(Dr)
+        Dim Saved As String = IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook"), "*", IO.SearchOption.AllDirectories).Single
+        Assert.Contains("Visite chantier", IO.File.ReadAllText(Saved))
+    End Sub
 End Class
