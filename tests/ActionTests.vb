@@ -149,9 +149,9 @@ Public Class ActionTests
 
     <Fact>
     Public Sub PlanningLoadsTheTasksAndPrintsThem()
-        Dim Monday As New Date(2026, 12, 14)
+        Dim Monday As Date = Date.Today.AddDays(1 - Date.Today.DayOfWeek)
         Db.Pd.ExecuteQuery("CREATE TABLE PLANNING_TACHES (ID INT PRIMARY KEY, PLANNING NVARCHAR(255), TACHE NVARCHAR(255), RESSOURCE NVARCHAR(255), DEBUT DATETIME, FIN DATETIME)")
-        Db.Pd.ExecuteQuery("INSERT PLANNING_TACHES VALUES (1, 'P1', 'Montage', 'Atelier', '2026-12-14 09:00:00', '2026-12-15 12:00:00')")
+        Db.Pd.ExecuteQuery("INSERT PLANNING_TACHES VALUES (1, 'P1', 'Montage', 'Atelier', '" & Monday.AddHours(9).ToString("yyyy-MM-dd HH:mm:ss") & "', '" & Monday.AddDays(1).AddHours(12).ToString("yyyy-MM-dd HH:mm:ss") & "')")
         Db.Pd.ExecuteQuery("INSERT PLANNING_PLANNINGS (PLANNING, HORIZON, VOIR_WEEKEND, PLAGE_VISIBLE) VALUES ('P1', 1, 0, '8;18')")
         Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Taches', '<polymorphe><head><sql>SELECT * FROM PLANNING_TACHES</sql><tablemain>PLANNING_TACHES</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{TACHE}""/></columns></polygrid><polyrows /></polymorphe>')")
         Dim Dr As DataRow = ActionRow("Polymorphe")
@@ -174,6 +174,10 @@ Public Class ActionTests
                 Next
             Next
             Assert.True(Bar > 0)
+        End Using
+        Using P As New PrintPlanning
+            P.LoadData(F.Pp)
+            Assert.StartsWith("Du " & Monday.ToString("dd/MM/yy"), P.LblDates.Text)
         End Using
         F.Close()
     End Sub
