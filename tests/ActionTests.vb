@@ -332,4 +332,16 @@ Public Class ActionTests
         Dim Saved As String = IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook"), "*", IO.SearchOption.AllDirectories).Single
         Assert.Contains("Visite chantier", IO.File.ReadAllText(Saved))
     End Sub
+
+    <Fact>
+    Public Sub InactiveStepIsSkippedAndQuitConditionStopsTheList()
+        Dim F As String = IO.Path.Combine(Db.Folder, "inactif.txt")
+        Dim Dr As DataRow = ActionRow("Requête")
+        Dr("PARAMETERS") = "SELECT 1 X¶Fichier texte¶¶" & F
+        Dr("INACTIF") = True
+        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 2 X¶Fichier texte¶¶" & F, "SELECT 'QUIT'")
+        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 3 X¶Fichier texte¶¶" & F)
+        Run(Dr)
+        Assert.False(IO.File.Exists(F))
+    End Sub
 End Class
