@@ -344,4 +344,22 @@ Public Class ActionTests
         Run(Dr)
         Assert.False(IO.File.Exists(F))
     End Sub
+
+    <Fact>
+    Public Sub HyperlinkOpensTheTargetGivenByItsQuery()
+        Dim Marker As String = IO.Path.Combine(Db.Folder, "ouvert.txt")
+        Dim Script As String = IO.Path.Combine(Db.Folder, "ouvrir.sh")
+        IO.File.WriteAllText(Script, "#!/bin/sh" & vbLf & "echo ok > '" & Marker & "'" & vbLf)
+        Process.Start("chmod", "+x """ & Script & """").WaitForExit()
+        Dim Dr As DataRow = ActionRow("Lien Hypertexte")
+        Dim Ed As New ActionHyperlink
+        Ed.LoadData(Dr, Nothing)
+        Ed.Txt_Name.Text = "SELECT '" & Script & "'"
+        Run(Dr)
+        Dim Until As Date = Now.AddSeconds(10)
+        While Not IO.File.Exists(Marker) AndAlso Now < Until
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.True(IO.File.Exists(Marker))
+    End Sub
 End Class
