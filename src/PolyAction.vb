@@ -199,7 +199,7 @@ Public Class PolyAction : Inherits BaseForm
     ''' </summary>
     Private Sub Pg_ActionList_EnterCell(P As PolyGrid, Pc As PolyCell) Handles Pg_ActionList.EnterCell
         ' Deleted or detached rows have no current values to read.
-        If P.CurrentDr Is Nothing OrElse P.CurrentDr.RowState = DataRowState.Detached Or P.CurrentDr.RowState = DataRowState.Deleted Then Exit Sub
+        If P.CurrentDr Is Nothing OrElse P.CurrentDr.RowState = DataRowState.Detached OrElse P.CurrentDr.RowState = DataRowState.Deleted Then Exit Sub
         If General.Isnull(P.CurrentDr("ACTION"), "") = "" Then Exit Sub
         If LastDr IsNot Nothing AndAlso LastDr Is P.CurrentDr AndAlso Not IsNewValue Then Exit Sub
         IsNewValue = False

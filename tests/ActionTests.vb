@@ -11,17 +11,24 @@ Imports SQPZFunctions.Appli
 
 <Collection("Database")>
 Public Class ActionTests
-    Implements IClassFixture(Of TestDatabase)
+    Implements IClassFixture(Of TestDatabase), IDisposable
 
     Private ReadOnly Db As TestDatabase
 
     Public Sub New(Db As TestDatabase)
         Me.Db = Db
+        General.Pold = Db.Pd
         GlobalFunctions.Pold = Db.Pd
-        ' The main window's status bar labels.
+        ' The main window's status bar labels and menu control.
         If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
         If GlobalFunctions.StOperations Is Nothing Then GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
+        GlobalFunctions.Pols = New Polymorphes
         Environment.SetEnvironmentVariable("OUTLOOK_STUB_FOLDER", IO.Path.Combine(Db.Folder, "outlook"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalFunctions.Pold = Nothing
+        GlobalFunctions.Pols = Nothing
     End Sub
 
     Private Shared Function ActionRow(Action As String) As DataRow
@@ -39,7 +46,6 @@ Public Class ActionTests
         Dim Doc As New XmlDocument
         Doc.LoadXml("<menu action=""test""><actionlist/></menu>")
         Doc.DocumentElement.FirstChild.AppendChild(Doc.ImportNode(XmlUtilities.GetDatatableToXml(Dr.Table, False), True))
-        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
         GlobalFunctions.Pols.Action(Doc.DocumentElement, "")
         Return GlobalFunctions.Pols
     End Function
@@ -80,7 +86,6 @@ Public Class ActionTests
         Ed.Txt_Name.Text = "CalculPrix"
         Save(Ed)
         Dim Got As String = Nothing
-        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
         Dim H As Polymorphes.ExecPersoFunctionEventHandler = Sub(N) Got = N
         AddHandler GlobalFunctions.Pols.ExecPersoFunction, H
         Run(Dr)
@@ -243,7 +248,6 @@ Public Class ActionTests
     Public Sub BarcodeScanRunsTheProcedure()
         Db.Pd.ExecuteQuery("CREATE TABLE SCAN_TEST (CB NVARCHAR(50))")
         Db.Pd.ExecuteQuery("CREATE PROCEDURE Flash_Test @CB NVARCHAR(50) AS BEGIN INSERT SCAN_TEST (CB) VALUES (@CB); SELECT 'Lu : ' + @CB END")
-        If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
         Dim F As New FlashCB(FlashCB.TypeFlash.CbOnly) With {.ExecProcedure = "Flash_Test", .ControlFunction = "", .RefreshAllData = "false"}
         F.Txt_CB.Text = "3012345678901"
         GetType(FlashCB).GetMethod("Txt_CB_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Txt_CB, New Windows.Forms.KeyEventArgs(Windows.Forms.Keys.Enter)})
@@ -361,5 +365,23 @@ Public Class ActionTests
             Threading.Thread.Sleep(100)
         End While
         Assert.True(IO.File.Exists(Marker))
+    End Sub
+
+    <Fact>
+    Public Sub MenuEditorHostsTheStepEditorAndWritesTheActionList()
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<menu/>")
+        Dim F As New PolyAction
+        F.LoadData("Ventes", Doc.DocumentElement, Nothing)
+        F.DtAction.Rows(0)("TITLE") = "Calcul des prix"
+        Dim Step1 As DataRow = F.DtActionList.Rows.Add(Nothing, "Fonction Personnalisée")
+        F.Pg_ActionList.CurrentDr = Step1
+        GetType(PolyAction).GetMethod("Pg_ActionList_EnterCell", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Pg_ActionList, Nothing})
+        CType(F.Pnl.Controls(0), ActionPerso).Txt_Name.Text = "CalculPrix"
+        F.Show()
+        F.BtnApply.PerformClick()
+        Assert.Equal("Calcul des prix", Doc.SelectSingleNode("menu/params/DocumentElement/actionparams/TITLE").InnerText)
+        Assert.Equal("CalculPrix", Doc.SelectSingleNode("menu/actionlist/DocumentElement/actionlist/PARAMETERS").InnerText)
+        F.Close()
     End Sub
 End Class
