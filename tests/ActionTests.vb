@@ -9,6 +9,10 @@ Imports W = DocumentFormat.OpenXml.Wordprocessing
 Imports System.Xml
 Imports SQPZFunctions.Appli
 
+' LibraryGeneralTests and LibraryServicesTests set General.Pold outside the "Database" collection; run
+' the classes one after another until they join it.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 <Collection("Database")>
 Public Class ActionTests
     Implements IClassFixture(Of TestDatabase), IDisposable
