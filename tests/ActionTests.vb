@@ -1,0 +1,391 @@
+Imports Sequoia_PX_NET
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Drawing
+Imports System.Reflection
+Imports ClosedXML.Excel
+Imports DocumentFormat.OpenXml.Packaging
+Imports W = DocumentFormat.OpenXml.Wordprocessing
+Imports System.Xml
+Imports SQPZFunctions.Appli
+
+' LibraryGeneralTests and LibraryServicesTests set General.Pold outside the "Database" collection; run
+' the classes one after another until they join it.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+<Collection("Database")>
+Public Class ActionTests
+    Implements IClassFixture(Of TestDatabase), IDisposable
+
+    Private ReadOnly Db As TestDatabase
+
+    Public Sub New(Db As TestDatabase)
+        Me.Db = Db
+        General.Pold = Db.Pd
+        GlobalFunctions.Pold = Db.Pd
+        ' The main window's status bar labels and menu control.
+        If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
+        If GlobalFunctions.StOperations Is Nothing Then GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
+        GlobalFunctions.Pols = New Polymorphes
+        Environment.SetEnvironmentVariable("OUTLOOK_STUB_FOLDER", IO.Path.Combine(Db.Folder, "outlook"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalFunctions.Pold = Nothing
+        GlobalFunctions.Pols = Nothing
+    End Sub
+
+    Private Shared Function ActionRow(Action As String) As DataRow
+        Dim Dt As DataTable = TablesDefinition.GetActionListDatatable
+        Return Dt.Rows.Add(Guid.NewGuid.ToString, Action)
+    End Function
+
+    ' Runs the private save of an action editor, as its grid's ValueValidate does.
+    Private Shared Sub Save(Editor As Object)
+        Editor.GetType.GetMethod("SaveDr", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Editor, Nothing)
+    End Sub
+
+    ' Runs the action list of one step through the program's menu pipeline.
+    Private Shared Function Run(Dr As DataRow) As Polymorphes
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<menu action=""test""><actionlist/></menu>")
+        Doc.DocumentElement.FirstChild.AppendChild(Doc.ImportNode(XmlUtilities.GetDatatableToXml(Dr.Table, False), True))
+        GlobalFunctions.Pols.Action(Doc.DocumentElement, "")
+        Return GlobalFunctions.Pols
+    End Function
+
+    <Fact>
+    Public Sub QueryActionWritesTheResultToAFile()
+        Dim F As String = IO.Path.Combine(Db.Folder, "requete.txt")
+        Dim Dr As DataRow = ActionRow("Requête")
+        Dim Ed As New ActionQuery
+        Ed.LoadData(Dr, Nothing)
+        Ed.Pg.CurrentDr("SQL") = "SELECT 'A1' CODE, 3 QTE UNION ALL SELECT 'B2', 4"
+        Ed.Pg.CurrentDr("TYPE") = "Fichier texte"
+        Ed.Pg.CurrentDr("FILENAME") = F
+        Ed.Pg.CurrentDr("FILE_HEADER") = True
+        Ed.Pg.CurrentDr("FILE_SEPARATOR") = ";"
+        Save(Ed)
+        Run(Dr)
+        Assert.Equal({"CODE;QTE", "A1;3", "B2;4"}, IO.File.ReadAllLines(F))
+    End Sub
+
+    <Fact>
+    Public Sub StandardFunctionLoadsXmlIntoATable()
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "XmlToTable¥x¶String¶<r><l><CODE>A1</CODE></l><l><CODE>B2</CODE></l></r>¦TableName¶String¶IMPORT_TEST"
+        Dim Ed As New ActionStandardFunction
+        Ed.LoadData(Dr, Nothing)
+        Save(Ed)
+        Assert.StartsWith("XmlToTable¥", Dr("PARAMETERS"))
+        Run(Dr)
+        Assert.Equal(2, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM IMPORT_TEST WHERE CODE IN ('A1','B2')")))
+    End Sub
+
+    <Fact>
+    Public Sub CustomFunctionIsRaisedWithItsName()
+        Dim Dr As DataRow = ActionRow("Fonction Personnalisée")
+        Dim Ed As New ActionPerso
+        Ed.LoadData(Dr, Nothing)
+        Ed.Txt_Name.Text = "CalculPrix"
+        Save(Ed)
+        Dim Got As String = Nothing
+        Dim H As Polymorphes.ExecPersoFunctionEventHandler = Sub(N) Got = N
+        AddHandler GlobalFunctions.Pols.ExecPersoFunction, H
+        Run(Dr)
+        RemoveHandler GlobalFunctions.Pols.ExecPersoFunction, H
+        Assert.Equal("CalculPrix", Got)
+    End Sub
+
+    <Fact>
+    Public Sub FieldIsAddedToTheChosenTable()
+        Db.Pd.ExecuteQuery("CREATE TABLE CHAMP_TEST (ID INT)")
+        Dim F As New AddField("CHAMP_TEST")
+        F.CbType.SelectedIndex = 1
+        F.TxtFieldName.Text = "remise client"
+        Dim Added As String = Nothing
+        AddHandler F.CreateNewField, Sub(T, N) Added = T & "." & N
+        F.Show()
+        F.BtnAdd.PerformClick()
+        F.Close()
+        Assert.Equal("CHAMP_TEST.SPECIF_REMISE_CLIENT", Added)
+        Assert.NotNull(Db.Pd.GetDataQuery("SELECT SPECIF_REMISE_CLIENT FROM CHAMP_TEST"))
+    End Sub
+
+    <Fact>
+    Public Sub MailActionSendsThroughTheLocalSmtpServer()
+        Dim L As New TcpListener(IPAddress.Loopback, 0)
+        L.Start()
+        Dim Received As String = ""
+        Dim Server = Task.Run(
+            Sub()
+                Using C = L.AcceptTcpClient, S = C.GetStream, R As New IO.StreamReader(S), Wr As New IO.StreamWriter(S) With {.AutoFlush = True, .NewLine = vbCrLf}
+                    Wr.WriteLine("220 localhost")
+                    Dim InData As Boolean = False
+                    Do
+                        Dim Line As String = R.ReadLine
+                        If Line Is Nothing Then Exit Do
+                        Received &= Line & vbLf
+                        If InData Then
+                            If Line = "." Then InData = False : Wr.WriteLine("250 OK")
+                        ElseIf Line.StartsWith("DATA") Then
+                            InData = True : Wr.WriteLine("354 go")
+                        ElseIf Line.StartsWith("QUIT") Then
+                            Wr.WriteLine("221 bye") : Exit Do
+                        Else
+                            Wr.WriteLine("250 OK")
+                        End If
+                    Loop
+                End Using
+            End Sub)
+        Db.Pd.ExecuteQuery("DELETE SMTP; DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Messagerie smtp Obligatoire'")
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & CType(L.LocalEndpoint, IPEndPoint).Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Dim Dr As DataRow = ActionRow("Mail")
+        Dim Ed As New ActionMail
+        Ed.LoadData(Dr, Nothing)
+        Ed.Pg.CurrentDr("MAIL_AD") = "client@exemple.fr"
+        Ed.Pg.CurrentDr("MAIL_SUBJECT") = "Relance"
+        Ed.Pg.CurrentDr("MAIL_BODY") = "Merci de régler la facture."
+        Ed.Pg.CurrentDr("MAIL_DIRECTSEND") = True
+        Save(Ed)
+        Run(Dr)
+        Server.Wait(10000)
+        L.Stop()
+        Assert.Contains("RCPT TO:<client@exemple.fr>", Received)
+        Assert.Contains("Subject: Relance", Received)
+    End Sub
+
+    <Fact>
+    Public Sub PlanningLoadsTheTasksAndPrintsThem()
+        Dim Monday As Date = Date.Today.AddDays(1 - Date.Today.DayOfWeek)
+        Db.Pd.ExecuteQuery("CREATE TABLE PLANNING_TACHES (ID INT PRIMARY KEY, PLANNING NVARCHAR(255), TACHE NVARCHAR(255), RESSOURCE NVARCHAR(255), DEBUT DATETIME, FIN DATETIME)")
+        Db.Pd.ExecuteQuery("INSERT PLANNING_TACHES VALUES (1, 'P1', 'Montage', 'Atelier', '" & Monday.AddHours(9).ToString("yyyy-MM-dd HH:mm:ss") & "', '" & Monday.AddDays(1).AddHours(12).ToString("yyyy-MM-dd HH:mm:ss") & "')")
+        Db.Pd.ExecuteQuery("INSERT PLANNING_PLANNINGS (PLANNING, HORIZON, VOIR_WEEKEND, PLAGE_VISIBLE) VALUES ('P1', 1, 0, '8;18')")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Taches', '<polymorphe><head><sql>SELECT * FROM PLANNING_TACHES</sql><tablemain>PLANNING_TACHES</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{TACHE}""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe")
+        Dr("PARAMETERS") = "Taches¶"
+        Run(Dr)
+        GlobalFunctions.Plannings = New List(Of Planning)
+        Dr = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "PolyPlanning¥Date¶String¶" & Monday.ToString("dd/MM/yyyy")
+        Run(Dr)
+        Dim F As Planning = GlobalFunctions.Plannings.Single
+        Assert.Equal("P1", F.Id)
+        Assert.Equal(Monday.AddDays(6), F.Pp.EndDate)
+        Using B As New Bitmap(800, 400), G As Graphics = Graphics.FromImage(B)
+            G.Clear(Color.White)
+            Assert.InRange(F.Pp.Print(G, 800, 400, Monday, Monday.AddDays(7)), 1, 800)
+            Dim Bar As Integer = 0
+            For X = 0 To B.Width - 1 Step 2
+                For Y = 0 To B.Height - 1 Step 2
+                    If B.GetPixel(X, Y).ToArgb = Color.LightSteelBlue.ToArgb Then Bar += 1
+                Next
+            Next
+            Assert.True(Bar > 0)
+        End Using
+        Using P As New PrintPlanning
+            P.LoadData(F.Pp)
+            Assert.StartsWith("Du " & Monday.ToString("dd/MM/yy"), P.LblDates.Text)
+        End Using
+        F.Close()
+    End Sub
+
+    <Fact>
+    Public Sub XlsLinkFillsTheTemplateCells()
+        Dim Tpl As String = IO.Path.Combine(Db.Folder, "modele.xlsx")
+        Using Wb As New XLWorkbook
+            Wb.AddWorksheet("Devis").Cell("A1").Value = "Client"
+            Wb.SaveAs(Tpl)
+        End Using
+        Dim Dr As DataRow = ActionRow("Fusion Excel")
+        Dim Ed As New ActionXlsLink
+        Ed.LoadData(Dr, Nothing)
+        Ed.PgParam.CurrentDr("TEMPLATE") = Tpl
+        Ed.PgParam.CurrentDr("OUTPUT") = IO.Path.Combine(Db.Folder, "devis.xlsx")
+        Ed.PgParam.CurrentDr("SQL") = "SELECT 'Alice' NOM, 12.5 MONTANT"
+        Ed.PgParam.CurrentDr("OPEN") = False
+        Ed.PgLink.CurrentDt.Rows.Add("B1", "NOM")
+        Ed.PgLink.CurrentDt.Rows.Add("B2", "MONTANT")
+        Save(Ed)
+        Run(Dr)
+        Using Wb As New XLWorkbook(IO.Path.Combine(Db.Folder, "devis.xlsx"))
+            Assert.Equal("Alice", Wb.Worksheet("Devis").Cell("B1").GetString)
+            Assert.Equal(12.5, Wb.Worksheet("Devis").Cell("B2").GetDouble)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenXmlMergeWritesOnePagePerRow()
+        Dim Tpl As String = IO.Path.Combine(Db.Folder, "lettre.docx")
+        Using Doc = WordprocessingDocument.Create(Tpl, DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            Doc.AddMainDocumentPart.Document = New W.Document(New W.Body(New W.Paragraph(New W.Run(New W.Text("Bonjour {NOM}")))))
+        End Using
+        Dim Dr As DataRow = ActionRow("Publipostage")
+        Dim Ed As New ActionOpenXml
+        Ed.LoadData(Dr, Nothing)
+        Ed.TxtHyperlink.Text = Tpl
+        Ed.TxtQuery.Text = "SELECT 'Alice' NOM UNION ALL SELECT 'Bob'"
+        Ed.TxtFileName.Text = IO.Path.Combine(Db.Folder, "lettres.docx")
+        Ed.Ch_DontOpen.Checked = True
+        Run(Dr)
+        Using Doc = WordprocessingDocument.Open(IO.Path.Combine(Db.Folder, "lettres.docx"), False)
+            Assert.Contains("Bonjour Alice", Doc.MainDocumentPart.Document.Body.InnerText)
+            Assert.Contains("Bonjour Bob", Doc.MainDocumentPart.Document.Body.InnerText)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ArticleIsDuplicatedUnderTheProposedCode()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('VIS', 'Vis inox')")
+        Db.Pd.ExecuteQuery("CREATE PROCEDURE Duplique_Article @ARTICLE_BASE NVARCHAR(50), @ARTICLE NVARCHAR(50), @TARIF BIT, @NOMENCLATURE BIT, @DESIGNATION NVARCHAR(255), @CONFIG BIT, @INDICE BIT AS INSERT ARTICLE (ARTICLE, DESIGNATION, CONFIGURABLE_BASE) SELECT @ARTICLE, @DESIGNATION, ARTICLE FROM ARTICLE WHERE ARTICLE = @ARTICLE_BASE")
+        Dim F As New Duplique_Article
+        F.LoadData("VIS")
+        Assert.Equal("VIS-1", F.TxtArticle.Text)
+        F.Show()
+        F.BtnValider.PerformClick()
+        F.Close()
+        Assert.Equal("Vis inox", Db.Pd.GetDataScalar("SELECT DESIGNATION FROM ARTICLE WHERE ARTICLE = 'VIS-1' AND CONFIGURABLE_BASE = 'VIS'"))
+    End Sub
+
+    <Fact>
+    Public Sub BarcodeScanRunsTheProcedure()
+        Db.Pd.ExecuteQuery("CREATE TABLE SCAN_TEST (CB NVARCHAR(50))")
+        Db.Pd.ExecuteQuery("CREATE PROCEDURE Flash_Test @CB NVARCHAR(50) AS BEGIN INSERT SCAN_TEST (CB) VALUES (@CB); SELECT 'Lu : ' + @CB END")
+        Dim F As New FlashCB(FlashCB.TypeFlash.CbOnly) With {.ExecProcedure = "Flash_Test", .ControlFunction = "", .RefreshAllData = "false"}
+        F.Txt_CB.Text = "3012345678901"
+        GetType(FlashCB).GetMethod("Txt_CB_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Txt_CB, New Windows.Forms.KeyEventArgs(Windows.Forms.Keys.Enter)})
+        Assert.Equal("Lu : 3012345678901", F.Lbl_Infos.Text)
+        Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM SCAN_TEST WHERE CB = '3012345678901'")))
+    End Sub
+
+    ' Opens view Articles on one article through a "Polymorphe" step saved by its editor.
+    Private Function OpenArticle(Article As String) As Polymorphes
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('" & Article & "', 'Article " & Article & "')")
+        Db.Pd.ExecuteQuery("DELETE POLYMORPHE3 WHERE ID = 'Articles'")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Articles', '<polymorphe><head><sql>SELECT ARTICLE, DESIGNATION FROM ARTICLE</sql><tablemain>ARTICLE</tablemain><primarykey>ARTICLE</primarykey></head><polygrid><columns><column field=""{ARTICLE}"" title=""Article""/><column field=""{DESIGNATION}"" title=""Désignation""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe")
+        Dim Ed As New ActionPolymorphe
+        Ed.LoadData(Dr, Nothing)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = "Articles"
+        Ed.Pg.CurrentDr("FILTER") = "ARTICLE = '" & Article & "'"
+        Save(Ed)
+        Return Run(Dr)
+    End Function
+
+    <Fact>
+    Public Sub PolymorpheActionOpensTheView()
+        Dim P As Polymorphes = OpenArticle("ECROU")
+        Assert.Equal("Articles", P.CurrentPol.Id)
+        Assert.Equal("Article ECROU", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("DESIGNATION"))
+    End Sub
+
+    <Fact>
+    Public Sub SecondaryPolymorpheOpensTheLinkedRows()
+        Dim Main As Polymorphes = OpenArticle("RONDELLE")
+        Db.Pd.ExecuteQuery("CREATE TABLE TARIF_TEST (ID INT PRIMARY KEY, ARTICLE NVARCHAR(50), PRIX DECIMAL(18,2))")
+        Db.Pd.ExecuteQuery("INSERT TARIF_TEST VALUES (1, 'RONDELLE', 0.5), (2, 'AUTRE', 9)")
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Tarifs', '<polymorphe><head><sql>SELECT ID, ARTICLE, PRIX FROM TARIF_TEST</sql><tablemain>TARIF_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ARTICLE}""/><column field=""{PRIX}""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
+        Dr("PARAMETERS") = "¥"
+        Dim Ed As New ActionPolymorpheSec
+        Ed.LoadData(Dr, Main.CurrentPolyGrid)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = "Tarifs"
+        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
+        Save(Ed)
+        Dim P As Polymorphes = Run(Dr)
+        Assert.Contains("ARTICLE¶ARTICLE", Dr("PARAMETERS"))
+        Assert.Equal("Tarifs", P.CurrentPol.Id)
+        Assert.Equal(0.5D, P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("PRIX"))
+    End Sub
+
+    <Fact>
+    Public Sub GedStoresAndListsAFile()
+        Db.Pd.ExecuteQuery("DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Chemin_GED'")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Chemin_GED', '" & IO.Path.Combine(Db.Folder, "ged") & "')")
+        OpenArticle("CLOU")
+        Dim Doc As String = IO.Path.Combine(Db.Folder, "plan.txt")
+        IO.File.WriteAllText(Doc, "plan")
+        Dim G As New GED
+        G.LoadData(True)
+        G.DragDropEvent(New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(Windows.Forms.DataFormats.FileDrop, {Doc}), 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy))
+        Assert.True(IO.File.Exists(IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "CLOU", "plan.txt")))
+        Assert.Contains("plan", G.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("NOM").ToString))
+        G.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguratorSavesTheAnswers()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
+        Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('PORTE', 1)")
+        Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui')")
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", 'Vitrée', MAX(ID) FROM ARTICLE_CONFIGURABLE")
+        Dim F As New Configurateur
+        F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
+        F.Show()
+        F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
+        F.BtnOk.PerformClick()
+        F.Close()
+        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin)
+        Assert.Equal("True", Dt.Rows(0)("VALEUR"))
+        Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
+    End Sub
+
+    <Fact>
+    Public Sub StandardFunctionCreatesAnOutlookAppointment()
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "Outlook_CreateAppointment¥" & String.Join("¦", {"14/12/2026 10:00", "14/12/2026 11:00", "False", "60", "Visite chantier", "1", "Lyon", "", "Relevé des cotes", "False", ""}.Select(Function(v, i) "P" & i & "¶String¶" & v))
+        Run(Dr)
+        Dim Saved As String = IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook"), "*", IO.SearchOption.AllDirectories).Single
+        Assert.Contains("Visite chantier", IO.File.ReadAllText(Saved))
+    End Sub
+
+    <Fact>
+    Public Sub InactiveStepIsSkippedAndQuitConditionStopsTheList()
+        Dim F As String = IO.Path.Combine(Db.Folder, "inactif.txt")
+        Dim Dr As DataRow = ActionRow("Requête")
+        Dr("PARAMETERS") = "SELECT 1 X¶Fichier texte¶¶" & F
+        Dr("INACTIF") = True
+        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 2 X¶Fichier texte¶¶" & F, "SELECT 'QUIT'")
+        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 3 X¶Fichier texte¶¶" & F)
+        Run(Dr)
+        Assert.False(IO.File.Exists(F))
+    End Sub
+
+    <Fact>
+    Public Sub HyperlinkOpensTheTargetGivenByItsQuery()
+        Dim Marker As String = IO.Path.Combine(Db.Folder, "ouvert.txt")
+        Dim Script As String = IO.Path.Combine(Db.Folder, "ouvrir.sh")
+        IO.File.WriteAllText(Script, "#!/bin/sh" & vbLf & "echo ok > '" & Marker & "'" & vbLf)
+        Process.Start("chmod", "+x """ & Script & """").WaitForExit()
+        Dim Dr As DataRow = ActionRow("Lien Hypertexte")
+        Dim Ed As New ActionHyperlink
+        Ed.LoadData(Dr, Nothing)
+        Ed.Txt_Name.Text = "SELECT '" & Script & "'"
+        Run(Dr)
+        Dim Until As Date = Now.AddSeconds(10)
+        While Not IO.File.Exists(Marker) AndAlso Now < Until
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.True(IO.File.Exists(Marker))
+    End Sub
+
+    <Fact>
+    Public Sub MenuEditorHostsTheStepEditorAndWritesTheActionList()
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<menu/>")
+        Dim F As New PolyAction
+        F.LoadData("Ventes", Doc.DocumentElement, Nothing)
+        F.DtAction.Rows(0)("TITLE") = "Calcul des prix"
+        Dim Step1 As DataRow = F.DtActionList.Rows.Add(Nothing, "Fonction Personnalisée")
+        F.Pg_ActionList.CurrentDr = Step1
+        GetType(PolyAction).GetMethod("Pg_ActionList_EnterCell", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Pg_ActionList, Nothing})
+        CType(F.Pnl.Controls(0), ActionPerso).Txt_Name.Text = "CalculPrix"
+        F.Show()
+        F.BtnApply.PerformClick()
+        Assert.Equal("Calcul des prix", Doc.SelectSingleNode("menu/params/DocumentElement/actionparams/TITLE").InnerText)
+        Assert.Equal("CalculPrix", Doc.SelectSingleNode("menu/actionlist/DocumentElement/actionlist/PARAMETERS").InnerText)
+        F.Close()
+    End Sub
+End Class
