@@ -903,7 +903,7 @@ Public Module GlobalFunctions
         Try
             ReturnValue = Registry.CurrentUser.OpenSubKey("SOFTWARE\Clients\Mail\", False).GetValue("")
         Catch
-            ReturnValue = Registry.LocalMachine.OpenSubKey("SOFTWARE\Clients\Mail\", False).GetValue("")
+            ReturnValue = Registry.LocalMachine.OpenSubKey("SOFTWARE\Clients\Mail\", False)?.GetValue("")
         End Try
         If ReturnValue = Nothing Then
             ReturnValue = General.Pold.GetParameter("Messagerie par défaut", "Smtp")
