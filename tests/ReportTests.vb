@@ -45,4 +45,80 @@ Public Class ReportTests
         Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:7.00|1:pagefooter:1|" &
                      "2:pageheader:Ventes|2:detail:3.00|2:footer:10|2:pagefooter:2", String.Join("|", V))
     End Sub
+    <Fact>
+    Public Sub SectionMenuInsertsASectionAfterTheChosenOne()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        B.CmnuSG.Tag = B.Doc.SelectSingleNode("//detail")
+        B.TS_InsSectionAfter.PerformClick()
+        Assert.Equal(2, B.Doc.SelectNodes("//details/detail").Count)
+        Assert.Equal(2, B.Dt.Select("ELT IS NOT NULL").Count(Function(r) CType(r("ELT"), XmlElement).Name = "detail"))
+    End Sub
+
+    Private Class MouseBuild
+        Inherits PolyReportBuild
+        Public Sub New()
+            MyBase.New(Nothing, "R1", Nothing, "", True)
+        End Sub
+        Public Sub Drag(X As Integer, Y As Integer, W As Integer, H As Integer)
+            OnMouseDown(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X, Y, 0))
+            OnMouseMove(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, X + W, Y + H, 0))
+            OnMouseUp(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X + W, Y + H, 0))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DraggingWithTheRectangleToolInsertsARectangleInTheSection()
+        Dim B As New MouseBuild
+        Dim Sec As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "detail")
+        B.TS_InsRect.PerformClick()
+        B.Drag(CInt(Sec("X")) + 100, CInt(Sec("Y")) + 40, 80, 40)
+        Dim Rect As XmlElement = B.Doc.SelectSingleNode("//detail/rectangle")
+        Assert.NotNull(Rect)
+        Assert.True(CDec(Rect.GetAttribute("width")) > 15 And CDec(Rect.GetAttribute("height")) > 5, Rect.OuterXml)
+        Assert.Equal("solid;1;black", Rect.GetAttribute("border-top"))
+    End Sub
+
+    <Fact>
+    Public Sub SavedDesignIsReloadedAndThePreviousKeptForRestore()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        CType(B.Doc.SelectSingleNode("//detail"), XmlElement).SetAttribute("height", "12")
+        B.Save()
+        Assert.Contains("height=""60""", CStr(Db.Pd.GetDataScalar("SELECT XML_SAVE FROM POLYREPORT WHERE ID = 'R1'", False, False, 30000)))
+        Dim B2 As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        Assert.Equal("12", CType(B2.Doc.SelectSingleNode("//detail"), XmlElement).GetAttribute("height"))
+    End Sub
+
+    <Fact>
+    Public Sub GraphDrawsItsSeriesIntoTheImage()
+        Dim DtGraph As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraph
+        DtGraph.Rows.Add(DtGraph.NewRow)
+        DtGraph.Rows(0)("TYPE_GRAPHIQUE") = "Bar"
+        Dim DtSeries As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraphSeries
+        Dim S As DataRow = DtSeries.NewRow
+        S("COLONNE") = "CLIENT"
+        S("VALEUR") = "MONTANT"
+        DtSeries.Rows.Add(S)
+        Dim G As New PolyGraph With {.Size = New Drawing.Size(300, 200)}
+        G.LoadData(DtGraph, DtSeries, False, Db.Pd.GetDataQuery("SELECT CLIENT, MONTANT FROM VENTE", "", False, False, False, Nothing, 30000, False, False))
+        Using Ms As New IO.MemoryStream
+            G.Ch.SaveImage(Ms, Windows.Forms.DataVisualization.Charting.ChartImageFormat.Png)
+            Using Bmp As New Drawing.Bitmap(Ms)
+                Dim Colors As New HashSet(Of Integer)
+                For X = 0 To Bmp.Width - 1 Step 3
+                    For Y = 0 To Bmp.Height - 1 Step 3
+                        Colors.Add(Bmp.GetPixel(X, Y).ToArgb)
+                    Next
+                Next
+                Assert.True(Colors.Count > 2)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PdfExportWritesAPdfFile()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
+        Dim F As String = IO.Path.Combine(Db.Folder, "R1.pdf")
+        B.Print(F, False, True)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(F), 0, 4))
+    End Sub
 End Class
