@@ -47,17 +47,24 @@ Public Class ReportTests
     End Sub
     <Fact>
     Public Sub SectionMenuInsertsASectionAfterTheChosenOne()
-        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        Dim B As New DesignBuild
         B.CmnuSG.Tag = B.Doc.SelectSingleNode("//detail")
         B.TS_InsSectionAfter.PerformClick()
+        B.Draw()
         Assert.Equal(2, B.Doc.SelectNodes("//details/detail").Count)
         Assert.Equal(2, B.Dt.Select("ELT IS NOT NULL").Count(Function(r) CType(r("ELT"), XmlElement).Name = "detail"))
     End Sub
 
-    Private Class MouseBuild
+    Private Class DesignBuild
         Inherits PolyReportBuild
         Public Sub New()
             MyBase.New(Nothing, "R1", Nothing, "", True)
+        End Sub
+        ' Paints the design once, as the screen would: the layout rows of Dt are built while painting.
+        Public Sub Draw()
+            Using Bmp As New Drawing.Bitmap(Width, Height), G As Drawing.Graphics = Drawing.Graphics.FromImage(Bmp)
+                OnPaint(New Windows.Forms.PaintEventArgs(G, ClientRectangle))
+            End Using
         End Sub
         Public Sub Drag(X As Integer, Y As Integer, W As Integer, H As Integer)
             OnMouseDown(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X, Y, 0))
@@ -68,11 +75,13 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DraggingWithTheRectangleToolInsertsARectangleInTheSection()
-        Dim B As New MouseBuild
+        Dim B As New DesignBuild
+        B.Draw()
         Dim Sec As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "detail")
         B.TS_InsRect.PerformClick()
         B.Drag(CInt(Sec("X")) + 100, CInt(Sec("Y")) + 40, 80, 40)
         Dim Rect As XmlElement = B.Doc.SelectSingleNode("//detail/rectangle")
+        B.Draw()
         Assert.NotNull(Rect)
         Assert.True(CDec(Rect.GetAttribute("width")) > 15 And CDec(Rect.GetAttribute("height")) > 5, Rect.OuterXml)
         Assert.Equal("solid;1;black", Rect.GetAttribute("border-top"))
