@@ -45,6 +45,29 @@ Public Class ReportTests
         Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:7.00|1:pagefooter:1|" &
                      "2:pageheader:Ventes|2:detail:3.00|2:footer:10|2:pagefooter:2", String.Join("|", V))
     End Sub
+    Private Function PreviewOf(Xml As String) As String
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & Xml.Replace("'", "''") & "' WHERE ID = 'R1'", False, 0)
+        Return String.Join("|", Values(New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)))
+    End Function
+
+    <Fact>
+    Public Sub BeforeAfterLineFeedWrittenByTheDesignerBreaksBothSides()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:pagefooter:1|2:pageheader:Ventes|2:footer:45|2:pagefooter:2|" &
+                     "3:pageheader:Ventes|3:header:B|3:detail:7.00|3:detail:3.00|3:pagefooter:3|4:pageheader:Ventes|4:footer:10|4:pagefooter:4",
+                     PreviewOf(ReportXml.Replace("<footer height=""8"">", "<footer height=""8"" linefeed=""beforeafter"">").Replace("height=""60""", "height=""6""")))
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateValueIsBlankedOnlyWhereAsked()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1",
+                     PreviewOf(ReportXml.Replace("<detail height=""60"">", "<detail height=""6""><cell left=""0"" top=""0"" width=""10"" height=""5"" deleteifdouble=""true"">{CLIENT}</cell>")))
+    End Sub
+
+    <Fact>
+    Public Sub GroupOrderComesBeforeTheQueryOrder()
+        Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
+    End Sub
+
     <Fact>
     Public Sub SectionMenuInsertsASectionAfterTheChosenOne()
         Dim B As New DesignBuild
