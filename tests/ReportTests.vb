@@ -45,9 +45,12 @@ Public Class ReportTests
         Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:7.00|1:pagefooter:1|" &
                      "2:pageheader:Ventes|2:detail:3.00|2:footer:10|2:pagefooter:2", String.Join("|", V))
     End Sub
+    Private Last As PolyReportBuild
+
     Private Function PreviewOf(Xml As String) As String
         Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & Xml.Replace("'", "''") & "' WHERE ID = 'R1'", False, 0)
-        Return String.Join("|", Values(New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)))
+        Last = New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
+        Return String.Join("|", Values(Last))
     End Function
 
     <Fact>
@@ -66,6 +69,21 @@ Public Class ReportTests
     <Fact>
     Public Sub GroupOrderComesBeforeTheQueryOrder()
         Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
+    End Sub
+
+    <Fact>
+    Public Sub ReportChartIsDrawnFromTheReportRows()
+        Dim Cell As DataTable = PolyReportTableDefinition.GetPolyReportPropertyCell
+        Cell.Rows.Add(Cell.NewRow)
+        Cell.Rows(0)("TYPE_GRAPHIQUE") = "Bar"
+        Dim Series As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraphSeries
+        Series.Rows.Add(Series.NewRow)
+        Series.Rows(0)("COLONNE") = "CLIENT"
+        Series.Rows(0)("VALEUR") = "MONTANT"
+        Dim Chart As String = "<chart left=""0"" top=""0"" width=""80"" height=""50"">" & GetStringWithDatatable(Cell, "¦", "¶") & "¥" & GetStringWithDatatable(Series, "¦", "¶") & "</chart>"
+        PreviewOf(ReportXml.Replace("<pageheader height=""10"">", "<pageheader height=""60"">" & Chart))
+        Dim Img As Drawing.Bitmap = Last.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "chart")("VALUE")
+        Assert.True(Enumerable.Range(0, Img.Width * Img.Height \ 7).Select(Function(i) Img.GetPixel(i * 7 Mod Img.Width, i * 7 \ Img.Width).ToArgb).Distinct.Count > 2)
     End Sub
 
     <Fact>
