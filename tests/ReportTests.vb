@@ -67,6 +67,12 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub PageCountRestartsWithEachGroupThatAsksIt()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:pagefooter:1/1|" &
+                     "2:pageheader:Ventes|2:header:B|2:detail:7.00|2:detail:3.00|2:footer:10|2:pagefooter:1/1", PreviewOf(ReportXml.Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" reinitpagenumber=""true"" linefeed=""after"">").Replace(">{pagenumber}<", ">{pagenumber}/{totalpagecount}<")))
+    End Sub
+
+    <Fact>
     Public Sub GroupOrderComesBeforeTheQueryOrder()
         Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
     End Sub
