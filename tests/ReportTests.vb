@@ -73,6 +73,13 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub SubReportListsTheRowsLinkedToItsParent()
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{M}</cell></detail></details></polyreport>')", False, 0)
+        Assert.Equal("1:pageheader:Ventes|1:header:|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|" &
+                     "1:header:|1:detail:7.00|1:detail:3.00|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1", PreviewOf(ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""R2"" linkparent=""CLIENT"" linkchild=""CL"" />").Replace("height=""60""", "height=""6""")))
+    End Sub
+
+    <Fact>
     Public Sub GroupOrderComesBeforeTheQueryOrder()
         Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
     End Sub
