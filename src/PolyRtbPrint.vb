@@ -77,6 +77,7 @@ Public Class PolyRtbPrint
             Dim pos As Point
             Dim nh As Integer
             If Calcul Then
+                If Not IsHandleCreated Then CreateHandle()
                 pos = Me.GetPositionFromCharIndex(Me.Text.Length)
                 nh = pos.Y
 
@@ -179,6 +180,7 @@ Public Class PolyRtbPrint
             Dim pos As Point
             Dim nh As Integer
             If Calcul Then
+                If Not IsHandleCreated Then CreateHandle()
                 pos = Me.GetPositionFromCharIndex(Me.Text.Length)
                 nh = pos.Y
 

@@ -80,6 +80,21 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub RtfCellTextIsDrawnOnThePage()
+        PreviewOf(ReportXml.Replace(">Ventes<", ">{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs40 WWWWWWWW\par}<"))
+        Dim B As New DesignBuild(False)
+        Dim Img As Drawing.Bitmap = B.Draw()
+        Dim Cell As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).ParentNode.Name = "pageheader")
+        Dim Dark As Integer = 0
+        For X = CInt(Cell("X")) To CInt(Cell("X") + Cell("W")) - 1
+            For Y = CInt(Cell("Y")) To CInt(Cell("Y") + Cell("H")) - 1
+                If X < Img.Width And Y < Img.Height AndAlso Img.GetPixel(X, Y).GetBrightness < 0.5 Then Dark += 1
+            Next
+        Next
+        Assert.True(Dark > 300, Dark.ToString)
+    End Sub
+
+    <Fact>
     Public Sub GroupOrderComesBeforeTheQueryOrder()
         Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
     End Sub
@@ -111,15 +126,16 @@ Public Class ReportTests
 
     Private Class DesignBuild
         Inherits PolyReportBuild
-        Public Sub New()
-            MyBase.New(Nothing, "R1", Nothing, "", True)
+        Public Sub New(Optional Create As Boolean = True)
+            MyBase.New(Nothing, "R1", Nothing, If(Create, "", "1=1"), Create)
         End Sub
         ' Paints the design once, as the screen would: the layout rows of Dt are built while painting.
-        Public Sub Draw()
-            Using Bmp As New Drawing.Bitmap(Width, Height), G As Drawing.Graphics = Drawing.Graphics.FromImage(Bmp)
+        Public Function Draw() As Drawing.Bitmap
+            Draw = New Drawing.Bitmap(Width, Height)
+            Using G As Drawing.Graphics = Drawing.Graphics.FromImage(Draw)
                 OnPaint(New Windows.Forms.PaintEventArgs(G, ClientRectangle))
             End Using
-        End Sub
+        End Function
         Public Sub Drag(X As Integer, Y As Integer, W As Integer, H As Integer)
             OnMouseDown(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X, Y, 0))
             OnMouseMove(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, X + W, Y + H, 0))
