@@ -61,7 +61,7 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub DuplicateValueIsBlankedOnlyWhereAsked()
+    Public Sub RepeatedValueOfADeleteIfDoubleCellIsLeftOut()
         Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1",
                      PreviewOf(ReportXml.Replace("<detail height=""60"">", "<detail height=""6""><cell left=""0"" top=""0"" width=""10"" height=""5"" deleteifdouble=""true"">{CLIENT}</cell>")))
     End Sub
