@@ -1,0 +1,203 @@
+Imports System.Xml
+Imports Sequoia_PX_NET
+
+<Collection("Database")>
+Public Class ReportTests
+    Implements IDisposable
+
+    Private ReadOnly Db As New TestDatabase
+
+    Private Const ReportXml As String = "<polyreport><params isnewdim=""true""><sql>SELECT CLIENT, MONTANT FROM VENTE</sql><printersetting><page width=""210"" height=""297"" /><marge left=""10"" right=""10"" top=""10"" bottom=""10"" /></printersetting></params>" &
+        "<pageheader height=""10""><cell left=""0"" top=""0"" width=""50"" height=""5"">Ventes</cell></pageheader>" &
+        "<group fieldname=""CLIENT""><headers><header height=""8""><cell left=""0"" top=""0"" width=""50"" height=""5"">{CLIENT}</cell></header></headers>" &
+        "<details><detail height=""60""><cell left=""10"" top=""0"" width=""30"" height=""5"">{MONTANT}</cell></detail></details>" &
+        "<footers><footer height=""8""><cell left=""10"" top=""0"" width=""30"" height=""5"">=sum({MONTANT})</cell></footer></footers></group>" &
+        "<pagefooter height=""10""><cell left=""0"" top=""0"" width=""50"" height=""5"">{pagenumber}</cell></pagefooter></polyreport>"
+
+    Public Sub New()
+        Db.Pd.ExecuteQuery("CREATE TABLE VENTE (CLIENT VARCHAR(20), MONTANT DECIMAL(10,2))", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('A', 10), ('A', 15), ('A', 20), ('B', 7), ('B', 3)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R1', '" & ReportXml.Replace("'", "''") & "')", False, 0)
+        GlobalFunctions.Pold = Db.Pd
+        ' The program's culture (Samarkand): the user's, with "." as decimal separator.
+        Dim Ci As New Globalization.CultureInfo("fr-FR")
+        Ci.NumberFormat.NumberDecimalSeparator = "."
+        Threading.Thread.CurrentThread.CurrentCulture = Ci
+        ' The main window's status labels and Polymorphes.
+        GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
+        GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
+        If Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalFunctions.Pold = Nothing
+        Db.Dispose()
+    End Sub
+
+    Private Function Values(B As PolyReportBuild) As List(Of String)
+        Return B.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("PAGE").ToString & ":" & CType(r("ELT"), XmlElement).ParentNode.Name & ":" & r("VALUE").ToString).ToList
+    End Function
+
+    <Fact>
+    Public Sub PreviewLaysOutGroupsTotalsAndPages()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
+        Dim V = Values(B)
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:7.00|1:pagefooter:1|" &
+                     "2:pageheader:Ventes|2:detail:3.00|2:footer:10|2:pagefooter:2", String.Join("|", V))
+    End Sub
+    Private Last As PolyReportBuild
+
+    Private Function PreviewOf(Xml As String) As String
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & Xml.Replace("'", "''") & "' WHERE ID = 'R1'", False, 0)
+        Last = New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
+        Return String.Join("|", Values(Last))
+    End Function
+
+    <Fact>
+    Public Sub BeforeAfterLineFeedWrittenByTheDesignerBreaksBothSides()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:pagefooter:1|2:pageheader:Ventes|2:footer:45|2:pagefooter:2|" &
+                     "3:pageheader:Ventes|3:header:B|3:detail:7.00|3:detail:3.00|3:pagefooter:3|4:pageheader:Ventes|4:footer:10|4:pagefooter:4",
+                     PreviewOf(ReportXml.Replace("<footer height=""8"">", "<footer height=""8"" linefeed=""beforeafter"">").Replace("height=""60""", "height=""6""")))
+    End Sub
+
+    <Fact>
+    Public Sub RepeatedValueOfADeleteIfDoubleCellIsLeftOut()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:header:B|1:detail:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1",
+                     PreviewOf(ReportXml.Replace("<detail height=""60"">", "<detail height=""6""><cell left=""0"" top=""0"" width=""10"" height=""5"" deleteifdouble=""true"">{CLIENT}</cell>")))
+    End Sub
+
+    <Fact>
+    Public Sub PageCountRestartsWithEachGroupThatAsksIt()
+        Assert.Equal("1:pageheader:Ventes|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|1:pagefooter:1/1|" &
+                     "2:pageheader:Ventes|2:header:B|2:detail:7.00|2:detail:3.00|2:footer:10|2:pagefooter:1/1", PreviewOf(ReportXml.Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" reinitpagenumber=""true"" linefeed=""after"">").Replace(">{pagenumber}<", ">{pagenumber}/{totalpagecount}<")))
+    End Sub
+
+    <Fact>
+    Public Sub SubReportListsTheRowsLinkedToItsParent()
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{M}</cell></detail></details></polyreport>')", False, 0)
+        Assert.Equal("1:pageheader:Ventes|1:header:|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|" &
+                     "1:header:|1:detail:7.00|1:detail:3.00|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1", PreviewOf(ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""R2"" linkparent=""CLIENT"" linkchild=""CL"" />").Replace("height=""60""", "height=""6""")))
+    End Sub
+
+    <Fact>
+    Public Sub RtfCellTextIsDrawnOnThePage()
+        PreviewOf(ReportXml.Replace(">Ventes<", ">{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs40 WWWWWWWW\par}<"))
+        Dim B As New DesignBuild(False)
+        Dim Img As Drawing.Bitmap = B.Draw()
+        Dim Cell As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).ParentNode.Name = "pageheader")
+        Dim Dark As Integer = 0
+        For X = CInt(Cell("X")) To CInt(Cell("X") + Cell("W")) - 1
+            For Y = CInt(Cell("Y")) To CInt(Cell("Y") + Cell("H")) - 1
+                If X < Img.Width And Y < Img.Height AndAlso Img.GetPixel(X, Y).GetBrightness < 0.5 Then Dark += 1
+            Next
+        Next
+        Assert.True(Dark > 300, Dark.ToString)
+    End Sub
+
+    <Fact>
+    Public Sub GroupOrderComesBeforeTheQueryOrder()
+        Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
+    End Sub
+
+    <Fact>
+    Public Sub ReportChartIsDrawnFromTheReportRows()
+        Dim Cell As DataTable = PolyReportTableDefinition.GetPolyReportPropertyCell
+        Cell.Rows.Add(Cell.NewRow)
+        Cell.Rows(0)("TYPE_GRAPHIQUE") = "Bar"
+        Dim Series As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraphSeries
+        Series.Rows.Add(Series.NewRow)
+        Series.Rows(0)("COLONNE") = "CLIENT"
+        Series.Rows(0)("VALEUR") = "MONTANT"
+        Dim Chart As String = "<chart left=""0"" top=""0"" width=""80"" height=""50"">" & GetStringWithDatatable(Cell, "¦", "¶") & "¥" & GetStringWithDatatable(Series, "¦", "¶") & "</chart>"
+        PreviewOf(ReportXml.Replace("<pageheader height=""10"">", "<pageheader height=""60"">" & Chart))
+        Dim Img As Drawing.Bitmap = Last.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "chart")("VALUE")
+        Assert.True(Enumerable.Range(0, Img.Width * Img.Height \ 7).Select(Function(i) Img.GetPixel(i * 7 Mod Img.Width, i * 7 \ Img.Width).ToArgb).Distinct.Count > 2)
+    End Sub
+
+    <Fact>
+    Public Sub SectionMenuInsertsASectionAfterTheChosenOne()
+        Dim B As New DesignBuild
+        B.CmnuSG.Tag = B.Doc.SelectSingleNode("//detail")
+        B.TS_InsSectionAfter.PerformClick()
+        B.Draw()
+        Assert.Equal(2, B.Doc.SelectNodes("//details/detail").Count)
+        Assert.Equal(2, B.Dt.Select("ELT IS NOT NULL").Count(Function(r) CType(r("ELT"), XmlElement).Name = "detail"))
+    End Sub
+
+    Private Class DesignBuild
+        Inherits PolyReportBuild
+        Public Sub New(Optional Create As Boolean = True)
+            MyBase.New(Nothing, "R1", Nothing, If(Create, "", "1=1"), Create)
+        End Sub
+        ' Paints the design once, as the screen would: the layout rows of Dt are built while painting.
+        Public Function Draw() As Drawing.Bitmap
+            Draw = New Drawing.Bitmap(Width, Height)
+            Using G As Drawing.Graphics = Drawing.Graphics.FromImage(Draw)
+                OnPaint(New Windows.Forms.PaintEventArgs(G, ClientRectangle))
+            End Using
+        End Function
+        Public Sub Drag(X As Integer, Y As Integer, W As Integer, H As Integer)
+            OnMouseDown(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X, Y, 0))
+            OnMouseMove(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 0, X + W, Y + H, 0))
+            OnMouseUp(New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, X + W, Y + H, 0))
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DraggingWithTheRectangleToolInsertsARectangleInTheSection()
+        Dim B As New DesignBuild
+        B.Draw()
+        Dim Sec As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "detail")
+        B.TS_InsRect.PerformClick()
+        B.Drag(CInt(Sec("X")) + 100, CInt(Sec("Y")) + 40, 80, 40)
+        Dim Rect As XmlElement = B.Doc.SelectSingleNode("//detail/rectangle")
+        B.Draw()
+        Assert.NotNull(Rect)
+        Assert.True(CDec(Rect.GetAttribute("width")) > 15 And CDec(Rect.GetAttribute("height")) > 5, Rect.OuterXml)
+        Assert.Equal("solid;1;black", Rect.GetAttribute("border-top"))
+    End Sub
+
+    <Fact>
+    Public Sub SavedDesignIsReloadedAndThePreviousKeptForRestore()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        CType(B.Doc.SelectSingleNode("//detail"), XmlElement).SetAttribute("height", "12")
+        B.Save()
+        Assert.Contains("height=""60""", CStr(Db.Pd.GetDataScalar("SELECT XML_SAVE FROM POLYREPORT WHERE ID = 'R1'", False, False, 30000)))
+        Dim B2 As New PolyReportBuild(Nothing, "R1", Nothing, "", True)
+        Assert.Equal("12", CType(B2.Doc.SelectSingleNode("//detail"), XmlElement).GetAttribute("height"))
+    End Sub
+
+    <Fact>
+    Public Sub GraphDrawsItsSeriesIntoTheImage()
+        Dim DtGraph As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraph
+        DtGraph.Rows.Add(DtGraph.NewRow)
+        DtGraph.Rows(0)("TYPE_GRAPHIQUE") = "Bar"
+        Dim DtSeries As DataTable = SQPZFunctions.Appli.TablesDefinition.GetGraphSeries
+        Dim S As DataRow = DtSeries.NewRow
+        S("COLONNE") = "CLIENT"
+        S("VALEUR") = "MONTANT"
+        DtSeries.Rows.Add(S)
+        Dim G As New PolyGraph With {.Size = New Drawing.Size(300, 200)}
+        G.LoadData(DtGraph, DtSeries, False, Db.Pd.GetDataQuery("SELECT CLIENT, MONTANT FROM VENTE", "", False, False, False, Nothing, 30000, False, False))
+        Using Ms As New IO.MemoryStream
+            G.Ch.SaveImage(Ms, Windows.Forms.DataVisualization.Charting.ChartImageFormat.Png)
+            Using Bmp As New Drawing.Bitmap(Ms)
+                Dim Colors As New HashSet(Of Integer)
+                For X = 0 To Bmp.Width - 1 Step 3
+                    For Y = 0 To Bmp.Height - 1 Step 3
+                        Colors.Add(Bmp.GetPixel(X, Y).ToArgb)
+                    Next
+                Next
+                Assert.True(Colors.Count > 2)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PdfExportWritesAPdfFile()
+        Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
+        Dim F As String = IO.Path.Combine(Db.Folder, "R1.pdf")
+        B.Print(F, False, True)
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(F), 0, 4))
+    End Sub
+End Class
