@@ -79,6 +79,8 @@ Public Class PolyRtbPrint
             If Calcul Then
                 If Not IsHandleCreated Then CreateHandle()
                 pos = Me.GetPositionFromCharIndex(Me.Text.Length)
+                ' The measuring window is never shown: painting its huge height fails under Mono.
+                DestroyHandle()
                 nh = pos.Y
 
                 If nh <= Me.Height Then
@@ -182,6 +184,8 @@ Public Class PolyRtbPrint
             If Calcul Then
                 If Not IsHandleCreated Then CreateHandle()
                 pos = Me.GetPositionFromCharIndex(Me.Text.Length)
+                ' The measuring window is never shown: painting its huge height fails under Mono.
+                DestroyHandle()
                 nh = pos.Y
 
                 If nh <= R.Height Then

@@ -1,6 +1,4 @@
 Imports Sequoia_PX_NET
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.Drawing
 Imports System.Reflection
 Imports ClosedXML.Excel
@@ -114,32 +112,9 @@ Public Class ActionTests
 
     <Fact>
     Public Sub MailActionSendsThroughTheLocalSmtpServer()
-        Dim L As New TcpListener(IPAddress.Loopback, 0)
-        L.Start()
-        Dim Received As String = ""
-        Dim Server = Task.Run(
-            Sub()
-                Using C = L.AcceptTcpClient, S = C.GetStream, R As New IO.StreamReader(S), Wr As New IO.StreamWriter(S) With {.AutoFlush = True, .NewLine = vbCrLf}
-                    Wr.WriteLine("220 localhost")
-                    Dim InData As Boolean = False
-                    Do
-                        Dim Line As String = R.ReadLine
-                        If Line Is Nothing Then Exit Do
-                        Received &= Line & vbLf
-                        If InData Then
-                            If Line = "." Then InData = False : Wr.WriteLine("250 OK")
-                        ElseIf Line.StartsWith("DATA") Then
-                            InData = True : Wr.WriteLine("354 go")
-                        ElseIf Line.StartsWith("QUIT") Then
-                            Wr.WriteLine("221 bye") : Exit Do
-                        Else
-                            Wr.WriteLine("250 OK")
-                        End If
-                    Loop
-                End Using
-            End Sub)
+        Dim Listener As New SmtpListener
         Db.Pd.ExecuteQuery("DELETE SMTP; DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Messagerie smtp Obligatoire'")
-        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & CType(L.LocalEndpoint, IPEndPoint).Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & Listener.Port & ", 'moi@exemple.fr')")
         Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
         Dim Dr As DataRow = ActionRow("Mail")
         Dim Ed As New ActionMail
@@ -150,8 +125,7 @@ Public Class ActionTests
         Ed.Pg.CurrentDr("MAIL_DIRECTSEND") = True
         Save(Ed)
         Run(Dr)
-        Server.Wait(10000)
-        L.Stop()
+        Dim Received As String = Listener.Mail()
         Assert.Contains("RCPT TO:<client@exemple.fr>", Received)
         Assert.Contains("Subject: Relance", Received)
     End Sub

@@ -96,35 +96,11 @@ Public Class LibraryServicesTests
 
     <Fact>
     Public Sub MailIsSentThroughTheSmtpServer()
-        Dim L As New TcpListener(IPAddress.Loopback, 0)
-        L.Start()
-        Dim Port As Integer = CType(L.LocalEndpoint, IPEndPoint).Port
-        Dim Received As String = ""
-        Dim Server = Task.Run(
-            Sub()
-                Using C = L.AcceptTcpClient, S = C.GetStream, R As New StreamReader(S), Wr As New StreamWriter(S) With {.AutoFlush = True, .NewLine = vbCrLf}
-                    Wr.WriteLine("220 localhost")
-                    Dim InData As Boolean = False
-                    Do
-                        Dim Line As String = R.ReadLine
-                        If Line Is Nothing Then Exit Do
-                        Received &= Line & vbLf
-                        If InData Then
-                            If Line = "." Then InData = False : Wr.WriteLine("250 OK")
-                        ElseIf Line.StartsWith("DATA") Then
-                            InData = True : Wr.WriteLine("354 go")
-                        ElseIf Line.StartsWith("QUIT") Then
-                            Wr.WriteLine("221 bye") : Exit Do
-                        Else
-                            Wr.WriteLine("250 OK")
-                        End If
-                    Loop
-                End Using
-            End Sub)
+        Dim Listener As New SmtpListener
+        Dim Port As Integer = Listener.Port
         Dim Smtp As New SmtpImapConnect(Nothing, True) With {.Server = "127.0.0.1", .Port = Port, .From = "moi@exemple.fr"}
         SQPZFunctions.Web.Mail.SendMail(Smtp, "a@exemple.fr; b@exemple.fr", "Relance", "Merci de régler la facture.", Nothing, "", "", False, False, "Haute", False, True)
-        Server.Wait(10000)
-        L.Stop()
+        Dim Received As String = Listener.Mail()
         Assert.Contains("RCPT TO:<a@exemple.fr>", Received)
         Assert.Contains("RCPT TO:<b@exemple.fr>", Received)
         Assert.Contains("Subject: Relance", Received)

@@ -20,6 +20,7 @@ Public Class ReportTests
         Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R1', '" & ReportXml.Replace("'", "''") & "')", False, 0)
         GlobalFunctions.Pold = Db.Pd
         ' The program's culture (Samarkand): the user's, with "." as decimal separator.
+        Culture = Threading.Thread.CurrentThread.CurrentCulture
         Dim Ci As New Globalization.CultureInfo("fr-FR")
         Ci.NumberFormat.NumberDecimalSeparator = "."
         Threading.Thread.CurrentThread.CurrentCulture = Ci
@@ -29,7 +30,10 @@ Public Class ReportTests
         If Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
     End Sub
 
+    Private ReadOnly Culture As Globalization.CultureInfo
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = Culture
         GlobalFunctions.Pold = Nothing
         Db.Dispose()
     End Sub
