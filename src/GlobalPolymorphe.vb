@@ -658,6 +658,7 @@ Fin:
                 Return Convert.ToChar(lpChar(0))
             End If
         Catch ex As DllNotFoundException
+        Catch ex As EntryPointNotFoundException
         End Try
 
         ' Nothing for a Char is vbNullChar, which the caller tests for.

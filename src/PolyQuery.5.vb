@@ -470,10 +470,8 @@ InsertCharacter:
     ''' French (AZERTY) layout that the key codes of this class assume (Ctrl+Alt+D0 "@", Ctrl+Alt+E "€").
     ''' </summary>
     Private Function GetAsciiCharacter(KeyData As Keys) As Char
-        Try
-            Return GlobalPolymorphe.GetAsciiCharacter(KeyData)
-        Catch
-        End Try
+        Dim C As Char = GlobalPolymorphe.GetAsciiCharacter(KeyData)
+        If C <> vbNullChar Then Return C
         Dim K As Keys = KeyData And Keys.KeyCode
         Dim Row As Integer = Array.IndexOf({Keys.None, Keys.Shift, Keys.Control Or Keys.Alt}, KeyData And Keys.Modifiers)
         If Row = -1 Then Return Nothing

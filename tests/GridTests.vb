@@ -64,6 +64,14 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub KeyTyped_OpensTheCellWithItsCharacter()
+        GoTo_(1, 0)
+        Pg.CmdKey(New Message, Keys.B)
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pg, {New KeyPressEventArgs("b"c)})
+        Assert.Equal("b", Pg.Txt.Text)
+    End Sub
+
+    <Fact>
     Public Sub Sort_SetsBindingSort()
         Pg.ColumnHeaderClick = Pg.Columns(1)
         GlobalPolymorphe.DgOrder(Pg, "DESC")
