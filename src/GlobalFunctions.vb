@@ -317,7 +317,7 @@ Public Module GlobalFunctions
         Return St
     End Function
 
-    Public Function ReplaceAccodance(ByVal Pol As Polymorphe, ByVal Dr As DataRow, ByVal Value As String, Optional ByVal Ask As Boolean = False, Optional ByRef Cancel As Boolean = False, Optional ByVal IdSave As String = Nothing, Optional ByVal DefaultValue As Object = Nothing, Optional ByVal ReplaceApostrophe As Boolean = False, Optional WithFormat As Boolean = False, Optional ByVal NotReplaceNothing As Boolean = False, Optional RDatas As List(Of DataRow) = Nothing, Optional GetTamponFromSQLAndWHERE As Boolean = False) As String
+    Public Function ReplaceAccodance(ByVal Pol As Polymorphe, ByVal Dr As DataRow, ByVal Value As String, Optional ByVal Ask As Boolean = False, Optional ByRef Cancel As Boolean = False, Optional ByVal IdSave As String = Nothing, Optional ByVal DefaultValue As Object = Nothing, Optional ByVal ReplaceApostrophe As Boolean = False, Optional WithFormat As Boolean = False, Optional ByVal NotReplaceNothing As Boolean = False, Optional RDatas As List(Of DataRow) = Nothing) As String
         Dim ColName, PolTableName, PolColumnName, ColumnName As String, Result As String = Value
         If Value Is Nothing Then Return Value
         If Value = "" = True Or Value.IndexOf("{") = -1 Then

@@ -240,8 +240,8 @@ Public Class PolyAction : Inherits BaseForm
         LoadAction(s, P.CurrentDr)
     End Sub
     Private Sub LoadAction(sender As Object, dr As DataRow)
-        ' Freezes layout while the editor is swapped. ResumeLayout below releases it.
-        SuspendLayout()
+        ' Freezes redraw while the editor is swapped. Passing IntPtr.Zero below releases it.
+        LockWindowUpdate(Handle)
         sender.Dock = DockStyle.Fill
         ' The panel holds at most one editor.
         If Pnl.Controls.Count = 1 Then Pnl.Controls.RemoveAt(0)
@@ -250,7 +250,7 @@ Public Class PolyAction : Inherits BaseForm
         sender.LoadData(dr, _ParentPolygrid)
         Pnl.Controls.Add(sender)
         Pnl.Refresh()
-        ResumeLayout()
+        LockWindowUpdate(IntPtr.Zero)
     End Sub
     Private Sub PolyAction_SizeChanged(sender As Object, e As EventArgs) Handles Me.SizeChanged
         If Pnl.Controls.Count = 1 Then

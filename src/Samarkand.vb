@@ -384,7 +384,7 @@ Public Class Samarkand
                         ' the first for 3–4. That row is reselected after the refresh.
                         NomenSel = MoveDatarows(i).Item("NOMENCLATURE")
                     Next
-                    General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & ReplaceAccodance(P.Pol, P.CurrentDr, P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶"c)(0))).Replace("'", "''") & "'", , 0)
+                    General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & P.Pol.ReplaceAccodance(P.CurrentDr, P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶"c)(0))).Replace("'", "''") & "'", , 0)
                     P.Pol.RefreshDatas()
                     Dim IndexSel As Integer
                     ' If the row is not found, the loop leaves IndexSel at Rows.Count.
@@ -486,7 +486,7 @@ Public Class Samarkand
             Dr("SOUS_ORDRE") = SousOrdre
             General.Pold.SaveDataRow(Dr)
         Next
-        Article = ReplaceAccodance(P.Pol, P.CurrentDr, "{ARTICLE.ARTICLE}")
+        Article = P.Pol.ReplaceAccodance(P.CurrentDr, "{ARTICLE.ARTICLE}")
         General.Pold.ExecuteQuery("EXEC Arbo_Chargement '" & Article.Replace("'", "''") & "'", , 0)
 
         P.CurrentCell = GetCellByRowColum(P, IndexCursor, P.CurrentCell.Column)
