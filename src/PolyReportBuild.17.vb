@@ -656,7 +656,7 @@ Partial Public Class PolyReportBuild
         e.Cancel = Not Create
         Dim T As XmlElement = CmnuSG.Tag
         Dim IsSection As Boolean = T IsNot Nothing AndAlso {"header", "detail", "footer", "pageheader", "pagefooter"}.Contains(T.Name)
-        Dim G As XmlElement = If(T Is Nothing, Nothing, GetGroupOfSection(T))
+        Dim G As XmlElement = GetGroupOfSection(T)
         Dim TopDetails As Boolean = T IsNot Nothing AndAlso G Is Nothing AndAlso (T.Name = "details" Or T.ParentNode.Name = "details")
         TS_Definition.Text = If(T Is Nothing, "", GetLibSectionTitle(T).Trim)
         TS_Definition.Visible = T IsNot Nothing
@@ -754,7 +754,7 @@ Partial Public Class PolyReportBuild
     ''' The inner group or details of the group moves into a new group at its place.
     ''' </summary>
     Private Sub TS_InsGroupChild_Click(sender As Object, e As EventArgs) Handles TS_InsGroupChild.Click
-        Dim G As XmlElement = If(CmnuSG.Tag Is Nothing, Nothing, GetGroupOfSection(CmnuSG.Tag))
+        Dim G As XmlElement = GetGroupOfSection(CmnuSG.Tag)
         If G Is Nothing Then Exit Sub
         Dim Inner As XmlElement = If(G.SelectSingleNode("group"), G.SelectSingleNode("details"))
         If Inner Is Nothing Then Exit Sub
@@ -769,7 +769,7 @@ Partial Public Class PolyReportBuild
     End Sub
 
     Private Sub TS_InsHeaderGroup_Click(sender As Object, e As EventArgs) Handles TS_InsHeaderGroup.Click
-        Dim G As XmlElement = If(CmnuSG.Tag Is Nothing, Nothing, GetGroupOfSection(CmnuSG.Tag))
+        Dim G As XmlElement = GetGroupOfSection(CmnuSG.Tag)
         If G Is Nothing Then Exit Sub
         PushUndo()
         Dim Hds As XmlElement = If(G.SelectSingleNode("headers"), G.PrependChild(Doc.CreateElement("headers")))
@@ -777,7 +777,7 @@ Partial Public Class PolyReportBuild
     End Sub
 
     Private Sub TS_InsFooterGroup_Click(sender As Object, e As EventArgs) Handles TS_InsFooterGroup.Click
-        Dim G As XmlElement = If(CmnuSG.Tag Is Nothing, Nothing, GetGroupOfSection(CmnuSG.Tag))
+        Dim G As XmlElement = GetGroupOfSection(CmnuSG.Tag)
         If G Is Nothing Then Exit Sub
         PushUndo()
         Dim Fts As XmlElement = If(G.SelectSingleNode("footers"), G.AppendChild(Doc.CreateElement("footers")))
@@ -788,7 +788,7 @@ Partial Public Class PolyReportBuild
     ''' The group gives way to its inner group or details; its headers and footers go with it.
     ''' </summary>
     Private Sub TS_DelGroup_Click(sender As Object, e As EventArgs) Handles TS_DelGroup.Click
-        Dim G As XmlElement = If(CmnuSG.Tag Is Nothing, Nothing, GetGroupOfSection(CmnuSG.Tag))
+        Dim G As XmlElement = GetGroupOfSection(CmnuSG.Tag)
         If G Is Nothing Then Exit Sub
         If PolyMessage("Supprimer le groupe " & G.GetAttribute("fieldname") & " ?", "Séquoia PX.NET", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Exit Sub
         PushUndo()
