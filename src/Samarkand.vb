@@ -14,6 +14,7 @@ Public Class Samarkand
         ApplicationCultureInfo = New Globalization.CultureInfo(My.Application.Culture.Name)
         ApplicationCultureInfo.NumberFormat.NumberDecimalSeparator = "."
         Application.CurrentCulture = ApplicationCultureInfo
+        Threading.Thread.CurrentThread.CurrentCulture = ApplicationCultureInfo
         Me.Text = "Séquoia PX.NET - Version " & General.Version
         General.LaunchAppAdmin = IsRunAsAdmin()
 
