@@ -65,4 +65,29 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub StartFormatsNumbersWithAPointOnTheUiThread()
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+        ' The connection dialog of the start is answered as the user would.
+        Dim Answer As EventHandler = Sub()
+                                         Dim Pc As PolyConnect = Windows.Forms.Application.OpenForms.OfType(Of PolyConnect).FirstOrDefault
+                                         If Pc IsNot Nothing AndAlso Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1") Then Pc.DialogResult = Windows.Forms.DialogResult.OK
+                                     End Sub
+        AddHandler Windows.Forms.Application.Idle, Answer
+        Try
+            Using S As New Samarkand
+                S.Show()
+                Assert.Equal("1,5", (1.5).ToString(Culture))
+                Assert.Equal("1.5", (1.5).ToString)
+                S.Tps.Dispose()
+            End Using
+        Finally
+            RemoveHandler Windows.Forms.Application.Idle, Answer
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
+        End Try
+    End Sub
+
 End Class
