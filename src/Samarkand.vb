@@ -15,6 +15,8 @@ Public Class Samarkand
         ApplicationCultureInfo.NumberFormat.NumberDecimalSeparator = "."
         Application.CurrentCulture = ApplicationCultureInfo
         Threading.Thread.CurrentThread.CurrentCulture = ApplicationCultureInfo
+        ' As on Windows, an error left uncaught in an event shows the exception box and the program goes on.
+        AddHandler Application.ThreadException, Sub(s, ev) If New ThreadExceptionDialog(ev.Exception).ShowDialog() = DialogResult.Abort Then Application.Exit()
         Me.Text = "Séquoia PX.NET - Version " & General.Version
         General.LaunchAppAdmin = IsRunAsAdmin()
 
