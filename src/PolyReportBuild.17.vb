@@ -538,7 +538,11 @@ Partial Public Class PolyReportBuild
     ''' </summary>
     Private Sub PDoc_PrintPage(sender As Object, e As PrintPageEventArgs) Handles PDoc.PrintPage
         Dim SaveZoom2 As Decimal = _Zoom2
-        _Zoom2 = 1
+        ' Mono places text on the printer's Graphics in points whatever its page unit (shapes in 1/100 inch), so
+        ' the text fell outside its cell and was clipped: there the page is drawn in points, zoomed to 1/100 inch.
+        _Zoom2 = If(IsUnix, 0.72D, 1)
+        If IsUnix Then e.Graphics.PageUnit = GraphicsUnit.Point
+        e.Graphics.ScaleTransform(_Zoom2, _Zoom2)
         Hardx = -e.PageSettings.HardMarginX
         Hardy = -e.PageSettings.HardMarginY
         GlobalRotation = GetDecimalAtt(Doc.SelectSingleNode("polyreport/params/printersetting/page"), "rotation")

@@ -110,6 +110,9 @@ Public Class PrintPlanning
     Private Sub PDoc_PrintPage(sender As Object,
                                e As System.Drawing.Printing.PrintPageEventArgs) Handles PDoc.PrintPage
         Dim Siz = GetPaperSize()
+        ' Mono places text and arrow heads on the printer's Graphics in points whatever its page unit: the page is
+        ' drawn in points there, zoomed to 1/100 inch.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then e.Graphics.PageUnit = GraphicsUnit.Point : e.Graphics.ScaleTransform(0.72F, 0.72F)
         ' A 20-unit margin on each side, hence the 40 taken off both dimensions.
         e.Graphics.TranslateTransform(20, 20)
         _Pl.Print(e.Graphics, Siz.Width - 40, Siz.Height - 40, _SD, _ED.AddDays(1))
