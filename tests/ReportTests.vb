@@ -198,10 +198,16 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub PdfExportWritesAPdfFile()
+    Public Sub PdfExportWritesAPdfFileWithTheCellTexts()
         Dim B As New PolyReportBuild(Nothing, "R1", Nothing, "1=1", False)
         Dim F As String = IO.Path.Combine(Db.Folder, "R1.pdf")
         B.Print(F, False, True)
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(F), 0, 4))
+        ' pdftotext (poppler-utils) reads back the text the printer was given.
+        Dim P As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & F & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Txt As String = P.StandardOutput.ReadToEnd
+        For Each S As String In {"Ventes", "15.00", "45", "3.00"}
+            Assert.Contains(S, Txt)
+        Next
     End Sub
 End Class
