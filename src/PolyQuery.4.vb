@@ -363,6 +363,7 @@ Partial Public Class PolyQuery
             Tps.Start()
             ' True means the key was consumed by the list or editor handling.
             If Ok = True Then Return True
+            _KeyData = keyData
             If keyData = 131137 Then SelectAll() : Return True
         End If
 

@@ -48,8 +48,10 @@ Partial Public Class PolyQuery
                         ' ValidList.
                         If LB.Pg.CurrentDt.Select(LB.Pg.CurrentDt.Columns(0).ColumnName & " LIKE '" & Text.Substring(StartIndexList, SelectionStart - StartIndexList).Replace("*", "%") & " %'").Length > 0 Then GoTo InsertCharacter
                     Catch : End Try
+                    If GetAsciiCharacter(KeyData) = vbNullChar Then Return False
                     ValidList(KeyData)
                 Case Keys.Tab, Keys.Enter, Keys.Decimal, Keys.ShiftKey + Keys.Decimal, Keys.Oemplus, Keys.Oemcomma, Keys.OemPeriod, Keys.OemOpenBrackets, Keys.OemCloseBrackets, Keys.Shift + Keys.Decimal, Keys.Shift + Keys.OemPeriod
+                    If GetAsciiCharacter(KeyData) = vbNullChar AndAlso KeyData <> Keys.Tab Then Return False
                     ValidList(KeyData)
                 Case Keys.Control + Keys.Alt + Keys.D0
                     LB.Visible = False : Tp.Hide(Me)
@@ -75,6 +77,8 @@ InsertCharacter:
                         Text = TextBeforeSelection & str & TextAfterSelection
                         MoveSelectionStart(1)
                         SetFilter(Text.Substring(StartIndexList, SelectionStart - StartIndexList))
+                    Else
+                        Return False
                     End If
 
             End Select
@@ -187,6 +191,14 @@ InsertCharacter:
                 Copy()
             Case Keys.Control + Keys.V
                 Paste()
+            Case Keys.Control + Keys.Z
+                Undo()
+            Case Keys.Control + Keys.Y
+                Redo()
+            Case Keys.Control + Keys.F
+                ViewSearch(SelectedText)
+            Case Keys.Control + Keys.R
+                TsReplaceArobase_Click(Nothing, Nothing)
             Case Keys.Tab
                 ' When True, the key is left unconsumed.
                 If TabInProcOrFunc() Then Return False
@@ -466,23 +478,24 @@ InsertCharacter:
     End Function
 
     ''' <summary>
-    ''' user32 ToAscii does not exist under Mono: the character then comes from the key data, on the
-    ''' French (AZERTY) layout that the key codes of this class assume (Ctrl+Alt+D0 "@", Ctrl+Alt+E "€").
+    ''' user32 ToAscii does not exist under Mono: the character is then the one the key press carries.
     ''' </summary>
     Private Function GetAsciiCharacter(KeyData As Keys) As Char
         Dim C As Char = GlobalPolymorphe.GetAsciiCharacter(KeyData)
-        If C <> vbNullChar Then Return C
-        Dim K As Keys = KeyData And Keys.KeyCode
-        Dim Row As Integer = Array.IndexOf({Keys.None, Keys.Shift, Keys.Control Or Keys.Alt}, KeyData And Keys.Modifiers)
-        If Row = -1 Then Return Nothing
-        If K >= Keys.A AndAlso K <= Keys.Z Then Return If(Row = 2, If(K = Keys.E, "€"c, Nothing), If((Row = 1) Xor IsKeyLocked(Keys.CapsLock), ChrW(K), Char.ToLower(ChrW(K))))
-        ' One character per key code below, for no modifier, Shift and AltGr; "¬" is no character.
-        Dim Codes() As Keys = {Keys.Enter, Keys.Space, Keys.D0, Keys.D1, Keys.D2, Keys.D3, Keys.D4, Keys.D5, Keys.D6, Keys.D7, Keys.D8, Keys.D9, Keys.Oem1, Keys.Oemplus, Keys.Oemcomma, Keys.OemPeriod, Keys.Oem2, Keys.Oem3, Keys.Oem4, Keys.Oem5, Keys.Oem7, Keys.Oem8, Keys.Oem102, Keys.Multiply, Keys.Add, Keys.Subtract, Keys.Decimal, Keys.Divide}
-        Dim Chars() As String = {vbCr & " à&é""'(-è_ç$=,;:ù)*²!<*+-./", vbCr & " 0123456789£+?./%°µ¬§>*+-./", "¬¬@¬~#{[|`\^¤}¬¬¬¬]¬¬¬¬¬¬¬¬¬"}
-        Dim I As Integer = Array.IndexOf(Codes, K)
-        If I = -1 OrElse Chars(Row)(I) = "¬"c Then Return Nothing
-        Return Chars(Row)(I)
+        Return If(C <> vbNullChar, C, _KeyChar)
     End Function
+
+    Private _KeyData As Keys
+    Private _KeyChar As Char
+    Private Sub PolyQuery_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
+        ' A key that ProcessCmdKey left for want of its character (no user32 under Mono) runs again with it.
+        If _KeyData <> Keys.None AndAlso (e.KeyChar = vbCr OrElse Not Char.IsControl(e.KeyChar)) Then
+            _KeyChar = e.KeyChar
+            e.Handled = ProcessCmdKey(Nothing, _KeyData)
+            _KeyChar = Nothing
+        End If
+        _KeyData = Keys.None
+    End Sub
 
 #End Region
 

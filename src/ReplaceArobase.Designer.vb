@@ -36,6 +36,7 @@ Partial Class ReplaceArobase
         Me.Pqy.Name = "Pqy"
         Me.Pqy.Size = New System.Drawing.Size(460, 110)
         Me.Pqy.TabIndex = 0
+        Me.Pqy.Zoom = 1.0!
         '
         'BtnOk
         '

@@ -24,10 +24,12 @@ Public Class QueryEditorTests
         Assert.True(Pd.ExecuteQuery(SQL, False, 0) <> -2, Pd.LastError & " : " & SQL)
     End Sub
 
-    Private Shared Sub TypeKeys(Pq As PolyQuery, ParamArray Ks As Windows.Forms.Keys())
+    ' Each key as Mono's message loop gives it: ProcessCmdKey, then, if the key is left there, the key press with its character.
+    Private Shared Sub TypeKeys(Pq As PolyQuery, Chars As String, ParamArray Ks As Windows.Forms.Keys())
         Dim M = GetType(PolyQuery).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        For Each K In Ks
-            M.Invoke(Pq, {New Windows.Forms.Message, K})
+        Dim Press = GetType(Windows.Forms.Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For I = 0 To Ks.Length - 1
+            If Not CBool(M.Invoke(Pq, {New Windows.Forms.Message, Ks(I)})) Then Press.Invoke(Pq, {New Windows.Forms.KeyPressEventArgs(Chars(I))})
         Next
     End Sub
 
@@ -84,7 +86,7 @@ Public Class QueryEditorTests
     Public Sub TypedText_IsColouredAsSql()
         Using Ed = NewEditor("")
             Dim Pq As PolyQuery = Ed.CurrentPolyQuery
-            TypeKeys(Pq, Windows.Forms.Keys.S, Windows.Forms.Keys.E, Windows.Forms.Keys.L, Windows.Forms.Keys.E, Windows.Forms.Keys.C, Windows.Forms.Keys.T, Windows.Forms.Keys.Space, Windows.Forms.Keys.Shift Or Windows.Forms.Keys.D1)
+            TypeKeys(Pq, "SELECT 1", Windows.Forms.Keys.S, Windows.Forms.Keys.E, Windows.Forms.Keys.L, Windows.Forms.Keys.E, Windows.Forms.Keys.C, Windows.Forms.Keys.T, Windows.Forms.Keys.Space, Windows.Forms.Keys.Shift Or Windows.Forms.Keys.D1)
             Assert.Equal("SELECT 1", Pq.Text)
             Using Bmp As New Drawing.Bitmap(Pq.Width, Pq.Height)
                 Pq.DrawToBitmap(Bmp, New Drawing.Rectangle(0, 0, Pq.Width, Pq.Height))
@@ -105,11 +107,51 @@ Public Class QueryEditorTests
         Using Ed = NewEditor("SELECT * FROM SPECIF_T T WHERE T")
             Dim Pq As PolyQuery = Ed.CurrentPolyQuery
             Pq.SelectionStart = Pq.Text.Length
-            TypeKeys(Pq, Windows.Forms.Keys.Decimal)
+            TypeKeys(Pq, ".", Windows.Forms.Keys.Decimal)
             Assert.True(Pq.LB.Visible)
             Assert.Equal("COL", Pq.LB.Tag)
             Assert.Equal({"ID", "CODE"}, Pq.LB.Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0))).ToArray)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub TypedKeys_GiveTheCharacterOfTheKeyPress()
+        Using Ed = NewEditor("SELECT * FROM SPECIF_T WHERE ID ")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.SelectionStart = Pq.Text.Length
+            TypeKeys(Pq, "<> @", Windows.Forms.Keys.Shift Or Windows.Forms.Keys.Z, Windows.Forms.Keys.Shift Or Windows.Forms.Keys.X, Windows.Forms.Keys.Space, Windows.Forms.Keys.D0)
+            Assert.Equal("SELECT * FROM SPECIF_T WHERE ID <> @", Pq.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CtrlZ_UndoesAndCtrlY_Redoes()
+        Using Ed = NewEditor("SELECT 1")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.SelectionStart = Pq.Text.Length
+            TypeKeys(Pq, "2" & ChrW(26), Windows.Forms.Keys.Shift Or Windows.Forms.Keys.D2, Windows.Forms.Keys.Control Or Windows.Forms.Keys.Z)
+            Assert.Equal("SELECT 1", Pq.Text)
+            TypeKeys(Pq, ChrW(25), Windows.Forms.Keys.Control Or Windows.Forms.Keys.Y)
+            Assert.Equal("SELECT 12", Pq.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceArobase_EditorTakesAClick()
+        GlobalFunctions.Pold = Pd
+        Using Ra As New ReplaceArobase
+            Ra.Show()
+            Ra.Pqy.Text = "'ABC'"
+            GetType(Windows.Forms.Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ra.Pqy, {New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 400, 5, 0)})
+            Assert.Equal(5, Ra.Pqy.SelectionStart)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Test_SchemaOnlyUpdateLeavesTheRow()
+        Exec("CREATE TABLE SPECIF_T([ID] Int IDENTITY (1,1) NOT NULL PRIMARY KEY, [SOLDE] Decimal(18,2) NULL) INSERT SPECIF_T(SOLDE) SELECT 120.5")
+        Assert.NotNull(Pd.GetDataQuery("UPDATE SPECIF_T SET SOLDE = SOLDE + 1", Nothing, True, True, False, Nothing, 30000, False, False))
+        Assert.Equal(120.5D, CDec(Rows("SELECT SOLDE FROM SPECIF_T").Rows(0)(0)))
     End Sub
 
     <Fact>

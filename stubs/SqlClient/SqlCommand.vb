@@ -139,7 +139,15 @@ Public NotInheritable Class SqlCommand
     End Function
 
     Public Shadows Function ExecuteReader(behavior As CommandBehavior) As SqlDataReader
-        Dim R = Run((behavior And CommandBehavior.KeyInfo) <> 0)
+        ' A schema-only read runs nothing on SQL Server (FMTONLY): here it runs inside a savepoint rolled back.
+        Dim S = If((behavior And CommandBehavior.SchemaOnly) <> 0, _Connection?.CurrentSession(), Nothing)
+        If S IsNot Nothing Then S.NonQuery("SAVEPOINT __schemaonly")
+        Dim R As ExecResult
+        Try
+            R = Run((behavior And CommandBehavior.KeyInfo) <> 0)
+        Finally
+            If S IsNot Nothing Then S.NonQuery("ROLLBACK TO __schemaonly") : S.NonQuery("RELEASE __schemaonly") : S.ModuleCache.Clear()
+        End Try
         Dim Rd As New SqlDataReader(R, behavior)
         If (behavior And CommandBehavior.CloseConnection) <> 0 Then Rd.CloseConnection = _Connection
         Return Rd
