@@ -497,6 +497,11 @@ InsertCharacter:
         _KeyData = Keys.None
     End Sub
 
+    ' Every character is the editor's, so none is taken as a mnemonic of the editor form's tool bar.
+    Protected Overrides Function IsInputChar(charCode As Char) As Boolean
+        Return True
+    End Function
+
 #End Region
 
 End Class
