@@ -40,7 +40,7 @@ Public Class PolyData
     Public Sub New(Server As String, Database As String, User As String, Password As String, Optional ShowError As Boolean = True)
         Me.Server = Server
         Me.Database = Database
-        PassWord = Password
+        Me.PassWord = Password
         ConnectionString = New SqlConnectionStringBuilder With {.DataSource = Server, .InitialCatalog = Database, .UserID = User, .Password = Password}.ConnectionString
         Login(ShowError)
     End Sub
@@ -397,7 +397,7 @@ Public Class PolyData
         If NotificationTimer IsNot Nothing Then Return
         NotificationTimer = New Threading.Timer(Sub()
                                                     Dim N As Integer = CInt(Isnull(Scalar("SELECT COUNT(*) FROM MESSAGE WHERE UTILISATEUR = USER AND ISNULL(VALIDE, 0) = 0"), 0))
-                                                    If N > LastUnread Then RaiseEvent SqlNotification()
+                                                    If N > LastUnread Then RaiseEvent SqlNotification() : N = CInt(Isnull(Scalar("SELECT COUNT(*) FROM MESSAGE WHERE UTILISATEUR = USER AND ISNULL(VALIDE, 0) = 0"), 0))
                                                     LastUnread = N
                                                 End Sub, Nothing, 0, 30000)
     End Sub

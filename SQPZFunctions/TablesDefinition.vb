@@ -63,7 +63,7 @@ Namespace Appli
         End Function
 
         Public Function GetComplexFilter() As DataTable
-            Return NewTable("complexfilter", "ANDOR", "CONDITION", "VALEUR:O")
+            Return NewTable("complexfilter", "ANDOR", "CONDITION", "VALEUR")
         End Function
 
         Public Function GetFieldSearch() As DataTable

@@ -230,6 +230,7 @@ Partial Public Class PolyGrid
     Friend Sub TSReinitFilter_Click(sender As Object, e As EventArgs) Handles TSReinitFilter.Click, TsGED_ReinitFilter.Click
         CurrentFilter.Clear()
         Bs.Filter = ""
+        CalculatePolygridTotal(Me)
         Refresh()
     End Sub
 
@@ -433,6 +434,7 @@ Partial Public Class PolyGrid
     Public Sub ReinitFilter()
         CurrentFilter.Clear()
         Bs.Filter = ""
+        CalculatePolygridTotal(Me)
         Refresh()
     End Sub
 

@@ -188,6 +188,7 @@ Partial Public Class Polymorphes
                 End If
 
                 Sp.Panel2Collapsed = True
+                PTab.Visible = True
                 Exit Sub
             Else
                 ' For a stored screen, field names are hidden again before leaving design mode.

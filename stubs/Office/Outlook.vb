@@ -3,7 +3,7 @@
 ' are kept as XML files, one sub-folder per Outlook folder (Calendar, Contacts, Tasks, Drafts, Outbox,
 ' Inbox), under the folder named by the environment variable OUTLOOK_STUB_FOLDER (default
 ' <temp>/Outlook). Display shows no window: it makes the item the current one of ActiveInspector and
-' keeps it as a user would. Only the members the program calls.
+' keeps it as a user would, saved again on each later change. Only the members the program calls.
 Imports System.Globalization
 Imports System.IO
 Imports System.Reflection
@@ -168,9 +168,33 @@ Namespace Microsoft.Office.Interop.Outlook
     ''' </summary>
     Public MustInherit Class OutlookItem
         Public Property EntryID As String = Guid.NewGuid.ToString("N")
-        Public Property Subject As String = ""
-        Public Property Body As String = ""
-        Public Property Importance As Integer = 1
+        Private _Subject As String = ""
+        Public Property Subject As String
+            Get
+                Return _Subject
+            End Get
+            Set(value As String)
+                _Subject = value : Changed()
+            End Set
+        End Property
+        Private _Body As String = ""
+        Public Property Body As String
+            Get
+                Return _Body
+            End Get
+            Set(value As String)
+                _Body = value : Changed()
+            End Set
+        End Property
+        Private _Importance As Integer = 1
+        Public Property Importance As Integer
+            Get
+                Return _Importance
+            End Get
+            Set(value As Integer)
+                _Importance = value : Changed()
+            End Set
+        End Property
         Public Property Categories As String = ""
         Protected MustOverride ReadOnly Property FolderType As Integer
 
@@ -181,6 +205,13 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Sub Display()
             Inspector.Current = Me
             Save()
+        End Sub
+
+        ''' <summary>
+        ''' A displayed item is open in its window: what is set on it afterwards is saved at once.
+        ''' </summary>
+        Protected Sub Changed()
+            If Inspector.Current Is Me Then Save()
         End Sub
 
         Public Sub SaveAs(FileName As String, Optional Type As Object = Nothing)
@@ -232,18 +263,82 @@ Namespace Microsoft.Office.Interop.Outlook
 
     Public Class MailItem
         Inherits OutlookItem
-        Public Property [To] As String = ""
-        Public Property CC As String = ""
-        Public Property BCC As String = ""
+        Private _To As String = ""
+        Public Property [To] As String
+            Get
+                Return _To
+            End Get
+            Set(value As String)
+                _To = value : Changed()
+            End Set
+        End Property
+        Private _CC As String = ""
+        Public Property CC As String
+            Get
+                Return _CC
+            End Get
+            Set(value As String)
+                _CC = value : Changed()
+            End Set
+        End Property
+        Private _BCC As String = ""
+        Public Property BCC As String
+            Get
+                Return _BCC
+            End Get
+            Set(value As String)
+                _BCC = value : Changed()
+            End Set
+        End Property
         ''' <summary>
         ''' 1 plain text, 2 HTML (Outlook's default).
         ''' </summary>
-        Public Property BodyFormat As Integer = 2
-        Public Property HTMLBody As String = ""
+        Private _BodyFormat As Integer = 2
+        Public Property BodyFormat As Integer
+            Get
+                Return _BodyFormat
+            End Get
+            Set(value As Integer)
+                _BodyFormat = value : Changed()
+            End Set
+        End Property
+        Private _HTMLBody As String = ""
+        Public Property HTMLBody As String
+            Get
+                Return _HTMLBody
+            End Get
+            Set(value As String)
+                _HTMLBody = value : Changed()
+            End Set
+        End Property
         Public Property Attachments As New Attachments
+        Private _OriginatorDeliveryReportRequested As Boolean
         Public Property OriginatorDeliveryReportRequested As Boolean
+            Get
+                Return _OriginatorDeliveryReportRequested
+            End Get
+            Set(value As Boolean)
+                _OriginatorDeliveryReportRequested = value : Changed()
+            End Set
+        End Property
+        Private _ReadReceiptRequested As Boolean
         Public Property ReadReceiptRequested As Boolean
+            Get
+                Return _ReadReceiptRequested
+            End Get
+            Set(value As Boolean)
+                _ReadReceiptRequested = value : Changed()
+            End Set
+        End Property
+        Private _SendUsingAccount As Account
         Public Property SendUsingAccount As Account
+            Get
+                Return _SendUsingAccount
+            End Get
+            Set(value As Account)
+                _SendUsingAccount = value : Changed()
+            End Set
+        End Property
 
         Protected Overrides ReadOnly Property FolderType As Integer = 16
 

@@ -7,6 +7,7 @@ Namespace Microsoft.Web.WebView2.WinForms
 
     Public Class WebView2
         Inherits Control
+        Implements ComponentModel.ISupportInitialize
 
         Public Property CoreWebView2 As CoreWebView2
         Public Property ZoomFactor As Double = 1.0R
@@ -25,6 +26,12 @@ Namespace Microsoft.Web.WebView2.WinForms
         Public Sub New()
             DoubleBuffered = True
             BackColor = Color.White
+        End Sub
+
+        Public Sub BeginInit() Implements ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ComponentModel.ISupportInitialize.EndInit
         End Sub
 
         Public Function EnsureCoreWebView2Async(Optional Environment As CoreWebView2Environment = Nothing, Optional Options As Object = Nothing) As Task
