@@ -125,6 +125,14 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub HtmlEditor_OpensOnTheText()
+        Using Ed As New PolyHtmlEditor("<b>Bonjour</b>", "Note")
+            Ed.Show()
+            Assert.Contains("Bonjour", Ed.Wb.PageText)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ExportXls_WritesTheFile()
         Dim Dir As String = IO.Path.Combine(Application.StartupPath, "Temp")
         Dim Before As Integer = If(IO.Directory.Exists(Dir), IO.Directory.GetFiles(Dir, "*.xlsx").Length, 0)
@@ -239,6 +247,48 @@ Public Class GridDatabaseTests
             Restore.BtnApply.PerformClick()
         End Using
         Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
+    End Sub
+
+    <Fact>
+    Public Sub ComplexFilter_SavedAndRestored()
+        Build("<column field=""{ID}"" /><column field=""{MESSAGE}"" />")
+        Dim Cf As DataTable = TablesDefinition.GetComplexFilter
+        Cf.TableName = "COMPLEX_FILTER"
+        Cf.Rows.Add("Ou", "supérieur à", "1")
+        Cf.Rows.Add("Et", "inférieur à", "15")
+        Pol.Gr.CurrentFilter.Add("ID", Cf)
+        Using Save As New ParamFilter
+            Save.Init(Pol.Gr, True)
+            Save.Show()
+            Save.TxtTitle.Text = "Suivants"
+            Save.BtnApply.PerformClick()
+        End Using
+        Pol.Gr.CurrentFilter.Clear()
+        Using Restore As New ParamFilter
+            Restore.Init(Pol.Gr, False)
+            Restore.Show()
+            Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Rows(0)
+            Restore.BtnApply.PerformClick()
+        End Using
+        Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
+    End Sub
+
+    <Fact>
+    Public Sub Navigator_OpensOnTheDocumentChain()
+        Db.Pd.ExecuteQuery("INSERT FLUX_TYPE(FLUX_TYPE) SELECT 'DEVIS' UNION SELECT 'COMMANDE'")
+        Db.Pd.ExecuteQuery("INSERT ET_GLOBAL(TYPE, REF_INTERNE, TIERS) SELECT 'DEVIS', 'D1', 'JD' UNION SELECT 'COMMANDE', 'C1', 'JD'")
+        Db.Pd.ExecuteQuery("CREATE VIEW ElNavigator_Après AS SELECT A.ID STARTID, B.TYPE, B.ID, B.REF_INTERNE FROM ET_GLOBAL A INNER JOIN ET_GLOBAL B ON A.TIERS = B.TIERS AND A.TYPE = 'DEVIS' AND B.TYPE = 'COMMANDE'")
+        If Db.Pd.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'ElNAvigator_Avant'") Is Nothing Then Db.Pd.ExecuteQuery("CREATE VIEW ElNAvigator_Avant AS SELECT ID STARTID, TYPE, ID, REF_INTERNE FROM ET_GLOBAL WHERE 1 = 0")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, TYPE, REF_INTERNE FROM ET_GLOBAL ORDER BY REF_INTERNE DESC</sql><tablemain>ET_GLOBAL</tablemain><primarykey>ID</primarykey></head>" &
+                    "<polygrid><columns><column field=""{REF_INTERNE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.TSNavigator.PerformClick()
+        Try
+            Assert.Equal(2, GlobalFunctions.ElNav.Pn.RowCount)
+        Finally
+            GlobalFunctions.ElNav?.Close()
+        End Try
     End Sub
 
     <Fact>

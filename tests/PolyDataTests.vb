@@ -83,6 +83,32 @@ Public Class PolyDataTests
     End Sub
 
     <Fact>
+    Public Sub Reconnect_WithTheKeptPassword()
+        Assert.Equal("dbo", New PolyData(Pd.Server, Pd.Database, "sa", Pd.PassWord, False).Username)
+    End Sub
+
+    <Fact>
+    Public Sub Notification_ALoneNewMessageAfterTheFirst()
+        Dim Delivered As New Threading.SemaphoreSlim(0)
+        AddHandler Pd.SqlNotification, Sub()
+                                           Pd.ExecuteQuery("UPDATE MESSAGE SET VALIDE = 1")
+                                           Delivered.Release()
+                                       End Sub
+        Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE) SELECT 'dbo', 'MSG:Un'")
+        Pd.StartNotification()
+        Dim Tick As Threading.Timer = GetType(PolyData).GetField("NotificationTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Pd)
+        Try
+            Assert.True(Delivered.Wait(10000))
+            Threading.Thread.Sleep(500)
+            Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE) SELECT 'dbo', 'MSG:Deux'")
+            Tick.Change(0, 30000)
+            Assert.True(Delivered.Wait(5000))
+        Finally
+            Tick.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FailingStatement_RaisesWarningUnlessNoMessage()
         Dim Warnings As New List(Of PolyDataWarning)
         AddHandler Pd.Warning, Sub(s, e) Warnings.Add(e)
