@@ -223,6 +223,11 @@ Public Class Samarkand
             Dim V = GlobalFunctions.Pols.LastLoadObject
         End If
     End Sub
+    ' Mono validates every child when the window is closed, the hidden design fields too, whose handlers
+    ' need a current polymorphe; like .NET, only the active control is validated.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return Validate()
+    End Function
     Private Sub Samarkand_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         Dim m As String = If(Me.WindowState = FormWindowState.Maximized Or Me.WindowState = FormWindowState.Minimized, "M", "")
         ' Stored as "X,Y,W,H,M", and Samarkand_Load reads it back in that order. For a maximized
