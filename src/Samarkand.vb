@@ -223,8 +223,8 @@ Public Class Samarkand
             Dim V = GlobalFunctions.Pols.LastLoadObject
         End If
     End Sub
-    ' Mono validates every child when the window is closed, the hidden design fields too, whose handlers
-    ' need a current polymorphe; like .NET, only the active control is validated.
+    ' On closing, Mono validates every child, the hidden design fields too, whose handlers need a current
+    ' polymorphe and then stop the close before Closed saves the config; .NET validates the active control.
     Public Overrides Function ValidateChildren() As Boolean
         Return Validate()
     End Function
