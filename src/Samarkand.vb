@@ -225,6 +225,11 @@ Public Class Samarkand
             Dim V = GlobalFunctions.Pols.LastLoadObject
         End If
     End Sub
+    ' On closing, Mono validates every child, the hidden design fields too, whose handlers need a current
+    ' polymorphe and then stop the close before Closed saves the config; .NET validates the active control.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return Validate()
+    End Function
     Private Sub Samarkand_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         Dim m As String = If(Me.WindowState = FormWindowState.Maximized Or Me.WindowState = FormWindowState.Minimized, "M", "")
         ' Stored as "X,Y,W,H,M", and Samarkand_Load reads it back in that order. For a maximized
