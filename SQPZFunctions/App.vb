@@ -430,7 +430,7 @@ Namespace Appli
         End Function
 
         Public Class Configurateur_InitValue
-            Public Id As Guid?
+            Public Id As Object
             Public IdNum As Integer
         End Class
 

@@ -47,7 +47,7 @@ Namespace Appli
         End Sub
 
         ''' <summary>
-        ''' Prints, with the system's "print" verb, each file named in the first column of the query's rows.
+        ''' Prints on the default printer, with the system's "print" verb (CUPS' lp on Unix), each file named in the first column of the query's rows.
         ''' </summary>
         Public Shared Sub PrintDocFromSQLString(Pold As PolyData, Sql As String)
             Dim Dt As DataTable = Pold.GetDataQuery(Sql)
@@ -59,7 +59,7 @@ Namespace Appli
                     Continue For
                 End If
                 Try
-                    Process.Start(New ProcessStartInfo(F) With {.Verb = "print", .UseShellExecute = True, .CreateNoWindow = True})
+                    Process.Start(If(Environment.OSVersion.Platform = PlatformID.Unix, New ProcessStartInfo("lp", """" & F & """") With {.UseShellExecute = False}, New ProcessStartInfo(F) With {.Verb = "print", .UseShellExecute = True, .CreateNoWindow = True}))
                 Catch ex As Exception
                     General.ShowMsg("Impression de " & F & vbCrLf & ex.Message, General.TypeMessage.Warning, Nothing, "Séquoia Px-Pz", 0, "", False)
                 End Try

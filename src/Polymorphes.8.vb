@@ -77,6 +77,8 @@ Partial Public Class Polymorphes
                 Case "outlook_createappointment"
                     ' Needs at least ten rows, or dt.Rows(9) throws. The eleventh row is optional.
                     sqf.SQ_Outlook_CreateAppointment(Isnull(dt.Rows(0)("VALUE"), "01/01/1900"), Isnull(dt.Rows(1)("VALUE"), "01/01/1900"), Isnull(dt.Rows(2)("VALUE"), False), Isnull(dt.Rows(3)("VALUE"), 0), Isnull(dt.Rows(4)("VALUE"), ""), Isnull(dt.Rows(5)("VALUE"), 0), Isnull(dt.Rows(6)("VALUE"), ""), Isnull(dt.Rows(7)("VALUE"), ""), Isnull(dt.Rows(8)("VALUE"), ""), Isnull(dt.Rows(9)("VALUE"), True), If(dt.Rows.Count = 11, Isnull(dt.Rows(10)("VALUE"), ""), ""))
+                Case "outlook_createtask"
+                    sqf.SQ_Outlook_CreateTask(Isnull(dt.Rows(0)("VALUE"), ""), Isnull(dt.Rows(1)("VALUE"), ""), Isnull(dt.Rows(2)("VALUE"), ""))
                 Case "getclipboardandexecuteprocedure"
                     sqf.SQ_GetClipBoardAndExecuteProcedure(Isnull(dt.Rows(0)("VALUE"), ""), IsTrue(Isnull(dt.Rows(1)("VALUE"), "")))
                 Case "getfileandexecuteprocedure"
@@ -225,6 +227,8 @@ Partial Public Class Polymorphes
                     sqf.SQ_RestoreRecord()
                 Case "api_gettext"
                     sqf.SQ_API_GetText(Isnull(dt.Rows(0)("VALUE"), ""), Isnull(dt.Rows(1)("VALUE"), ""))
+                Case "api_post"
+                    sqf.SQ_API_Post(Isnull(dt.Rows(0)("VALUE"), ""), Isnull(dt.Rows(1)("VALUE"), ""), Isnull(dt.Rows(2)("VALUE"), ""))
                 Case "setfilter"
                     sqf.SQ_SetFilter(Isnull(dt.Rows(0)("VALUE"), ""))
                 Case "printdoc"

@@ -516,7 +516,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
     <StandardFunctionsAttribute("Permet de mettre le cours des devises.")>
     Public Sub SQ_UpdateDevise()
         Cursor.Current = Cursors.WaitCursor
-        Dim Url As String = "http://www.ecb.europa.eu/stats/eurofxref/eurofxref-daily.xml"
+        Dim Url As String = Pold.GetParameter("Adresse Cours Devises", "http://www.ecb.europa.eu/stats/eurofxref/eurofxref-daily.xml")
         Dim FilenameDl As String = Application.StartupPath & "\Devise.xml"
         If IO.File.Exists(FilenameDl) Then IO.File.Delete(FilenameDl)
         My.Computer.Network.DownloadFile(Url, FilenameDl)

@@ -52,6 +52,40 @@ Public Class ActionTests
         Return GlobalFunctions.Pols
     End Function
 
+    ' A listener on 127.0.0.1 that answers one request with Answer; the task gives the request's method, token and body.
+    Private Shared Function AnswerOnce(Answer As String, ByRef Prefix As String) As Threading.Tasks.Task(Of String)
+        Dim T As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        T.Start()
+        Prefix = $"http://127.0.0.1:{CType(T.LocalEndpoint, Net.IPEndPoint).Port}/"
+        T.Stop()
+        Dim L As New Net.HttpListener
+        L.Prefixes.Add(Prefix)
+        L.Start()
+        Return Threading.Tasks.Task.Run(
+            Function()
+                Dim C = L.GetContext
+                Dim Got As String = C.Request.HttpMethod & " " & C.Request.Headers("Authorization") & " " & New IO.StreamReader(C.Request.InputStream).ReadToEnd
+                C.Response.KeepAlive = False
+                C.Response.Close(System.Text.Encoding.UTF8.GetBytes(Answer), True)
+                L.Close()
+                Return Got
+            End Function)
+    End Function
+
+    ' Reads the first form of type T that shows (a modal one, while its loop runs) with Look, then closes it.
+    Private Shared Function CloseWhenShown(Of T As Windows.Forms.Form)(Look As Action(Of T)) As Windows.Forms.Timer
+        Dim Tm As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Tm.Tick, Sub()
+                                Dim F As T = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault
+                                If F Is Nothing Then Return
+                                Tm.Stop()
+                                Look(F)
+                                F.Close()
+                            End Sub
+        Tm.Start()
+        Return Tm
+    End Function
+
     <Fact>
     Public Sub QueryActionWritesTheResultToAFile()
         Dim F As String = IO.Path.Combine(Db.Folder, "requete.txt")
@@ -313,6 +347,65 @@ Public Class ActionTests
         Run(Dr)
         Dim Saved As String = IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook"), "*", IO.SearchOption.AllDirectories).Single
         Assert.Contains("Visite chantier", IO.File.ReadAllText(Saved))
+    End Sub
+
+    <Fact>
+    Public Sub StandardFunctionCreatesAnOutlookTask()
+        Environment.SetEnvironmentVariable("OUTLOOK_STUB_FOLDER", IO.Path.Combine(Db.Folder, "outlook-tache"))
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "Outlook_CreateTask¥Companies¶String¶Menuiserie Dupont¦ContactNames¶String¶Paul Dupont¦Subject¶String¶Rappeler pour le devis"
+        Run(Dr)
+        Dim Saved As String = IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook-tache", "Tasks")).Single
+        Assert.Contains("Rappeler pour le devis", IO.File.ReadAllText(Saved))
+        Assert.Contains("Menuiserie Dupont", IO.File.ReadAllText(Saved))
+    End Sub
+
+    <Fact>
+    Public Sub StandardFunctionPostsTheQueryResult()
+        Dim Prefix As String = Nothing
+        Dim Request = AnswerOnce("reçu", Prefix)
+        Dim Shown As String = Nothing
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "API_Post¥SQL¶String¶SELECT 'commande 42'¦Url¶String¶" & Prefix & "commandes¦AccessToken¶String¶jeton-7"
+        Using CloseWhenShown(Of PolyMsg)(Sub(F) Shown = F.TxtMessage.Text)
+            Run(Dr)
+        End Using
+        Assert.True(Request.Wait(5000))
+        Assert.Equal("POST Bearer jeton-7 commande 42", Request.Result)
+        Assert.Equal("reçu", Shown)
+    End Sub
+
+    <Fact>
+    Public Sub StandardFunctionUpdatesTheRatesFromTheParameterAddress()
+        Dim Prefix As String = Nothing
+        Dim Request = AnswerOnce("<?xml version=""1.0"" encoding=""UTF-8""?><gesmes:Envelope xmlns:gesmes=""http://www.gesmes.org/xml/2002-08-01"" xmlns=""http://www.ecb.int/vocabulary/2002-08-01/eurofxref""><gesmes:subject>Reference rates</gesmes:subject><gesmes:Sender><gesmes:name>European Central Bank</gesmes:name></gesmes:Sender><Cube><Cube time=""2026-12-14""><Cube currency=""USD"" rate=""1.0812""/><Cube currency=""GBP"" rate=""0.8465""/></Cube></Cube></gesmes:Envelope>", Prefix)
+        Db.Pd.ExecuteQuery("DELETE DEVISE; DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Adresse Cours Devises'")
+        Db.Pd.ExecuteQuery("INSERT DEVISE (DEVISE, TAUX) VALUES ('USD', 1), ('GBP', 1), ('CHF', 1)")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Adresse Cours Devises', '" & Prefix & "eurofxref-daily.xml')")
+        Dim Dr As DataRow = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "UpdateDevise¥"
+        Run(Dr)
+        Assert.StartsWith("GET", Request.Result)
+        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT DEVISE, TAUX FROM DEVISE ORDER BY DEVISE")
+        Assert.Equal({"CHF 1", "GBP 0.8465", "USD 1.0812"}, Dt.Rows.Cast(Of DataRow).Select(Function(r) r("DEVISE") & " " & CDec(r("TAUX")).ToString("0.####", Globalization.CultureInfo.InvariantCulture)).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguratorOpensForTheCurrentBesoinRow()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('FENETRE', 'Fenêtre sur mesure')")
+        Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('FENETRE', 1)")
+        Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
+        Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Besoins', '<polymorphe><head><sql>SELECT ID, COMPOSANT FROM BESOIN WHERE ID = " & IdBesoin & "</sql><tablemain>BESOIN</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{COMPOSANT}""/></columns></polygrid><polyrows /></polymorphe>')")
+        Dim Dr As DataRow = ActionRow("Polymorphe")
+        Dr("PARAMETERS") = "Besoins¶"
+        Run(Dr)
+        Dim Shown As String = Nothing
+        Dr = ActionRow("Fonction Standard")
+        Dr("PARAMETERS") = "Configurateur¥"
+        Using CloseWhenShown(Of Configurateur)(Sub(F) Shown = F.Txtarticle.Text)
+            Run(Dr)
+        End Using
+        Assert.Equal("FENETRE", Shown)
     End Sub
 
     <Fact>
