@@ -212,14 +212,48 @@ Public Class ActionTests
     <Fact>
     Public Sub ArticleIsDuplicatedUnderTheProposedCode()
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('VIS', 'Vis inox')")
-        Db.Pd.ExecuteQuery("CREATE PROCEDURE Duplique_Article @ARTICLE_BASE NVARCHAR(50), @ARTICLE NVARCHAR(50), @TARIF BIT, @NOMENCLATURE BIT, @DESIGNATION NVARCHAR(255), @CONFIG BIT, @INDICE BIT AS INSERT ARTICLE (ARTICLE, DESIGNATION, CONFIGURABLE_BASE) SELECT @ARTICLE, @DESIGNATION, ARTICLE FROM ARTICLE WHERE ARTICLE = @ARTICLE_BASE")
+        Db.Pd.ExecuteQuery("INSERT NOMENCLATURE (ARTICLE, COMPOSANT, SOUS_ORDRE) VALUES ('VIS', 'INOX', 1)")
         Dim F As New Duplique_Article
         F.LoadData("VIS")
         Assert.Equal("VIS-1", F.TxtArticle.Text)
         F.Show()
         F.BtnValider.PerformClick()
         F.Close()
-        Assert.Equal("Vis inox", Db.Pd.GetDataScalar("SELECT DESIGNATION FROM ARTICLE WHERE ARTICLE = 'VIS-1' AND CONFIGURABLE_BASE = 'VIS'"))
+        Assert.Equal("Vis inox", Db.Pd.GetDataScalar("SELECT DESIGNATION FROM ARTICLE WHERE ARTICLE = 'VIS-1'"))
+        Assert.Equal("INOX", Db.Pd.GetDataScalar("SELECT COMPOSANT FROM NOMENCLATURE WHERE ARTICLE = 'VIS-1'"))
+        ' The second screen offers the procedure's options and passes only the checked ones.
+        Dim F2 As New Duplique_Article2
+        F2.LoadData("VIS")
+        Assert.Equal({"TARIF", "NOMENCLATURE", "CONFIG", "INDICE"}, F2.Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(R) R("PARAMETRE").ToString))
+        F2.Show()
+        F2.TxtArticle.Text = "VIS-2"
+        F2.BtnValider.PerformClick()
+        F2.Close()
+        Assert.Equal(0, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM NOMENCLATURE WHERE ARTICLE = 'VIS-2'")))
+        Assert.Equal("Vis inox", Db.Pd.GetDataScalar("SELECT DESIGNATION FROM ARTICLE WHERE ARTICLE = 'VIS-2'"))
+    End Sub
+
+    <Fact>
+    Public Sub EntryGeneratorWritesOneEntryPerPerson()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('POSE', 'Pose chantier')")
+        Dim F As New Gen_FSaisie(False) With {.LPersonnel = "DBO,ALICE"}
+        F.Show()
+        F.PgAffec.SelectedValue = "POSE"
+        GetType(Gen_FSaisie).GetMethod("PgAffec_ValueValidate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.PgAffec, "POSE"})
+        Assert.Equal("Pose chantier", F.LblCD.Text)
+        F.TxtStart.Text = "08:00"
+        F.TxtEnd.Text = "12:00"
+        For Each C In {F.ChLundi, F.ChMardi, F.ChMercredi, F.ChJeudi, F.ChVendredi, F.ChSamedi, F.ChDimanche}
+            C.Checked = True
+        Next
+        ' The user answers the confirmation and the closing box.
+        Using T As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler T.Tick, Sub() Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).FirstOrDefault?.BtnOk.PerformClick()
+            T.Start()
+            F.BtnOk.PerformClick()
+        End Using
+        F.Close()
+        Assert.Equal({"ALICE", "DBO"}, Db.Pd.GetDataQuery("SELECT TIERS FROM FICHE_SAISIE WHERE ARTICLE = 'POSE' AND DEBUT = '" & Date.Today.AddHours(8).ToString("yyyy-MM-dd HH:mm:ss") & "' ORDER BY TIERS").Rows.Cast(Of DataRow).Select(Function(R) R("TIERS").ToString))
     End Sub
 
     <Fact>
