@@ -257,6 +257,24 @@ Public Class ActionTests
     End Sub
 
     <Fact>
+    Public Sub ColoursRemindersAndMessagesScreensOpen()
+        Db.Pd.ExecuteQuery("INSERT TIERS_SUIVI (UTILISATEUR, DATE_RAPPEL) SELECT USER, DATEADD(DAY, -1, GETDATE())")
+        Db.Pd.ExecuteQuery("INSERT TIERS_SUIVI (UTILISATEUR, DATE_RAPPEL) SELECT USER, DATEADD(DAY, 1, GETDATE())")
+        Db.Pd.ExecuteQuery("INSERT MESSAGE (UTILISATEUR, MESSAGE, CREATEUR) SELECT USER, 'Bonjour', 'alice'")
+        Dim P As Polymorphes = GlobalFunctions.Pols
+        Dim Click = Sub(O As Object, Name As String) O.GetType.GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(O, {Nothing, EventArgs.Empty})
+        Click(P, "TSColor_Click")
+        Assert.Equal("dbo", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("UTILISATEUR"))
+        Click(P, "Btn_Shared_Click")
+        Assert.Equal("TIERS_SUIVI_RAPPEL", P.CurrentPol.Id)
+        Assert.Single(P.CurrentPol.CurrentDt.Rows)
+        Using N As New PolyNotif With {.User = "alice", .PolsArgs = ""}
+            Click(N, "Lbl_Click")
+        End Using
+        Assert.Equal("Bonjour", P.CurrentPol.CurrentDr("MESSAGE"))
+    End Sub
+
+    <Fact>
     Public Sub BarcodeScanRunsTheProcedure()
         Db.Pd.ExecuteQuery("CREATE TABLE SCAN_TEST (CB NVARCHAR(50))")
         Db.Pd.ExecuteQuery("CREATE PROCEDURE Flash_Test @CB NVARCHAR(50) AS BEGIN INSERT SCAN_TEST (CB) VALUES (@CB); SELECT 'Lu : ' + @CB END")

@@ -57,7 +57,7 @@ Public Class QueryEditorTests
         Exec("CREATE VIEW V_SPECIF_T AS SELECT CODE FROM SPECIF_T")
         Assert.Equal("u", Rows("SELECT REPLACE(LOWER(xtype),' ',''), id FROM SysObjects WHERE name ='SPECIF_T'").Rows(0)(0))
         Assert.Equal("U ", Rows("SELECT xtype, id FROM SysObjects WHERE name ='SPECIF_T'").Rows(0)(0))
-        Assert.Equal(1, Rows("SELECT NAME FROM dbo.sysobjects WHERE XTYPE  = 'V' AND Category = 0 ORDER BY 1").Rows.Count)
+        Assert.Contains("V_SPECIF_T", Rows("SELECT NAME FROM dbo.sysobjects WHERE XTYPE  = 'V' AND Category = 0 ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(R) R(0).ToString))
         Exec("CREATE TRIGGER TG_SPECIF_T ON SPECIF_T AFTER INSERT AS BEGIN RETURN END")
         Assert.Equal("TG_SPECIF_T", Rows("SELECT O.NAME, O.ID FROM SYSOBJECTS O INNER JOIN SYSOBJECTS OO ON O.PARENT_OBJ = OO.ID WHERE OO.NAME = 'SPECIF_T' AND O.XTYPE = 'TR'").Rows(0)(0))
         Assert.Equal(1, Rows("SELECT S.NAME, S.ID FROM SYSINDEXES S INNER JOIN SYSOBJECTS O ON S.ID = O.ID WHERE O.TYPE = 'U' AND S.ROWS > 0 AND O.NAME = 'SPECIF_T'").Rows.Count)

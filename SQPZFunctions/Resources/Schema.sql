@@ -131,7 +131,7 @@ BEGIN
 END
 GO
 -- Écrans, vues et procédures que les traitements du programme appellent par leur nom.
-ALTER TABLE ET_GLOBAL ADD ID_ET_ORIGINE UNIQUEIDENTIFIER NULL
+CREATE TABLE ET_LIEN (ID INT IDENTITY(1,1) NOT NULL PRIMARY KEY, ID_ET UNIQUEIDENTIFIER NOT NULL, ID_ET_ORIGINE UNIQUEIDENTIFIER NOT NULL)
 GO
 INSERT POLYMORPHE3(ID, XML) SELECT 'SYS_COULEUR', '<polymorphe><head><sql>SELECT * FROM SYS_COULEUR WHERE UTILISATEUR = USER</sql><tablemain>SYS_COULEUR</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field="{HeaderColor1}"/><column field="{HeaderColor2}"/><column field="{HeaderSelector}"/><column field="{CellDefaultBackColor}"/><column field="{CellReadOnlyBackColor}"/><column field="{CellSelectedBackColor}"/><column field="{CellSelectedHeaderBackColor}"/><column field="{BackColorComboPolyList}"/><column field="{DefaultUnderlineColor}"/><column field="{DefaultBackColorAction}"/><column field="{DefaultForeColorAction}"/><column field="{DefaultFontColorTitleColumn}"/><column field="{DefaultBackColorTitleColumn}"/><column field="{DefaultBackColorFixedCell}"/><column field="{DefaultBackColorFilterBar}"/><column field="{DefaultColorArboView}"/><column field="{DefaultColorArboViewExpand}"/><column field="{TpDefaultBackColor}"/><column field="{DefaultBackColorPolymorpheTitle}"/><column field="{DefaultForeColorPolymorpheTitle}"/><column field="{DefaultBackColorMenu}"/><column field="{DefaultBackColorPolymoprhe}"/><column field="{DefaultBorderLineColorTitle}"/><column field="{DefaultBorderLineColorCell}"/><column field="{DefaultBackColorTab}"/><column field="{DefaultForeColorTab}"/><column field="{DefaultBackColorHoverTab}"/><column field="{DefaultBackColorTabBC}"/><column field="{DefaultBackColorPlanning}"/><column field="{DefaultBackColorNWPlanning}"/><column field="{DefaultBackColorRessourcePlanning}"/><column field="{DefaultBackColorSurchargePlanning}"/><column field="{DefaultBackColorTimeLinePlanning}"/><column field="{DefaultLineColorPlanning}"/><column field="{DefaultLinkColorPlanning}"/><column field="{DefaultFontTitlePlanning}"/><column field="{DefaultFontCommentPlanning}"/></columns></polygrid><polyrows /></polymorphe>'
 INSERT POLYMORPHE3(ID, XML) SELECT 'TIERS_SUIVI_RAPPEL', '<polymorphe><head><sql>SELECT * FROM TIERS_SUIVI WHERE UTILISATEUR = USER AND DATE_RAPPEL &lt;= GETDATE() ORDER BY DATE_RAPPEL</sql><tablemain>TIERS_SUIVI</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field="{DATE_RAPPEL}" title="Rappel"/><column field="{SOLDE}" title="Soldé"/></columns></polygrid><polyrows /></polymorphe>'
@@ -144,11 +144,11 @@ GO
 CREATE VIEW Outlook_UpdateContacts AS SELECT TIERS Id, DESIGNATION CompanyName, DESIGNATION FullName, TELEPHONE BusinessTelephoneNumber, TEL_PORTABLE MobileTelephoneNumber, E_MAIL Email1Address
     FROM TIERS WHERE ISNULL(INACTIF, 0) = 0 AND ISNULL(UTILISATEUR_SEQUOIA, 0) = 0
 GO
-CREATE VIEW ElNavigator_Avant AS SELECT E.ID STARTID, O.TYPE, O.ID, O.REF_INTERNE, CONVERT(NVARCHAR(255), '') COMMENTAIRE, FT.COULEUR, CONVERT(NVARCHAR(255), '') POLYMORPHE_ID
-    FROM ET_GLOBAL E INNER JOIN ET_GLOBAL O ON O.ID = E.ID_ET_ORIGINE INNER JOIN FLUX_TYPE FT ON O.TYPE = FT.FLUX_TYPE
+CREATE VIEW ElNavigator_Avant AS SELECT L.ID_ET STARTID, O.TYPE, O.ID, O.REF_INTERNE, CONVERT(NVARCHAR(255), '') COMMENTAIRE, FT.COULEUR, CONVERT(NVARCHAR(255), '') POLYMORPHE_ID
+    FROM ET_LIEN L INNER JOIN ET_GLOBAL O ON O.ID = L.ID_ET_ORIGINE INNER JOIN FLUX_TYPE FT ON O.TYPE = FT.FLUX_TYPE
 GO
-CREATE VIEW ElNavigator_Après AS SELECT E.ID STARTID, S.TYPE, S.ID, S.REF_INTERNE, CONVERT(NVARCHAR(255), '') COMMENTAIRE, FT.COULEUR, CONVERT(NVARCHAR(255), '') POLYMORPHE_ID
-    FROM ET_GLOBAL E INNER JOIN ET_GLOBAL S ON S.ID_ET_ORIGINE = E.ID INNER JOIN FLUX_TYPE FT ON S.TYPE = FT.FLUX_TYPE
+CREATE VIEW ElNavigator_Après AS SELECT L.ID_ET_ORIGINE STARTID, S.TYPE, S.ID, S.REF_INTERNE, CONVERT(NVARCHAR(255), '') COMMENTAIRE, FT.COULEUR, CONVERT(NVARCHAR(255), '') POLYMORPHE_ID
+    FROM ET_LIEN L INNER JOIN ET_GLOBAL S ON S.ID = L.ID_ET INNER JOIN FLUX_TYPE FT ON S.TYPE = FT.FLUX_TYPE
 GO
 CREATE PROCEDURE Duplique_Article @ARTICLE_BASE NVARCHAR(50), @ARTICLE NVARCHAR(50), @DESIGNATION NVARCHAR(255), @TARIF BIT = 0, @NOMENCLATURE BIT = 0, @CONFIG BIT = 0, @INDICE BIT = 0
 AS
