@@ -236,23 +236,23 @@ Public Class ActionTests
     <Fact>
     Public Sub EntryGeneratorWritesOneEntryPerPerson()
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('POSE', 'Pose chantier')")
-        Dim F As New Gen_FSaisie(False) With {.LPersonnel = "DBO,ALICE"}
-        F.Show()
-        F.PgAffec.SelectedValue = "POSE"
-        GetType(Gen_FSaisie).GetMethod("PgAffec_ValueValidate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.PgAffec, "POSE"})
-        Assert.Equal("Pose chantier", F.LblCD.Text)
-        F.TxtStart.Text = "08:00"
-        F.TxtEnd.Text = "12:00"
-        For Each C In {F.ChLundi, F.ChMardi, F.ChMercredi, F.ChJeudi, F.ChVendredi, F.ChSamedi, F.ChDimanche}
-            C.Checked = True
-        Next
-        ' The user answers the confirmation and the closing box.
+        ' The user answers the program's boxes: the confirmation and the closing one.
         Using T As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler T.Tick, Sub() Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).FirstOrDefault?.BtnOk.PerformClick()
             T.Start()
+            Dim F As New Gen_FSaisie(False) With {.LPersonnel = "DBO,ALICE"}
+            F.Show()
+            F.PgAffec.SelectedValue = "POSE"
+            GetType(Gen_FSaisie).GetMethod("PgAffec_ValueValidate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.PgAffec, "POSE"})
+            Assert.Equal("Pose chantier", F.LblCD.Text)
+            F.TxtStart.Text = "08:00"
+            F.TxtEnd.Text = "12:00"
+            For Each C In {F.ChLundi, F.ChMardi, F.ChMercredi, F.ChJeudi, F.ChVendredi, F.ChSamedi, F.ChDimanche}
+                C.Checked = True
+            Next
             F.BtnOk.PerformClick()
+            F.Close()
         End Using
-        F.Close()
         Assert.Equal({"ALICE", "DBO"}, Db.Pd.GetDataQuery("SELECT TIERS FROM FICHE_SAISIE WHERE ARTICLE = 'POSE' AND DEBUT = '" & Date.Today.AddHours(8).ToString("yyyy-MM-dd HH:mm:ss") & "' ORDER BY TIERS").Rows.Cast(Of DataRow).Select(Function(R) R("TIERS").ToString))
     End Sub
 
