@@ -277,8 +277,7 @@ Public Class GridDatabaseTests
     Public Sub Navigator_OpensOnTheDocumentChain()
         Db.Pd.ExecuteQuery("INSERT FLUX_TYPE(FLUX_TYPE) SELECT 'DEVIS' UNION SELECT 'COMMANDE'")
         Db.Pd.ExecuteQuery("INSERT ET_GLOBAL(TYPE, REF_INTERNE, TIERS) SELECT 'DEVIS', 'D1', 'JD' UNION SELECT 'COMMANDE', 'C1', 'JD'")
-        Db.Pd.ExecuteQuery("CREATE VIEW ElNavigator_Après AS SELECT A.ID STARTID, B.TYPE, B.ID, B.REF_INTERNE FROM ET_GLOBAL A INNER JOIN ET_GLOBAL B ON A.TIERS = B.TIERS AND A.TYPE = 'DEVIS' AND B.TYPE = 'COMMANDE'")
-        If Db.Pd.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'ElNAvigator_Avant'") Is Nothing Then Db.Pd.ExecuteQuery("CREATE VIEW ElNAvigator_Avant AS SELECT ID STARTID, TYPE, ID, REF_INTERNE FROM ET_GLOBAL WHERE 1 = 0")
+        Db.Pd.ExecuteQuery("INSERT ET_LIEN(ID_ET, ID_ET_ORIGINE) SELECT C.ID, D.ID FROM ET_GLOBAL C, ET_GLOBAL D WHERE C.REF_INTERNE = 'C1' AND D.REF_INTERNE = 'D1'")
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe><head><sql>SELECT ID, TYPE, REF_INTERNE FROM ET_GLOBAL ORDER BY REF_INTERNE DESC</sql><tablemain>ET_GLOBAL</tablemain><primarykey>ID</primarykey></head>" &
                     "<polygrid><columns><column field=""{REF_INTERNE}"" /></columns></polygrid><polyrows /></polymorphe>")
