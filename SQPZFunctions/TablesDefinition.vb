@@ -47,7 +47,7 @@ Namespace Appli
         End Function
 
         Public Function GetActionListDatatable() As DataTable
-            Return NewTable("actionlist", "ID", "ACTION", "PARAMETERS", "CONDITION", "INACTIF:B")
+            Return NewTable("actionlist", "ACTION", "ID", "PARAMETERS", "CONDITION", "INACTIF:B")
         End Function
 
         Public Function GetActionParams() As DataTable

@@ -35,7 +35,7 @@ Public Class ActionTests
 
     Private Shared Function ActionRow(Action As String) As DataRow
         Dim Dt As DataTable = TablesDefinition.GetActionListDatatable
-        Return Dt.Rows.Add(Guid.NewGuid.ToString, Action)
+        Return Dt.Rows.Add(Action, Guid.NewGuid.ToString)
     End Function
 
     ' Runs the private save of an action editor, as its grid's ValueValidate does.
@@ -274,6 +274,22 @@ Public Class ActionTests
     End Sub
 
     <Fact>
+    Public Sub SecondaryPolymorpheNeedsACurrentRow()
+        Dim Main As Polymorphes = OpenArticle("GOUPILLE")
+        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
+        Dr("PARAMETERS") = "¥"
+        Dim Ed As New ActionPolymorpheSec
+        Ed.LoadData(Dr, Main.CurrentPolyGrid)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = "Articles"
+        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
+        Save(Ed)
+        Main.CurrentPolyGrid.CurrentDr = Nothing
+        Dim Before As Polymorphe = Main.CurrentPol
+        Run(Dr)
+        Assert.Same(Before, Main.CurrentPol)
+    End Sub
+
+    <Fact>
     Public Sub GedStoresAndListsAFile()
         Db.Pd.ExecuteQuery("DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Chemin_GED'")
         Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Chemin_GED', '" & IO.Path.Combine(Db.Folder, "ged") & "')")
@@ -321,8 +337,8 @@ Public Class ActionTests
         Dim Dr As DataRow = ActionRow("Requête")
         Dr("PARAMETERS") = "SELECT 1 X¶Fichier texte¶¶" & F
         Dr("INACTIF") = True
-        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 2 X¶Fichier texte¶¶" & F, "SELECT 'QUIT'")
-        Dr.Table.Rows.Add(Guid.NewGuid.ToString, "Requête", "SELECT 3 X¶Fichier texte¶¶" & F)
+        Dr.Table.Rows.Add("Requête", Guid.NewGuid.ToString, "SELECT 2 X¶Fichier texte¶¶" & F, "SELECT 'QUIT'")
+        Dr.Table.Rows.Add("Requête", Guid.NewGuid.ToString, "SELECT 3 X¶Fichier texte¶¶" & F)
         Run(Dr)
         Assert.False(IO.File.Exists(F))
     End Sub
@@ -352,7 +368,7 @@ Public Class ActionTests
         Dim F As New PolyAction
         F.LoadData("Ventes", Doc.DocumentElement, Nothing)
         F.DtAction.Rows(0)("TITLE") = "Calcul des prix"
-        Dim Step1 As DataRow = F.DtActionList.Rows.Add(Nothing, "Fonction Personnalisée")
+        Dim Step1 As DataRow = F.DtActionList.Rows.Add("Fonction Personnalisée")
         F.Pg_ActionList.CurrentDr = Step1
         GetType(PolyAction).GetMethod("Pg_ActionList_EnterCell", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Pg_ActionList, Nothing})
         CType(F.Pnl.Controls(0), ActionPerso).Txt_Name.Text = "CalculPrix"
