@@ -40,7 +40,7 @@ Public Class PolyData
     Public Sub New(Server As String, Database As String, User As String, Password As String, Optional ShowError As Boolean = True)
         Me.Server = Server
         Me.Database = Database
-        PassWord = Password
+        Me.PassWord = Password
         ConnectionString = New SqlConnectionStringBuilder With {.DataSource = Server, .InitialCatalog = Database, .UserID = User, .Password = Password}.ConnectionString
         Login(ShowError)
     End Sub

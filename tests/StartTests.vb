@@ -51,6 +51,33 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub OfflineCopyOnThisMachineIsSynchronisedAtConnection()
+        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+        Try
+            Call New PolyData("SRVTEST", "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
+            Dim PoldServer As New PolyData("SRVTEST", "SQPX_NOMADE", "sa", "Secret1", False)
+            General.Pold = PoldServer
+            App.Update_DataBase()
+            PoldServer.ExecuteQuery("CREATE VIEW Synchro_View AS SELECT 'Paramètres' ID, 'Serveur vers local' SENS, 1 ORDRE, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''' SQL, 'faite' FILTRE", True)
+            Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
+            Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
+            GlobalFunctions.Pold = PoldServer
+            Disconnect.UpdateDataBaseStructure(PoldServer, PoldLocal, "SRVTEST")
+            PoldLocal.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT 'Disconnect', 'SRVTEST'", True)
+            Using Pc As New PolyConnect
+                Assert.True(Pc.Connect(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1"))
+                Pc.TxtPwd.Text = "Secret1"
+                Pc.Show()
+                Pc.BtnOk.PerformClick()
+            End Using
+            Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LoadData_BuildsOneButtonPerEntryAndShortCutRunsIt()
         Db.Pd.ExecuteQuery("INSERT POLYMENU3(ID, XML) SELECT 'Ventes', '<polymenus><actions title=""&amp;Factures"" /><actions title=""Devis""><subactions /></actions></polymenus>'")
         Using M As New PolyMenu

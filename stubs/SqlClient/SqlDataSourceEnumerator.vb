@@ -1,4 +1,4 @@
-' Stands in for SQL Server and its client: lists the servers that the stand-in holds (one data sub-folder per server).
+' Stands in for SQL Server and its client: lists the servers that the stand-in holds (one data sub-folder per server), the local one under the machine's name.
 
 Namespace Global.Microsoft.Data.Sql
 
@@ -22,7 +22,7 @@ Namespace Global.Microsoft.Data.Sql
             Dt.Columns.Add("IsClustered", GetType(String))
             Dt.Columns.Add("Version", GetType(String))
             For Each S In Global.Microsoft.Data.SqlClient.Storage.ServerNames()
-                Dt.Rows.Add(S.Key, If(S.Value = "", DBNull.Value, CObj(S.Value)), "No", "15.0.2000.5")
+                Dt.Rows.Add(If(S.Key = "LOCALHOST", Environment.MachineName, S.Key), If(S.Value = "", DBNull.Value, CObj(S.Value)), "No", "15.0.2000.5")
             Next
             Return Dt
         End Function
