@@ -343,7 +343,7 @@ Public Class GED
         ' Outlook selection.
         If My.Computer.Clipboard.ContainsData("FileGroupDescriptor") Then
             PasteOutlook(Nothing)
-        ElseIf My.Computer.Clipboard.ContainsFileDropList And My.Computer.Clipboard.GetFileDropList.Count > 0 Then
+        ElseIf My.Computer.Clipboard.ContainsFileDropList AndAlso My.Computer.Clipboard.GetFileDropList.Count > 0 Then
             Dim sDraggedFiles = New String(My.Computer.Clipboard.GetFileDropList.Count - 1) {}
             My.Computer.Clipboard.GetFileDropList.CopyTo(sDraggedFiles, 0)
             PasteFiles(sDraggedFiles)
