@@ -32,9 +32,8 @@ Public Class SMTP_SendMail
         Pg.NotDeletedRow = False
 
         Dtf = Appli.TablesDefinition.GetSendMailAttachFiles
-        ' AttachFiles must not be Nothing, since For Each over Nothing throws; an empty array
-        ' leaves the grid empty.
-        For Each r As String In AttachFiles
+        ' Nothing or an empty array leaves the grid empty.
+        For Each r As String In If(AttachFiles, New String() {})
             Dim Drf = Dtf.NewRow
             Drf("FILE") = r
             Dtf.Rows.Add(Drf)
