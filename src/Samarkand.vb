@@ -373,7 +373,7 @@ Public Class Samarkand
         Dim NewReby As Boolean = If(General.Pold.GetDataScalar("SELECT r.name FROM sys.procedures P INNER JOIN sys.parameters r ON p.object_id = r.object_id WHERE p.name = 'DragDrop_" & P.Pol.TableMain.Replace("'", "''") & "' AND r.name = '@ID_POLYMORPHE'") = "@ID_POLYMORPHE", True, False)
         Select Case P.Pol.TableMain
             Case "NOMENCLATURE"
-                If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_Nomenclature'").ToString.ToLower = "dragdrop_nomenclature" Then
+                If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_Nomenclature'")?.ToString.ToLower = "dragdrop_nomenclature" Then
                     ' Destinations 1 and 2 send the rows first to last, and 3 and 4 send them last
                     ' to first. Rows A,B,C go A,B,C for 1 and C,B,A for 3.
                     Dim DebutBoucle As Integer = If(TargetDestination <= 2, 0, MoveDatarows.Count - 1)
@@ -401,7 +401,7 @@ Public Class Samarkand
                     ObsoleteDragDropNomenclature(P, MoveDatarows, TargetDatarow, TargetDestination)
                 End If
             Case "LG_GLOBALE"
-                If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_LG_GLOBALE'").ToString.ToLower = "dragdrop_lg_globale" Then
+                If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_LG_GLOBALE'")?.ToString.ToLower = "dragdrop_lg_globale" Then
                     Dim DebutBoucle As Integer = If(TargetDestination <= 2, 0, MoveDatarows.Count - 1)
                     Dim FinBoucle As Integer = If(TargetDestination <= 2, MoveDatarows.Count - 1, 0)
                     Dim Increment As Integer = If(TargetDestination <= 2, 1, -1)
@@ -433,7 +433,7 @@ Public Class Samarkand
                 DontRefreshCurrentcell = True
             Case Else
                 Try
-                    If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_" & P.Pol.TableMain.Replace("'", "''") & "'").ToString.ToLower = "dragdrop_" & P.Pol.TableMain.ToLower Then
+                    If General.Pold.GetDataScalar("SELECT NAME FROM dbo.sysobjects WHERE NAME = 'DragDrop_" & P.Pol.TableMain.Replace("'", "''") & "'")?.ToString.ToLower = "dragdrop_" & P.Pol.TableMain.ToLower Then
                         ' Uses the first primary-key column. A table without a key throws here,
                         ' the empty Catch swallows it, and nothing moves.
                         Dim Zcp As String = P.Pol.CurrentDt.PrimaryKey(0).ColumnName

@@ -254,4 +254,17 @@ Public Class GridDatabaseTests
         Assert.Equal("Bonjour", Pv.Gr.Bs(0)("@@Paul@@MESSAGE"))
         Assert.Equal({"UTILISATEUR", "@@Paul@@MESSAGE"}, Pv.Gr.Columns.Select(Function(c) c.FieldNameWithoutAccodance).ToArray)
     End Sub
+
+    <Fact>
+    Public Sub DragDropRow_WithoutProcedureRenumbersTheLines()
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) SELECT '6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 2, 'Clou' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 3, 'Boulon'")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE ORDER BY LIGNE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Using Main As New Samarkand
+            Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 2, 1)
+            Main.P.PolymorpheDragDropRow(Pol.Gr, New List(Of DataRow) From {Pol.Gr.Bs(2).Row}, Pol.Gr.Bs(0).Row, 1, False)
+        End Using
+        Assert.Equal({"Boulon", "Vis", "Clou"}, Db.Pd.GetDataQuery("SELECT ARTICLE FROM LG_GLOBALE ORDER BY LIGNE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToArray)
+    End Sub
 End Class
