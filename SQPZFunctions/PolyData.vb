@@ -122,6 +122,11 @@ Public Class PolyData
                 If LoadSchema Or SchemaOnly Then Da.MissingSchemaAction = MissingSchemaAction.AddWithKey
                 If SchemaOnly Then Da.FillSchema(Dt, SchemaType.Source) Else Da.Fill(Dt)
             End Using
+            ' A polymorphe's schema read carries its main table's own schema, which the program reads as "TableMain" (paste, required fields).
+            If SchemaOnly AndAlso TableName <> "" Then
+                Dim Tm As DataTable = GetDataQuery("SELECT * FROM " & QuoteTable(TableName) & " WHERE 1 = 0", "", True, True, True)
+                If Tm IsNot Nothing Then Tm.TableName = TableName : Dt.ExtendedProperties("TableMain") = Tm
+            End If
             ' NoMessage marks a probe: no rows gives Nothing as an error does (SYS_COULEUR of a new user, SMTP settings).
             If NoMessage AndAlso Not SchemaOnly AndAlso Dt.Rows.Count = 0 Then Return Nothing
             Return Dt

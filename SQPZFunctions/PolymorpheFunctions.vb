@@ -189,7 +189,7 @@ Namespace Polymorphe
             If BaseCopy IsNot Nothing Then
                 For Each Col As DataColumn In Dt.Columns
                     If Col.AutoIncrement OrElse Col.ReadOnly OrElse Not BaseCopy.Table.Columns.Contains(Col.ColumnName) Then Continue For
-                    If Dt.PrimaryKey.Contains(Col) AndAlso BaseCopy.Table Is Dt Then Continue For
+                    If Dt.PrimaryKey.Contains(Col) AndAlso BaseCopy.Table.TableName = Dt.TableName Then Continue For
                     If Not IsDBNull(BaseCopy(Col.ColumnName)) Then Dr(Col) = BaseCopy(Col.ColumnName)
                 Next
             End If

@@ -147,6 +147,7 @@ Public Class GridDatabaseTests
     Public Sub New()
         If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
         If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New ToolStripStatusLabel
+        If GlobalFunctions.StProgress Is Nothing Then GlobalFunctions.StProgress = New ToolStripProgressBar
         GlobalFunctions.Pold = Db.Pd
         Db.Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE, CREATEUR) VALUES ('dbo', 'Bonjour', 'Paul'), ('dbo', 'Salut', NULL)")
         Pol = New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Fill, .Idp = "TEST_MSG"}
@@ -215,6 +216,22 @@ Public Class GridDatabaseTests
         GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
         GlobalPolymorphe.PasteData(Pol.Gr)
         Assert.Equal("Bonjour,Bonjour", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub CutPaste_RowMovesToThePaste()
+        Db.Pd.ExecuteQuery("CREATE TABLE NOTE_TEST (ID UNIQUEIDENTIFIER NOT NULL PRIMARY KEY DEFAULT NEWID(), TEXTE NVARCHAR(50))")
+        Db.Pd.ExecuteQuery("INSERT NOTE_TEST (TEXTE) VALUES ('Bonjour'), ('Salut')")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, TEXTE FROM NOTE_TEST ORDER BY TEXTE</sql><tablemain>NOTE_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ID}"" defaultvalue=""NEWID()"" /><column field=""{TEXTE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.SelectedRow(1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
+        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, True))
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        GlobalPolymorphe.PasteData(Pol.Gr)
+        Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
     End Sub
 
     <Fact>
