@@ -53,14 +53,14 @@ Public Class PolyTitle
         Return P
     End Function
     ''' <summary>
-    ''' Climbs the parent chain; wherever it passes through Panel2 of a SplitContainer, Panel1 is
+    ''' Climbs the parent chain; wherever it passes through Panel2 of a SplitContainer, an open Panel1 is
     ''' collapsed and recorded so it can be reopened later.
     ''' </summary>
     Private Sub MaximizePolymorphe(c As System.Windows.Forms.Control)
         If c IsNot Nothing Then
             If c.GetType Is GetType(System.Windows.Forms.SplitterPanel) Then
                 Dim Sp As SplitContainer = CType(c.Parent, SplitContainer)
-                If Sp.Panel2 Is c Then
+                If Sp.Panel2 Is c AndAlso Not Sp.Panel1Collapsed Then
                     Sp.Panel1Collapsed = True
                     LCollapsed.Add(Sp.Panel1)
                 End If

@@ -669,6 +669,8 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
     End Sub
 
     Private Sub SaveImage(ByVal Img As Image, Filename As String)
+        ' Image.Save hands the path to GDI+ (libgdiplus under Mono, where MONO_IOMAP does not reach).
+        Filename = Filename.Replace("\"c, IO.Path.DirectorySeparatorChar)
         Select Case Filename.Substring(Filename.LastIndexOf(".") + 1).ToLower
             Case "png"
                 Img.Save(Filename, Imaging.ImageFormat.Png)
