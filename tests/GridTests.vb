@@ -155,6 +155,7 @@ Public Class GridDatabaseTests
     Public Sub New()
         If GlobalFunctions.Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
         If GlobalFunctions.StInfos Is Nothing Then GlobalFunctions.StInfos = New ToolStripStatusLabel
+        If GlobalFunctions.StProgress Is Nothing Then GlobalFunctions.StProgress = New ToolStripProgressBar
         GlobalFunctions.Pold = Db.Pd
         Db.Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE, CREATEUR) VALUES ('dbo', 'Bonjour', 'Paul'), ('dbo', 'Salut', NULL)")
         Pol = New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Fill, .Idp = "TEST_MSG"}
@@ -223,6 +224,22 @@ Public Class GridDatabaseTests
         GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
         GlobalPolymorphe.PasteData(Pol.Gr)
         Assert.Equal("Bonjour,Bonjour", Messages())
+    End Sub
+
+    <Fact>
+    Public Sub CutPaste_RowMovesToThePaste()
+        Db.Pd.ExecuteQuery("CREATE TABLE NOTE_TEST (ID UNIQUEIDENTIFIER NOT NULL PRIMARY KEY DEFAULT NEWID(), TEXTE NVARCHAR(50))")
+        Db.Pd.ExecuteQuery("INSERT NOTE_TEST (TEXTE) VALUES ('Bonjour'), ('Salut')")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, TEXTE FROM NOTE_TEST ORDER BY TEXTE</sql><tablemain>NOTE_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ID}"" defaultvalue=""NEWID()"" /><column field=""{TEXTE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.SelectedRow(1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
+        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, True))
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        GlobalPolymorphe.PasteData(Pol.Gr)
+        Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
     End Sub
 
     <Fact>
@@ -302,5 +319,18 @@ Public Class GridDatabaseTests
         Assert.Equal(1, Pv.Gr.Bs.Count)
         Assert.Equal("Bonjour", Pv.Gr.Bs(0)("@@Paul@@MESSAGE"))
         Assert.Equal({"UTILISATEUR", "@@Paul@@MESSAGE"}, Pv.Gr.Columns.Select(Function(c) c.FieldNameWithoutAccodance).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub DragDropRow_WithoutProcedureRenumbersTheLines()
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) SELECT '6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 2, 'Clou' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 3, 'Boulon'")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE ORDER BY LIGNE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Using Main As New Samarkand
+            Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 2, 1)
+            Main.P.PolymorpheDragDropRow(Pol.Gr, New List(Of DataRow) From {Pol.Gr.Bs(2).Row}, Pol.Gr.Bs(0).Row, 1, False)
+        End Using
+        Assert.Equal({"Boulon", "Vis", "Clou"}, Db.Pd.GetDataQuery("SELECT ARTICLE FROM LG_GLOBALE ORDER BY LIGNE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToArray)
     End Sub
 End Class
