@@ -59,7 +59,7 @@ Public Class StartTests
             Dim PoldServer As New PolyData("SRVTEST", "SQPX_NOMADE", "sa", "Secret1", False)
             General.Pold = PoldServer
             App.Update_DataBase()
-            PoldServer.ExecuteQuery("CREATE VIEW Synchro_View AS SELECT 'Paramètres' ID, 'Serveur vers local' SENS, 1 ORDRE, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''' SQL, 'faite' FILTRE", True)
+            PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
             Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
             Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
             GlobalFunctions.Pold = PoldServer
