@@ -46,6 +46,7 @@ Namespace Appli
                 Dim Title As String = CType(Doc.SelectSingleNode("polyreport/params"), XmlElement)?.GetAttribute("title")
                 If String.IsNullOrEmpty(Title) Then Title = Id
                 Dim Name As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "PDFNAME"), Dt.Rows(0), RDatas)
+                Dim PdfName As String = GetOutput(If(Name = "", Id, Name), ".pdf")
                 If Name = "" Then Name = Id
                 For Each C In IO.Path.GetInvalidFileNameChars
                     Name = Name.Replace(C, "-"c)
@@ -53,7 +54,8 @@ Namespace Appli
                 Dim Dir As String = IO.Path.Combine(Application.StartupPath, "Temp")
                 IO.Directory.CreateDirectory(Dir)
                 Dim FileName As String = IO.Path.Combine(Dir, IO.Path.GetFileNameWithoutExtension(Name) & ".html")
-                IO.File.WriteAllText(FileName, GetHtml(Title, Dt), Encoding.UTF8)
+                Dim Report As New ReportLayout(Doc, Dt)
+                IO.File.WriteAllText(FileName, Report.GetHtml(Title), Encoding.UTF8)
                 Select Case Value(DrReport, "TYPE").ToLower
                     Case "envoi par mail"
                         Dim MailTo As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "EMAIL"), Dt.Rows(0), RDatas)
@@ -62,8 +64,11 @@ Namespace Appli
                                           Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "BODY"), Dt.Rows(0), RDatas) & If(Smtp.SmtpSignature <> "", vbCrLf & Smtp.SmtpSignature, ""),
                                           {FileName}, Value(DrReport, "CC"), Value(DrReport, "CCI"), False, False, "", False, True)
                         Return "OK: état envoyé à " & MailTo
-                    Case "imprimer", "export pdf"
-                        Return "ERR: l'impression et l'export PDF du nouveau moteur d'état ne sont pas disponibles ; document : " & FileName
+                    Case "imprimer"
+                        Report.Print(Title, Value(DrReport, "IMP"), CShort(Val(Value(DrReport, "COPY"))))
+                    Case "export pdf"
+                        Report.SavePdf(PdfName)
+                        Return PdfName
                 End Select
                 Return FileName
             Catch ex As Exception
@@ -71,26 +76,185 @@ Namespace Appli
             End Try
         End Function
 
-        Private Shared Function GetHtml(Title As String, Dt As DataTable) As String
-            Dim Cols = Dt.Columns.Cast(Of DataColumn).Where(Function(c) Not c.ColumnName.StartsWith("__")).ToList
-            Dim Enc = Function(o As Object) Net.WebUtility.HtmlEncode(If(TypeOf o Is Date, CDate(o).ToString("dd/MM/yyyy"), General.Isnull(o, "").ToString))
-            Dim Sb As New StringBuilder
-            Sb.Append("<!DOCTYPE html><html><head><meta charset=""utf-8""><title>").Append(Enc(Title)).Append("</title>")
-            Sb.Append("<style>body{font-family:Arial}table{border-collapse:collapse}td,th{border:1px solid #999;padding:2px 6px}th{background:#ddd}</style></head><body>")
-            Sb.Append("<h1>").Append(Enc(Title)).Append("</h1><table><tr>")
-            For Each C In Cols
-                Sb.Append("<th>").Append(Enc(C.ColumnName)).Append("</th>")
-            Next
-            Sb.Append("</tr>")
-            For Each Dr As DataRow In Dt.Rows
-                Sb.Append("<tr>")
-                For Each C In Cols
-                    Sb.Append(If(PolyData.DataColumnIsNumeric(C), "<td style=""text-align:right"">", "<td>")).Append(Enc(Dr(C))).Append("</td>")
+        ''' <summary>
+        ''' The report laid out in pages (mm) as designed: page header and footer on each page, the groups of
+        ''' polyreport (headers, nested group or details per row, footers) over the rows sorted by group.
+        ''' </summary>
+        Private Class ReportLayout
+            Private Class Box
+                Public Elt As XmlElement, X, Y, W, H As Single, Text As String
+            End Class
+
+            Private ReadOnly Pages As New List(Of List(Of Box))
+            Private ReadOnly Doc As XmlDocument, Dt As DataTable
+            Private ReadOnly PageW, PageH, MLeft, MTop, MBottom, FooterH As Single
+            Private Y As Single, LastRow As DataRow
+            Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+
+            Public Sub New(Doc As XmlDocument, Dt As DataTable)
+                Me.Doc = Doc
+                Dim Page As XmlElement = Doc.SelectSingleNode("polyreport/params/printersetting/page"), Marge As XmlElement = Doc.SelectSingleNode("polyreport/params/printersetting/marge")
+                PageW = Mm(Page, "width", 210) : PageH = Mm(Page, "height", 297) : MLeft = Mm(Marge, "left", 10) : MTop = Mm(Marge, "top", 10) : MBottom = Mm(Marge, "bottom", 10)
+                FooterH = Doc.SelectNodes("polyreport/pagefooter").Cast(Of XmlElement).Sum(Function(s) Mm(s, "height"))
+                Dim Sort As String = String.Join(",", Doc.SelectNodes("//group").Cast(Of XmlElement).Select(Function(g) g.GetAttribute("fieldname") & If(g.GetAttribute("sort").ToLower = "desc", " DESC", "")))
+                If Sort <> "" Then Dt.DefaultView.Sort = Sort : Dt = Dt.DefaultView.ToTable
+                Me.Dt = Dt
+                Render(Doc.DocumentElement, Dt.Rows.Cast(Of DataRow).ToList)
+                EndPage()
+            End Sub
+
+            Private Shared Function Mm(E As XmlElement, A As String, Optional D As Single = 0) As Single
+                Dim V As Single
+                Return If(E IsNot Nothing AndAlso Single.TryParse(E.GetAttribute(A).TrimEnd("*"c), Globalization.NumberStyles.Float, Inv, V), V, D)
+            End Function
+
+            ' A group (or the report itself, without fieldname) over its rows: one run per value of the field.
+            Private Sub Render(G As XmlElement, Rows As List(Of DataRow))
+                Dim F As String = G.GetAttribute("fieldname"), i As Integer = 0
+                Do While i < Rows.Count
+                    Dim Key As String = If(F = "", "", General.Isnull(Rows(i)(F), "").ToString)
+                    Dim Run As List(Of DataRow) = Rows.Skip(i).TakeWhile(Function(r) F = "" OrElse General.Isnull(r(F), "").ToString = Key).ToList
+                    Place(G.SelectNodes("headers/header"), Run(0), Run, F)
+                    If G.SelectSingleNode("group") IsNot Nothing Then
+                        Render(G.SelectSingleNode("group"), Run)
+                    Else
+                        Run.ForEach(Sub(r) Place(G.SelectNodes("details/detail"), r, {r}.ToList, F))
+                    End If
+                    Place(G.SelectNodes("footers/footer"), Run.Last, Run, F)
+                    i += Run.Count
+                Loop
+            End Sub
+
+            Private Sub Place(Sections As XmlNodeList, Dr As DataRow, Rows As List(Of DataRow), GroupField As String)
+                For Each S As XmlElement In Sections
+                    If Pages.Count = 0 OrElse Y + Mm(S, "height") > PageH - MBottom - FooterH Then NewPage(Dr)
+                    Add(S, Dr, Rows, GroupField)
                 Next
-                Sb.Append("</tr>")
-            Next
-            Return Sb.Append("</table></body></html>").ToString
-        End Function
+                LastRow = Dr
+            End Sub
+
+            Private Sub Add(S As XmlElement, Dr As DataRow, Rows As List(Of DataRow), GroupField As String)
+                For Each E As XmlElement In S.ChildNodes.OfType(Of XmlElement)
+                    Pages.Last.Add(New Box With {.Elt = E, .X = MLeft + Mm(E, "left"), .Y = Y + Mm(E, "top"), .W = Mm(E, "width"), .H = Mm(E, "height"),
+                                   .Text = If(E.Name = "cell", Eval(E, Dr, Rows, GroupField), "")})
+                Next
+                Y += Mm(S, "height")
+            End Sub
+
+            Private Sub NewPage(Dr As DataRow)
+                If Pages.Count > 0 Then EndPage()
+                Pages.Add(New List(Of Box))
+                Y = MTop
+                For Each S As XmlElement In Doc.SelectNodes("polyreport/pageheader")
+                    Add(S, Dr, Nothing, "")
+                Next
+            End Sub
+
+            Private Sub EndPage()
+                Y = PageH - MBottom - FooterH
+                For Each S As XmlElement In Doc.SelectNodes("polyreport/pagefooter")
+                    Add(S, LastRow, Nothing, "")
+                Next
+            End Sub
+
+            ' A cell: =sum/avg/min/max/count({F}) over the rows of its group, else its {FIELD} or {FIELD;format} of the row.
+            Private Function Eval(E As XmlElement, Dr As DataRow, Rows As List(Of DataRow), GroupField As String) As String
+                Dim Text As String = XmlUtilities.GetValidXml(E.InnerXml), Fmt As String = E.GetAttribute("format")
+                Dim M = RegularExpressions.Regex.Match(Text.Replace(" ", ""), "^=(sum|avg|min|max|count)\(\{([^}]+)\}\)", RegularExpressions.RegexOptions.IgnoreCase)
+                If M.Success AndAlso Rows IsNot Nothing Then
+                    Dim V = Rows.Select(Function(r) If(r.Table.Columns.Contains(M.Groups(2).Value), CDec(General.Isnull(r(M.Groups(2).Value), 0)), 0D)).ToList
+                    Dim Fn As String = M.Groups(1).Value.ToLower
+                    Dim Total As Decimal = If(Fn = "count", V.Count, If(Fn = "min", V.Min, If(Fn = "max", V.Max, If(Fn = "avg", V.Average, V.Sum))))
+                    Return Format(Total, If(Fmt = "", General.GetStandardFormatDecimal(Dt, GroupField), Fmt))
+                End If
+                Return RegularExpressions.Regex.Replace(Text, "\{([^{};]+)(;([^{}]*))?\}",
+                    Function(f)
+                        Dim N As String = f.Groups(1).Value, Ft As String = If(f.Groups(3).Success, f.Groups(3).Value, Fmt)
+                        If N.ToLower = "pagenumber" Then Return Pages.Count.ToString
+                        If Dr Is Nothing OrElse Not Dr.Table.Columns.Contains(N) Then Return f.Value
+                        Dim V As Object = Dr(N)
+                        If IsDBNull(V) Then Return ""
+                        If PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return Format(CDec(V), If(Ft = "", General.GetStandardFormatDecimal(Dr.Table, N), Ft))
+                        If TypeOf V Is Date Then Return CDate(V).ToString(If(Ft = "", "dd/MM/yyyy", Ft))
+                        Return V.ToString
+                    End Function)
+            End Function
+
+            Private Shared Function Format(V As Decimal, Fmt As String) As String
+                If Fmt.ToLower <> "n*" Then Return V.ToString(Fmt)
+                Return If(V.ToString.Contains("."), V.ToString.TrimEnd("0"c).TrimEnd("."c), V.ToString)
+            End Function
+
+            Private Function GetText(B As Box) As String
+                Return B.Text.Replace("{totalpagecount}", Pages.Count.ToString)
+            End Function
+
+            Private Shared Function Borders(B As Box) As IEnumerable(Of String())
+                Return {"left", "top", "right", "bottom"}.Select(Function(s) (s & ";" & B.Elt.GetAttribute("border-" & s) & ";;;").Split(";"c)).Where(Function(a) a(1) <> "")
+            End Function
+
+            Public Function GetHtml(Title As String) As String
+                Dim Enc = Function(s As String) Net.WebUtility.HtmlEncode(s).Replace(vbLf, "<br>")
+                Dim Sb As New StringBuilder("<!DOCTYPE html><html><head><meta charset=""utf-8""><title>" & Enc(Title) & "</title>")
+                Sb.Append("<style>body{background:#ccc;font-family:Arial;font-size:10pt}.page{position:relative;background:#fff;margin:8px auto;overflow:hidden}.page div{position:absolute;overflow:hidden}</style></head><body>")
+                For Each P In Pages
+                    Sb.Append(String.Format(Inv, "<div class=""page"" style=""width:{0}mm;height:{1}mm"">", PageW, PageH))
+                    For Each B In P
+                        Dim Css As String = String.Join("", {"font-family", "font-size", "font-weight", "font-style", "text-align"}.Where(Function(a) B.Elt.GetAttribute(a) <> "").Select(Function(a) a & ":" & B.Elt.GetAttribute(a).TrimEnd("*"c) & If(a = "font-size", "pt", "") & ";")) &
+                            String.Join("", Borders(B).Select(Function(d) String.Format("border-{0}:{1}px {2} {3};", d(0), If(d(2) = "", "1", d(2)), d(1), If(d(3) = "", "black", d(3)))))
+                        Sb.Append(String.Format(Inv, "<div style=""left:{0}mm;top:{1}mm;width:{2}mm;height:{3}mm;{4}"">{5}</div>", B.X, B.Y, B.W, B.H, Css, Enc(GetText(B))))
+                    Next
+                    Sb.Append("</div>")
+                Next
+                Return Sb.Append("</body></html>").ToString
+            End Function
+
+            ' Each box of the page through Text(box, text, font, alignment) and Line(x1, y1, x2, y2, width), in mm.
+            Private Sub Draw(Page As Integer, Text As Action(Of Box, String, Font, StringAlignment), Line As Action(Of Single, Single, Single, Single, Single))
+                For Each B In Pages(Page)
+                    Dim E As XmlElement = B.Elt
+                    Text(B, GetText(B), New Font(If(E.GetAttribute("font-family") = "", "Arial", E.GetAttribute("font-family")), If(Mm(E, "font-size") > 0, Mm(E, "font-size"), 10),
+                         If(E.GetAttribute("font-weight").ToLower = "bold", FontStyle.Bold, FontStyle.Regular) Or If(E.GetAttribute("font-style").ToLower = "italic", FontStyle.Italic, FontStyle.Regular)),
+                         If(E.GetAttribute("text-align") = "right", StringAlignment.Far, If(E.GetAttribute("text-align") = "center", StringAlignment.Center, StringAlignment.Near)))
+                    For Each D In Borders(B)
+                        Line(If(D(0) = "right", B.X + B.W, B.X), If(D(0) = "bottom", B.Y + B.H, B.Y), If(D(0) = "left", B.X, B.X + B.W), If(D(0) = "top", B.Y, B.Y + B.H), CSng(If(Val(D(2)) > 0, Val(D(2)), 1)) * 0.2646F)
+                    Next
+                Next
+            End Sub
+
+            Public Sub Print(Title As String, Printer As String, Copies As Short)
+                Dim Pd As New Printing.PrintDocument With {.DocumentName = Title}
+                If Printer <> "" Then Pd.PrinterSettings.PrinterName = Printer
+                If Copies > 0 Then Pd.PrinterSettings.Copies = Copies
+                Dim P As Integer = 0
+                AddHandler Pd.PrintPage, Sub(s, e)
+                                             e.Graphics.PageUnit = GraphicsUnit.Millimeter
+                                             Draw(P, Sub(B, T, F, A) e.Graphics.DrawString(T, F, Brushes.Black, New RectangleF(B.X, B.Y, B.W, B.H), New StringFormat With {.Alignment = A}),
+                                                  Sub(X1, Y1, X2, Y2, W) e.Graphics.DrawLine(New Pen(Color.Black, W), X1, Y1, X2, Y2))
+                                             P += 1
+                                             e.HasMorePages = P < Pages.Count
+                                         End Sub
+                Pd.Print()
+            End Sub
+
+            Public Sub SavePdf(FileName As String)
+                If PdfSharp.Fonts.GlobalFontSettings.FallbackFontResolver Is Nothing Then PdfSharp.Fonts.GlobalFontSettings.FallbackFontResolver = New PdfSharp.Snippets.Font.FailsafeFontResolver
+                Dim K As Double = 72 / 25.4
+                Using Pdf As New PdfSharp.Pdf.PdfDocument
+                    For p = 0 To Pages.Count - 1
+                        Dim Pg As PdfSharp.Pdf.PdfPage = Pdf.AddPage
+                        Pg.Width = PdfSharp.Drawing.XUnit.FromMillimeter(PageW) : Pg.Height = PdfSharp.Drawing.XUnit.FromMillimeter(PageH)
+                        Using G As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(Pg)
+                            Draw(p, Sub(B, T, F, A) G.DrawString(T, New PdfSharp.Drawing.XFont(F.Name, F.Size, CType(F.Style, PdfSharp.Drawing.XFontStyleEx)), PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(B.X * K, B.Y * K, B.W * K, B.H * K),
+                                                    If(A = StringAlignment.Far, PdfSharp.Drawing.XStringFormats.TopRight, If(A = StringAlignment.Center, PdfSharp.Drawing.XStringFormats.TopCenter, PdfSharp.Drawing.XStringFormats.TopLeft))),
+                                 Sub(X1, Y1, X2, Y2, W) G.DrawLine(New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K))
+                        End Using
+                    Next
+                    If IO.Path.GetDirectoryName(FileName) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FileName))
+                    Pdf.Save(FileName)
+                End Using
+            End Sub
+        End Class
 
         Private Shared Function LoadTable(Dt As DataTable, Datas As String) As DataTable
             For Each Line In If(Datas, "").Split("¦"c)

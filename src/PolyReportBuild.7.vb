@@ -148,9 +148,9 @@ Partial Public Class PolyReportBuild
         ' The first two characters are kept so a drive colon survives, and the rest has
         ' reserved characters turned into "-". For example, "C:\Out\A/B:1" becomes
         ' "C:\Out\A-B-1".
-        Filename = Filename.Substring(0, 2) & Filename.Substring(2).Replace("/", "-").Replace(Chr(34), "-").Replace(":", "-").Replace("*", "-").Replace("?", "-").Replace("<", "-").Replace(">", "-").Replace("|", "-")
+        Filename = Filename.Substring(0, 2) & Filename.Substring(2).Replace("/", If(IO.Path.DirectorySeparatorChar = "/"c, "/", "-")).Replace(Chr(34), "-").Replace(":", "-").Replace("*", "-").Replace("?", "-").Replace("<", "-").Replace(">", "-").Replace("|", "-")
         ' A bare name with no folder is placed under the Temp folder of the startup path.
-        If Not Filename.Contains("\") Then Filename = Application.StartupPath & "Temp\" & Filename
+        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath & "Temp\" & Filename
         ' The check is case-insensitive. A name without a PDF extension gets ".PDF" appended.
         If Not Filename.ToLower.EndsWith(".pdf") Then Filename = Filename & ".PDF"
 

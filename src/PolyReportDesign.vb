@@ -226,12 +226,12 @@ Partial Public Class PolyReportDesign
         Dim FilenameP2 = Filename.Substring(2)
         ' Backslashes are kept so folders stay intact, e.g. "C:\Out/Rep:1" becomes "C:\Out-Rep-1",
         ' then "C:\Out-Rep-1.PDF".
-        FilenameP2 = FilenameP2.Replace("/", "-").Replace("""", "-").Replace(":", "-").Replace("*", "-") _
+        FilenameP2 = FilenameP2.Replace("/", If(IO.Path.DirectorySeparatorChar = "/"c, "/", "-")).Replace("""", "-").Replace(":", "-").Replace("*", "-") _
                                .Replace("?", "-").Replace("<", "-").Replace(">", "-").Replace("|", "-")
         Filename = FilenameP1 + FilenameP2
 
         ' A bare name with no folder goes into the Temp folder under the startup path.
-        If Not Filename.Contains("\") Then Filename = Application.StartupPath + "Temp\" + Filename
+        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath + "Temp\" + Filename
 
         ' The extension test ignores case, so ".pdf" and ".PDF" are both left alone.
         If Not Filename.ToLower.EndsWith(".pdf") Then

@@ -56,7 +56,7 @@ Partial Public Class Polymorphes
             End If
             Exit Sub
         ElseIf xml.GetAttribute("action").StartsWith("__graph__") Then
-            Pgraph.Focus()
+            Pgraph.PolyMenu(xml.GetAttribute("action"))
             Exit Sub
         End If
         Dim Title As String = ""

@@ -144,7 +144,7 @@ Partial Public Class Polymorphes
                 ' A bare file name goes under the Temp folder, and ".PDF" is added when missing.
                 ' For example, "Facture" becomes StartupPath\Temp\Facture.PDF. FTP targets are
                 ' left as they are.
-                If Not Export.Contains("\") And Not Export.ToLower.StartsWith("ftp://") Then Export = Application.StartupPath & "\Temp\" & Export
+                If Not Export.Contains("\") And Not Export.Contains(IO.Path.DirectorySeparatorChar) And Not Export.ToLower.StartsWith("ftp://") Then Export = Application.StartupPath & "\Temp\" & Export
                 If Not Export.ToLower.EndsWith(".pdf") And Not Export.ToLower.StartsWith("ftp://") Then Export &= ".PDF"
                 PrBd.Print(Export, False, True)
 

@@ -135,6 +135,8 @@ Public Class Samarkand
                     GlobalFunctions.StAlert.Text = e.Message
                 Case General.TypeMessage.Err_Message
                     GlobalFunctions.PolyMessage(e.Message, e.Title, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+                Case General.TypeMessage.Warning, General.TypeMessage.Avertissement
+                    GlobalFunctions.PolyMessage(e.Message, e.Title)
                 Case General.TypeMessage.Message_YesNo
                     e.Response = GlobalFunctions.PolyMessage(e.Message, e.Title, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                 Case General.TypeMessage.Message_OK

@@ -204,4 +204,30 @@ Public Class ReportTests
         B.Print(F, False, True)
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(F), 0, 4))
     End Sub
+
+    Private Function RunNewEngine(Type As String, Optional PdfName As String = "") As String
+        Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
+        P.Rows.Add(P.NewRow)
+        P.Rows(0)("ID") = "R1"
+        P.Rows(0)("TYPE") = Type
+        P.Rows(0)("PDFNAME") = PdfName
+        Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(Nothing, P.Rows(0), Nothing)
+    End Function
+
+    <Fact>
+    Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
+        Dim Html As String = IO.File.ReadAllText(RunNewEngine("apercu"))
+        Assert.Matches(">A</div>.*>10.00</div>.*>15.00</div>.*>20.00</div>.*>45</div>.*>B</div>.*>7.00</div>", Html)
+        Assert.Contains(">10</div>", Html)
+        Assert.Contains(">Ventes</div>", Html)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEngineExportsThePdfWhereAsked()
+        Dim F As String = IO.Path.Combine(Db.Folder, "out", "ventes.pdf")
+        Assert.Equal(F, RunNewEngine("export pdf", F))
+        Using Pdf = PdfSharp.Pdf.IO.PdfReader.Open(F, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+            Assert.Equal(2, Pdf.PageCount)
+        End Using
+    End Sub
 End Class
