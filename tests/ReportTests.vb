@@ -230,4 +230,23 @@ Public Class ReportTests
             Assert.Equal(2, Pdf.PageCount)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PrintGraphActionOpensThePrintOfTheGraph()
+        Dim Dialogs As New List(Of String)
+        Using P As New Polymorphes, T As New Windows.Forms.Timer With {.Interval = 200}
+            P.Pgraph = New PolyGraph
+            AddHandler T.Tick, Sub()
+                                   For Each F In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal).ToList
+                                       Dialogs.Add(F.GetType.Name & ":" & F.Text)
+                                       F.DialogResult = Windows.Forms.DialogResult.Cancel
+                                   Next
+                               End Sub
+            T.Start()
+            Dim Doc As New XmlDocument
+            Doc.LoadXml("<actions title=""Imprimer le graphique"" action=""__graph__print"" />")
+            P.Action(Doc.DocumentElement, "CPMnu")
+        End Using
+        Assert.Equal(2, Dialogs.Count)
+    End Sub
 End Class

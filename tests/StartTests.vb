@@ -65,4 +65,28 @@ Public Class StartTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub WarningOfTheLibraryIsShownToTheUser()
+        Dim Shown As New List(Of String)
+        Using S As New Samarkand, T As New Windows.Forms.Timer With {.Interval = 200}
+            ' The main window's status bar and message handler, as its start joins them.
+            GlobalFunctions.StProgress = S.Sst_Progress
+            Dim H = CType([Delegate].CreateDelegate(GetType(General.MsgEventEventHandler), S, "MsgEvent"), General.MsgEventEventHandler)
+            AddHandler General.MsgEvent, H
+            AddHandler T.Tick, Sub()
+                                   For Each M In Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).ToList
+                                       Shown.Add(M.TxtMessage.Text)
+                                       M.DialogResult = Windows.Forms.DialogResult.OK
+                                   Next
+                               End Sub
+            T.Start()
+            Try
+                SQPZFunctions.PolyReport.EFacture.DownloadInvoices()
+            Finally
+                RemoveHandler General.MsgEvent, H
+            End Try
+        End Using
+        Assert.Equal({"L'adresse de votre plateforme agréée n'est pas renseignée (paramètre PA_Url)."}, Shown)
+    End Sub
+
 End Class
