@@ -59,6 +59,7 @@ Partial Public Module GlobalPolymorphe
             RecalcFreezeColumns(P)
             If P.CurrentDr IsNot Nothing And Not P.Create And Not P.IsGrid Then PolyGridInitPaint(P)
             RefreshToPrint = ToPrint
+            If ToPrint Then InitRowHeight(P)
 
             If P.ViewFilter Then
                 H = GetRowHeight(P, Nothing, DrawRowType.DrawFilter, -1)

@@ -223,6 +223,7 @@ Partial Public Class PolyReportBuild
             Return _Create
         End Get
         Set(ByVal value As Boolean)
+            Dim Leaving As Boolean = _Create And Not value
             ' Going from design to preview with no filter asks for a row cap, defaulting to 10,
             ' where 0 means all rows. An empty or non-numeric answer leaves the mode unchanged.
             If Create = True And value = False _
@@ -243,7 +244,7 @@ Partial Public Class PolyReportBuild
             If _Prd IsNot Nothing Then _Prd.Btn_ClosePreview.Visible = Not Create
 
             ' Leaving design mode closes whatever _Prd has open before Init rebuilds the view.
-            If Create = False And _Prd IsNot Nothing Then _Prd.TSClosedAll_Click(Nothing, Nothing)
+            If Leaving And _Prd IsNot Nothing Then _Prd.TSClosedAll_Click(Nothing, Nothing)
 
             Init()
 
