@@ -227,10 +227,11 @@ Namespace Appli
                 If Printer <> "" Then Pd.PrinterSettings.PrinterName = Printer
                 If Copies > 0 Then Pd.PrinterSettings.Copies = Copies
                 Dim P As Integer = 0
+                Dim K As Single = 72 / 25.4F
                 AddHandler Pd.PrintPage, Sub(s, e)
-                                             e.Graphics.PageUnit = GraphicsUnit.Millimeter
-                                             Draw(P, Sub(B, T, F, A) e.Graphics.DrawString(T, F, Brushes.Black, New RectangleF(B.X, B.Y, B.W, B.H), New StringFormat With {.Alignment = A}),
-                                                  Sub(X1, Y1, X2, Y2, W) e.Graphics.DrawLine(New Pen(Color.Black, W), X1, Y1, X2, Y2))
+                                             e.Graphics.PageUnit = GraphicsUnit.Point
+                                             Draw(P, Sub(B, T, F, A) e.Graphics.DrawString(T, F, Brushes.Black, New RectangleF(B.X * K, B.Y * K, B.W * K, B.H * K), New StringFormat(StringFormatFlags.NoClip) With {.Alignment = A}),
+                                                  Sub(X1, Y1, X2, Y2, W) e.Graphics.DrawLine(New Pen(Color.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K))
                                              P += 1
                                              e.HasMorePages = P < Pages.Count
                                          End Sub
