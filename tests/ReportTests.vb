@@ -210,4 +210,49 @@ Public Class ReportTests
             Assert.Contains(S, Txt)
         Next
     End Sub
+
+    Private Function RunNewEngine(Type As String, Optional PdfName As String = "") As String
+        Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
+        P.Rows.Add(P.NewRow)
+        P.Rows(0)("ID") = "R1"
+        P.Rows(0)("TYPE") = Type
+        P.Rows(0)("PDFNAME") = PdfName
+        Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(Nothing, P.Rows(0), Nothing)
+    End Function
+
+    <Fact>
+    Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
+        Dim Html As String = IO.File.ReadAllText(RunNewEngine("apercu"))
+        Assert.Matches(">A</div>.*>10.00</div>.*>15.00</div>.*>20.00</div>.*>45</div>.*>B</div>.*>7.00</div>", Html)
+        Assert.Contains(">10</div>", Html)
+        Assert.Contains(">Ventes</div>", Html)
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEngineExportsThePdfWhereAsked()
+        Dim F As String = IO.Path.Combine(Db.Folder, "out", "ventes.pdf")
+        Assert.Equal(F, RunNewEngine("export pdf", F))
+        Using Pdf = PdfSharp.Pdf.IO.PdfReader.Open(F, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+            Assert.Equal(2, Pdf.PageCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintGraphActionOpensThePrintOfTheGraph()
+        Dim Dialogs As New List(Of String)
+        Using P As New Polymorphes, T As New Windows.Forms.Timer With {.Interval = 200}
+            P.Pgraph = New PolyGraph
+            AddHandler T.Tick, Sub()
+                                   For Each F In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal).ToList
+                                       Dialogs.Add(F.GetType.Name & ":" & F.Text)
+                                       F.DialogResult = Windows.Forms.DialogResult.Cancel
+                                   Next
+                               End Sub
+            T.Start()
+            Dim Doc As New XmlDocument
+            Doc.LoadXml("<actions title=""Imprimer le graphique"" action=""__graph__print"" />")
+            P.Action(Doc.DocumentElement, "CPMnu")
+        End Using
+        Assert.Equal(2, Dialogs.Count)
+    End Sub
 End Class

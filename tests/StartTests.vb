@@ -109,12 +109,37 @@ Public Class StartTests
                 Assert.Equal("1,5", (1.5).ToString(Culture))
                 Assert.Equal("1.5", (1.5).ToString)
                 S.Tps.Dispose()
+                RemoveHandler General.MsgEvent, CType([Delegate].CreateDelegate(GetType(General.MsgEventEventHandler), S, "MsgEvent"), General.MsgEventEventHandler)
             End Using
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answer
             Threading.Thread.CurrentThread.CurrentCulture = Culture
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub WarningOfTheLibraryIsShownToTheUser()
+        Dim Shown As New List(Of String)
+        Using S As New Samarkand, T As New Windows.Forms.Timer With {.Interval = 200}
+            ' The main window's status bar and message handler, as its start joins them.
+            GlobalFunctions.StProgress = S.Sst_Progress
+            Dim H = CType([Delegate].CreateDelegate(GetType(General.MsgEventEventHandler), S, "MsgEvent"), General.MsgEventEventHandler)
+            AddHandler General.MsgEvent, H
+            AddHandler T.Tick, Sub()
+                                   For Each M In Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).ToList
+                                       Shown.Add(M.TxtMessage.Text)
+                                       M.DialogResult = Windows.Forms.DialogResult.OK
+                                   Next
+                               End Sub
+            T.Start()
+            Try
+                SQPZFunctions.PolyReport.EFacture.DownloadInvoices()
+            Finally
+                RemoveHandler General.MsgEvent, H
+            End Try
+        End Using
+        Assert.Equal({"L'adresse de votre plateforme agréée n'est pas renseignée (paramètre PA_Url)."}, Shown)
     End Sub
 
 End Class
