@@ -151,4 +151,11 @@ Public Class PolyDataTests
         Assert.Equal("L'article_COPIE", App.UpdatePolys("Polymorphe", Copy, False))
         Assert.Equal("<polymorphe/>", Pd.GetDataScalar("SELECT XML FROM POLYMORPHE3 WHERE ID = @p0", Parameters:={"L'article_COPIE"}))
     End Sub
+
+    <Fact>
+    Public Sub CopyBaseSQL_CopiesTheRows()
+        Pd.ExecuteQuery("INSERT MESSAGE(UTILISATEUR, MESSAGE) VALUES ('dbo', 'Bonjour')")
+        Assert.Equal("La base SQPX_TEST a été copiée dans SQPX_TEST_COPIE.", General.CopyBaseSQL(Pd.Server, Pd.Database, Pd.PassWord))
+        Assert.Equal("Bonjour", New PolyData(Pd.Server, "SQPX_TEST_COPIE", "sa", Pd.PassWord, False).GetDataScalar("SELECT MESSAGE FROM MESSAGE"))
+    End Sub
 End Class

@@ -602,4 +602,27 @@ Partial Friend Class Session
             End If
         End Using
     End Sub
+
+    ''' <summary>BACKUP DATABASE … TO DISK: a copy of the database's file; RESTORE DATABASE … FROM DISK: such a copy made (or put back as) the named database.</summary>
+    Sub BackupRestore(Verb As String, Name As String, Disk As String)
+        RequireSysadmin()
+        Using M = MasterConnection()
+            Dim Row = QueryOn(M, "SELECT file FROM __databases WHERE name = @p0", Name)
+            If Verb = "BACKUP" Then
+                If Row.Rows.Count = 0 Then Throw New SqlException("Database '" & Name & "' does not exist. Make sure that the name is entered correctly.", 911)
+                If File.Exists(Disk) Then File.Delete(Disk)
+                Using D = Storage.OpenFile(Path.Combine(Folder, CStr(Row.Rows(0)(0))))
+                    QueryOn(D, "VACUUM INTO @p0", Disk)
+                End Using
+            Else
+                Dim F = If(Row.Rows.Count > 0, CStr(Row.Rows(0)(0)), Storage.FileName(Name))
+                SqliteConnection.ClearAllPools()
+                For Each Sfx In {"-wal", "-shm"}
+                    If File.Exists(Path.Combine(Folder, F & Sfx)) Then File.Delete(Path.Combine(Folder, F & Sfx))
+                Next
+                File.Copy(Disk, Path.Combine(Folder, F), True)
+                If Row.Rows.Count = 0 Then QueryOn(M, "INSERT INTO __databases(name, file, owner, createdate) VALUES (@p0, @p1, @p2, @p3)", Name, F, Login, DateText(Now))
+            End If
+        End Using
+    End Sub
 End Class

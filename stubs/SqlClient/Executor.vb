@@ -310,6 +310,7 @@ Partial Friend Class Session
                 If Not IsSysadmin Then Throw New SqlException("User does not have permission to perform this action.", 6101)
                 ShutdownServer()
             Case "RESTORE", "BACKUP"
+                If E > I + 6 AndAlso T(I + 1).Is_("DATABASE") AndAlso T(I + 4).Is_("DISK") Then BackupRestore(T(I).Up, T(I + 2).Text, Convert.ToString(Eval(C, I + 6, I + 7))) : Return
                 Throw New SqlException(T(I).Up & " is not supported by the SQL Server stand-in (SQLite).", 3013)
             Case Else
                 Throw New SqlException("Incorrect syntax near '" & T(I).Text & "'.", 102)
