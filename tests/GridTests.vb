@@ -129,6 +129,8 @@ Public Class GridTests
         Using Ed As New PolyHtmlEditor("<b>Bonjour</b>", "Note")
             Ed.Show()
             Assert.Contains("Bonjour", Ed.Wb.PageText)
+            Ed.TSOk.PerformClick()
+            Assert.Contains("<b>Bonjour</b>", Ed.Result)
         End Using
     End Sub
 

@@ -1,5 +1,6 @@
 ' Stand-in for Microsoft.Web.WebView2.Core (CoreWebView2 and its environment), the Windows-only engine behind the
-' WebView2 control: it keeps the page shown by its control, prints that page's text and runs no script.
+' WebView2 control: it keeps the page shown by its control, prints that page's text and runs no script but the
+' document commands SelectAll and copy.
 Imports System.Drawing.Printing
 
 Namespace Microsoft.Web.WebView2.Core
@@ -55,10 +56,22 @@ Namespace Microsoft.Web.WebView2.Core
         Public Sub [Stop]()
         End Sub
 
+        Private Selected As Boolean
+
         ''' <summary>
-        ''' No script engine here: the script is not run and the result is JSON null, as for a script without value.
+        ''' No script engine here: of the document commands, 'SelectAll' selects the page and 'copy' puts its body on the
+        ''' clipboard in the HTML clipboard format, as a browser does; other scripts are not run. The result is JSON null.
         ''' </summary>
         Public Function ExecuteScriptAsync(JavaScript As String) As Task(Of String)
+            Select Case JavaScript.Replace(" ", "").TrimEnd(";"c).ToLower
+                Case "document.execcommand('selectall')" : Selected = True
+                Case "document.execcommand('copy')"
+                    If Not Selected Then Exit Select
+                    Dim Body = Text.RegularExpressions.Regex.Match(Html, "<body[^>]*>(.*)</body>", Text.RegularExpressions.RegexOptions.Singleline Or Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim Pre = "<html>" & vbCrLf & "<body>" & vbCrLf & "<!--StartFragment-->", Frag = If(Body.Success, Body.Groups(1).Value, Html), Post = "<!--EndFragment-->" & vbCrLf & "</body>" & vbCrLf & "</html>"
+                    Dim N = Function(S As String) 105 + Text.Encoding.UTF8.GetByteCount(S)
+                    Clipboard.SetText(String.Format("Version:0.9{4}StartHTML:{0:D10}{4}EndHTML:{1:D10}{4}StartFragment:{2:D10}{4}EndFragment:{3:D10}{4}", N(""), N(Pre & Frag & Post), N(Pre), N(Pre & Frag), vbCrLf) & Pre & Frag & Post, TextDataFormat.Html)
+            End Select
             Return Task.FromResult("null")
         End Function
 
