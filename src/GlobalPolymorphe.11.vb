@@ -17,7 +17,7 @@ Partial Public Module GlobalPolymorphe
                 ' Focus returns to the grid because the editor that held it is gone.
                 P.Focus()
                 P.Refresh()
-                If Pols.TactileKeyboard Then KillTactileKeyBoard()
+                If Pols?.TactileKeyboard Then KillTactileKeyBoard()
             End If
         End If
     End Sub
