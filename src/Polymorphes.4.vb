@@ -61,7 +61,7 @@ Partial Public Class Polymorphes
         End If
         Dim Title As String = ""
         If xml.SelectSingleNode("params/DocumentElement/actionparams/TITLE") IsNot Nothing Then
-            Title = xml.SelectSingleNode("params/DocumentElement/actionparams/TITLE").InnerText
+            Title = xml.SelectSingleNode("params/DocumentElement/actionparams/TITLE").InnerText.Replace("&", "")
         End If
         ' The title gets its substitutions from the current row before the confirmation prompt, so
         ' the user sees the resolved text.
