@@ -400,9 +400,11 @@ Public Class PolyData
     ''' <summary>Checks the user's unread messages every 30 seconds and raises SqlNotification when new ones arrive.</summary>
     Public Sub StartNotification()
         If NotificationTimer IsNot Nothing Then Return
+        Dim Unread = Function() CInt(Isnull(Scalar("SELECT COUNT(*) FROM MESSAGE WHERE UTILISATEUR = USER AND ISNULL(VALIDE, 0) = 0"), 0))
         NotificationTimer = New Threading.Timer(Sub()
-                                                    Dim N As Integer = CInt(Isnull(Scalar("SELECT COUNT(*) FROM MESSAGE WHERE UTILISATEUR = USER AND ISNULL(VALIDE, 0) = 0"), 0))
-                                                    If N > LastUnread Then RaiseEvent SqlNotification() : N = CInt(Isnull(Scalar("SELECT COUNT(*) FROM MESSAGE WHERE UTILISATEUR = USER AND ISNULL(VALIDE, 0) = 0"), 0))
+                                                    Dim N As Integer = Unread()
+                                                    ' Counted again after the handler, which marks the rows it delivered as read.
+                                                    If N > LastUnread Then RaiseEvent SqlNotification() : N = Unread()
                                                     LastUnread = N
                                                 End Sub, Nothing, 0, 30000)
     End Sub

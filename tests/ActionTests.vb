@@ -340,19 +340,25 @@ Public Class ActionTests
         Assert.Equal("Article ECROU", P.CurrentPol.CurrentDt.Rows.Cast(Of DataRow).Single()("DESIGNATION"))
     End Sub
 
+    ' A "Polymorphe Secondaire" step saved through its editor: the screen PolymorpheId linked to the main screen on ARTICLE.
+    Private Function SecondaryAction(Main As Polymorphes, PolymorpheId As String) As DataRow
+        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
+        Dr("PARAMETERS") = "¥"
+        Dim Ed As New ActionPolymorpheSec
+        Ed.LoadData(Dr, Main.CurrentPolyGrid)
+        Ed.Pg.CurrentDr("POLYMORPHEID") = PolymorpheId
+        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
+        Save(Ed)
+        Return Dr
+    End Function
+
     <Fact>
     Public Sub SecondaryPolymorpheOpensTheLinkedRows()
         Dim Main As Polymorphes = OpenArticle("RONDELLE")
         Db.Pd.ExecuteQuery("CREATE TABLE TARIF_TEST (ID INT PRIMARY KEY, ARTICLE NVARCHAR(50), PRIX DECIMAL(18,2))")
         Db.Pd.ExecuteQuery("INSERT TARIF_TEST VALUES (1, 'RONDELLE', 0.5), (2, 'AUTRE', 9)")
         Db.Pd.ExecuteQuery("INSERT POLYMORPHE3 (ID, XML) VALUES ('Tarifs', '<polymorphe><head><sql>SELECT ID, ARTICLE, PRIX FROM TARIF_TEST</sql><tablemain>TARIF_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ARTICLE}""/><column field=""{PRIX}""/></columns></polygrid><polyrows /></polymorphe>')")
-        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
-        Dr("PARAMETERS") = "¥"
-        Dim Ed As New ActionPolymorpheSec
-        Ed.LoadData(Dr, Main.CurrentPolyGrid)
-        Ed.Pg.CurrentDr("POLYMORPHEID") = "Tarifs"
-        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
-        Save(Ed)
+        Dim Dr As DataRow = SecondaryAction(Main, "Tarifs")
         Dim P As Polymorphes = Run(Dr)
         Assert.Contains("ARTICLE¶ARTICLE", Dr("PARAMETERS"))
         Assert.Equal("Tarifs", P.CurrentPol.Id)
@@ -362,13 +368,7 @@ Public Class ActionTests
     <Fact>
     Public Sub SecondaryPolymorpheNeedsACurrentRow()
         Dim Main As Polymorphes = OpenArticle("GOUPILLE")
-        Dim Dr As DataRow = ActionRow("Polymorphe Secondaire")
-        Dr("PARAMETERS") = "¥"
-        Dim Ed As New ActionPolymorpheSec
-        Ed.LoadData(Dr, Main.CurrentPolyGrid)
-        Ed.Pg.CurrentDr("POLYMORPHEID") = "Articles"
-        Ed.PgLink.CurrentDt.Rows.Add("ARTICLE", "ARTICLE")
-        Save(Ed)
+        Dim Dr As DataRow = SecondaryAction(Main, "Articles")
         Main.CurrentPolyGrid.CurrentDr = Nothing
         Dim Before As Polymorphe = Main.CurrentPol
         Run(Dr)

@@ -245,18 +245,12 @@ Public Class GridDatabaseTests
         Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
     End Sub
 
-    <Fact>
-    Public Sub ValueListFilter_SavedAndRestored()
-        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
-        Using Pf As New PolyFilter
-            Pf.LoadDataDedoubl(Pol.Gr.Bs, "MESSAGE", Nothing, False)
-            Pf.Dt.Rows.Cast(Of DataRow).Single(Function(r) r(0) = "Salut")("SELECTED") = True
-            Pol.Gr.CurrentFilter.Add("MESSAGE", Pf.Dt)
-        End Using
+    ' The grid's filter saved under a title through ParamFilter, cleared, then restored from the saved list.
+    Private Sub SaveAndRestoreFilter(Title As String)
         Using Save As New ParamFilter
             Save.Init(Pol.Gr, True)
             Save.Show()
-            Save.TxtTitle.Text = "Saluts"
+            Save.TxtTitle.Text = Title
             Save.BtnApply.PerformClick()
         End Using
         Pol.Gr.CurrentFilter.Clear()
@@ -266,6 +260,17 @@ Public Class GridDatabaseTests
             Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Rows(0)
             Restore.BtnApply.PerformClick()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ValueListFilter_SavedAndRestored()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Using Pf As New PolyFilter
+            Pf.LoadDataDedoubl(Pol.Gr.Bs, "MESSAGE", Nothing, False)
+            Pf.Dt.Rows.Cast(Of DataRow).Single(Function(r) r(0) = "Salut")("SELECTED") = True
+            Pol.Gr.CurrentFilter.Add("MESSAGE", Pf.Dt)
+        End Using
+        SaveAndRestoreFilter("Saluts")
         Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
     End Sub
 
@@ -277,19 +282,7 @@ Public Class GridDatabaseTests
         Cf.Rows.Add("Ou", "supérieur à", "1")
         Cf.Rows.Add("Et", "inférieur à", "15")
         Pol.Gr.CurrentFilter.Add("ID", Cf)
-        Using Save As New ParamFilter
-            Save.Init(Pol.Gr, True)
-            Save.Show()
-            Save.TxtTitle.Text = "Suivants"
-            Save.BtnApply.PerformClick()
-        End Using
-        Pol.Gr.CurrentFilter.Clear()
-        Using Restore As New ParamFilter
-            Restore.Init(Pol.Gr, False)
-            Restore.Show()
-            Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Rows(0)
-            Restore.BtnApply.PerformClick()
-        End Using
+        SaveAndRestoreFilter("Suivants")
         Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
     End Sub
 
