@@ -157,7 +157,7 @@ Namespace Appli
                 Next
             End Sub
 
-            ' A cell: =sum/avg/min/max/count({F}) over the rows of its group, else its {FIELD} or {FIELD;format} of the row.
+            ' A cell: =sum/avg/min/max/count({F}) over the rows of its group, else its {FIELD} or {FIELD;format} of the row, then any =formula by the database (as CompileFunction).
             Private Function Eval(E As XmlElement, Dr As DataRow, Rows As List(Of DataRow), GroupField As String) As String
                 Dim Text As String = XmlUtilities.GetValidXml(E.InnerXml), Fmt As String = E.GetAttribute("format")
                 Dim M = RegularExpressions.Regex.Match(Text.Replace(" ", ""), "^=(sum|avg|min|max|count)\(\{([^}]+)\}\)", RegularExpressions.RegexOptions.IgnoreCase)
@@ -167,7 +167,7 @@ Namespace Appli
                     Dim Total As Decimal = If(Fn = "count", V.Count, If(Fn = "min", V.Min, If(Fn = "max", V.Max, If(Fn = "avg", V.Average, V.Sum))))
                     Return Format(Total, If(Fmt = "", General.GetStandardFormatDecimal(Dt, GroupField), Fmt))
                 End If
-                Return RegularExpressions.Regex.Replace(Text, "\{([^{};]+)(;([^{}]*))?\}",
+                Text = RegularExpressions.Regex.Replace(Text, "\{([^{};]+)(;([^{}]*))?\}",
                     Function(f)
                         Dim N As String = f.Groups(1).Value, Ft As String = If(f.Groups(3).Success, f.Groups(3).Value, Fmt)
                         If N.ToLower = "pagenumber" Then Return Pages.Count.ToString
@@ -178,6 +178,9 @@ Namespace Appli
                         If TypeOf V Is Date Then Return CDate(V).ToString(If(Ft = "", "dd/MM/yyyy", Ft))
                         Return V.ToString
                     End Function)
+                If Not Text.StartsWith("=") Then Return Text
+                Dim S As Object = General.Pold.GetDataScalar("SELECT 1.0*" & Text.Substring(1).Replace("(", "(1.0*"), True)
+                Return If(IsNumeric(S), Format(CDec(S), Fmt), Text)
             End Function
 
             Private Shared Function Format(V As Decimal, Fmt As String) As String

@@ -222,7 +222,10 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 12.5)", False, 0)
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 10 AS QTE").Replace("</cell></detail>", "</cell><cell left=""50"" top=""0"" width=""30"" height=""5"">={QTE}*{MONTANT}</cell></detail>") & "' WHERE ID = 'R1'", False, 0)
         Dim Html As String = IO.File.ReadAllText(RunNewEngine("apercu"))
+        Assert.Matches(">12.50</div><div[^>]*>125</div>", Html)
         Assert.Matches(">A</div>.*>10.00</div>.*>15.00</div>.*>20.00</div>.*>45</div>.*>B</div>.*>7.00</div>", Html)
         Assert.Contains(">10</div>", Html)
         Assert.Contains(">Ventes</div>", Html)
