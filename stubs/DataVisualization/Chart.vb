@@ -130,7 +130,14 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Private ReadOnly Doc As New PrintDocument
         Friend Sub New(c As Chart)
             Owner = c
-            AddHandler Doc.PrintPage, Sub(s, e) Owner.Render(e.Graphics, e.MarginBounds)
+            ' Drawn into a bitmap of the margins' size (1/100 inch units), then on the page: Mono places text on the
+            ' printer's Graphics in points whatever its page unit.
+            AddHandler Doc.PrintPage, Sub(s, e)
+                                          Using b As New Bitmap(e.MarginBounds.Width, e.MarginBounds.Height), g = Graphics.FromImage(b)
+                                              Owner.Render(g, New Rectangle(0, 0, b.Width, b.Height))
+                                              e.Graphics.DrawImage(b, e.MarginBounds)
+                                          End Using
+                                      End Sub
         End Sub
         Public Sub PageSetup()
             Using d As New PageSetupDialog With {.Document = Doc}
