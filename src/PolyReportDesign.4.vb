@@ -138,7 +138,7 @@ Partial Public Class PolyReportDesign
                     ' New reports print through the WebView and DrParam. Older ones go through Prb
                     ' and its own parameters.
                     If IsNewReport Then
-                        PrintDoc(False)
+                        PrintWebView2PDF()
                     Else
                         Prb.Print(Prb._DrParam, Prb._PrintUserParams, 1, False)
                     End If

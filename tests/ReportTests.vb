@@ -203,13 +203,17 @@ Public Class ReportTests
         Dim F As String = IO.Path.Combine(Db.Folder, "R1.pdf")
         B.Print(F, False, True)
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(F), 0, 4))
-        ' pdftotext (poppler-utils) reads back the text the printer was given.
-        Dim P As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & F & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim Txt As String = P.StandardOutput.ReadToEnd
+        Dim Txt As String = PdfText(F)
         For Each S As String In {"Ventes", "15.00", "45", "3.00"}
             Assert.Contains(S, Txt)
         Next
     End Sub
+
+    ' pdftotext (poppler-utils) reads back the text the printer was given.
+    Private Shared Function PdfText(F As String) As String
+        Dim P As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & F & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Return P.StandardOutput.ReadToEnd
+    End Function
 
     Private Function RunNewEngine(Type As String, Optional PdfName As String = "") As String
         Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
@@ -238,6 +242,28 @@ Public Class ReportTests
         Using Pdf = PdfSharp.Pdf.IO.PdfReader.Open(F, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
             Assert.Equal(2, Pdf.PageCount)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEnginePreviewPrintsItsPageOnThePrinter()
+        Dim CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
+            D.LoadData("R1", "", RunNewEngine("apercu"), Nothing, Nothing, "")
+            D.PolyMenu("__polyreport__print")
+        End Using
+        Dim Printed As String = Nothing
+        For i As Integer = 1 To 60
+            Printed = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf").Except(Before).FirstOrDefault, Nothing)
+            If Printed IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.NotNull(Printed)
+        Threading.Thread.Sleep(500)
+        Assert.Contains("Ventes", PdfText(Printed))
+        IO.File.Delete(Printed)
     End Sub
 
     <Fact>
