@@ -30,7 +30,7 @@ Partial Module GlobalPolymorphe
 				P.CurrentDr("__system__rowheight") = DBNull.Value
 			End If
 
-			If P.CurrentDt.TableName = "TIERS" And Not NewValue Is DBNull.Value And Appli.App.ControlTvaSiren Then
+			If P.CurrentDt.TableName = "TIERS" And Not NewValue Is DBNull.Value AndAlso Appli.App.ControlTvaSiren Then
 				If Not Await Appli.App.UpdatePolymorpheTiers(P.CurrentDr, NewValue.ToString, P.CurrentCell.FieldNameWithoutAccodance) Then
 					Exit Sub
 				End If
@@ -189,7 +189,7 @@ Partial Module GlobalPolymorphe
 						If NewValue.GetType.ToString = "System.String" Then NewValue = CStr(NewValue).ToUpper
 					End If
 
-					Pols.Polymorphe_BeforeValueValidate(P, NewValue)
+					Pols?.Polymorphe_BeforeValueValidate(P, NewValue)
 
 					If Not P.CurrentDr.Table.Columns(Col.ColumnName).ReadOnly Then P.CurrentDr(Col.ColumnName) = NewValue
 					P.CurrentDr.EndEdit()
@@ -285,7 +285,7 @@ Partial Module GlobalPolymorphe
 
 			GlobalChanged(P, OldValue)
 			If Not DuringGlobalChanged Then
-				Pols.Polymorphe_ValueValidate(P, NewValue)
+				Pols?.Polymorphe_ValueValidate(P, NewValue)
 			End If
 EndSave:
 			If DuringGlobalChanged = False Then

@@ -51,6 +51,40 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub NewConnectionConnectsToTheServerNameTypedInItsCell()
+        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+        ' The new-connection dialog is answered once as the user would: a server name typed into its cell and Tab, the login,
+        ' the database list, Ok; a message box it shows is closed.
+        Dim Answered As Boolean
+        Dim Answer As EventHandler = Sub()
+                                         Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).FirstOrDefault?.BtnOk.PerformClick()
+                                         Dim Adc As AddConnection = Windows.Forms.Application.OpenForms.OfType(Of AddConnection).FirstOrDefault
+                                         If Answered OrElse Adc Is Nothing OrElse Not Adc.Lbl_Wait.Text.StartsWith("Recherche terminée") Then Return
+                                         Answered = True
+                                         Adc.Pg_Base.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Adc.Pg_Base, 0, 0)
+                                         GlobalPolymorphe.EditCell(Adc.Pg_Base, "localhost")
+                                         Adc.Pg_Base.CmdKey(Nothing, Windows.Forms.Keys.Tab)
+                                         Adc.TxtUser.Text = "sa"
+                                         Adc.TxtPwd.Text = "Secret1"
+                                         Adc.Pg.Select()
+                                         Adc.BtnOk.PerformClick()
+                                         If Adc.DialogResult = Windows.Forms.DialogResult.None Then Adc.DialogResult = Windows.Forms.DialogResult.Cancel
+                                     End Sub
+        AddHandler Windows.Forms.Application.Idle, Answer
+        Try
+            Using Pc As New PolyConnect
+                Pc.Show()
+                Pc.BtnAdd.PerformClick()
+            End Using
+            Assert.Equal({"localhost", "SQPX_TEST"}, {General.Pold.Server, General.Pold.Database})
+        Finally
+            RemoveHandler Windows.Forms.Application.Idle, Answer
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OfflineCopyOnThisMachineIsSynchronisedAtConnection()
         Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
