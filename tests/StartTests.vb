@@ -94,6 +94,8 @@ Public Class StartTests
             General.Pold = PoldServer
             App.Update_DataBase()
             PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
+            PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Tiers', 'Serveur vers local', 2, 'INSERT INTO TIERS SELECT * FROM {SERVEUR}.DBO.TIERS', NULL", True)
+            PoldServer.ExecuteQuery("INSERT TIERS (TIERS) SELECT 'S1'", True)
             Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
             Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
             GlobalFunctions.Pold = PoldServer
@@ -106,6 +108,7 @@ Public Class StartTests
                 Pc.BtnOk.PerformClick()
             End Using
             Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
+            Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
         Finally
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
         End Try

@@ -74,12 +74,13 @@ Partial Friend Class Session
                     NonQuery("DROP TRIGGER " & Quote(CStr(R(0))))
                 Next
                 NonQuery(D.ToSqlite(Tmp))
-                For Each Tg In D.IdentityTriggers(Tmp).Concat(D.DateTriggers(Tmp))
-                    NonQuery(Tg)
-                Next
                 If Common.Count > 0 Then NonQuery("INSERT INTO " & Quote(Tmp) & " (" & String.Join(", ", Common) & ") SELECT " & String.Join(", ", Common) & " FROM " & Quote(Old.Name))
                 NonQuery("DROP TABLE " & Quote(Old.Name))
                 NonQuery("ALTER TABLE " & Quote(Tmp) & " RENAME TO " & Quote(D.Name))
+                ' Made after the rename: the legacy rename leaves the table's name in trigger bodies as it was
+                For Each Tg In D.IdentityTriggers().Concat(D.DateTriggers())
+                    NonQuery(Tg)
+                Next
                 For Each R As DataRow In Indexes.Rows
                     Try
                         NonQuery(CStr(R(0)))

@@ -120,6 +120,15 @@ Partial Friend Class Session
         ModuleCache.Clear()
     End Sub
 
+    ''' <summary>Attaches database Db of another server of the stand-in (a linked server) and returns its alias; Nothing when Server is this one or holds no such database.</summary>
+    Function AttachLinked(Server As String, Db As String) As String
+        Dim F = Path.Combine(Storage.ServerFolder(Server), Storage.FileName(Db))
+        If Storage.ServerFolder(Server) = Folder OrElse Not File.Exists(F) Then Return Nothing
+        Dim A = "__linked_" & Storage.ServerKey(Server) & "_" & Db
+        If Query("SELECT name FROM pragma_database_list WHERE name = @p0", A).Rows.Count = 0 Then NonQuery("ATTACH DATABASE @p0 AS " & Quote(A), F)
+        Return A
+    End Function
+
     Function MasterConnection() As SqliteConnection
         Return Storage.OpenFile(Path.Combine(Folder, "master.sqlite"))
     End Function

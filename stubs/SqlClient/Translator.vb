@@ -432,8 +432,10 @@ Friend Class Translator
                 Parts(0) = New Tok With {.Kind = TokKind.QIdent, .Text = Pt}
             End If
         End If
-        ' Drop server, database and schema parts
+        ' Drop server, database and schema parts; a server part naming another server of the stand-in reads its database, attached under an alias
         Dim Keep As New List(Of Tok)(Parts)
+        Dim Linked = If(Parts.Count = 4, S.AttachLinked(Parts(0).Text, Parts(1).Text), Nothing)
+        If Linked IsNot Nothing Then Keep = New List(Of Tok) From {New Tok With {.Kind = TokKind.QIdent, .Text = Linked}, Parts(3)}
         Dim Cut = -1
         For Q = 0 To Keep.Count - 2
             If Keep(Q).Text = "" OrElse Keep(Q).Text.Equals("dbo", StringComparison.OrdinalIgnoreCase) Then Cut = Q
