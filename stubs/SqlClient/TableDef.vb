@@ -334,23 +334,21 @@ Friend Class TableDef
     End Function
 
     ''' <summary>Triggers that give identity values to identity columns that are not the row id.</summary>
-    Function IdentityTriggers(Optional OnTable As String = Nothing) As List(Of String)
+    Function IdentityTriggers() As List(Of String)
         Dim L As New List(Of String)
-        Dim Tb = If(OnTable, Name)
         Dim P = Pk
         For Each C In Columns
             If Not C.Identity Then Continue For
             If P IsNot Nothing AndAlso P.Cols.Count = 1 AndAlso P.Cols(0).Equals(C.Name, StringComparison.OrdinalIgnoreCase) AndAlso C.IsRowId Then Continue For
-            L.Add("CREATE TRIGGER " & Quote("__identity_" & Name & "_" & C.Name) & " AFTER INSERT ON " & Quote(Tb) & " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NULL BEGIN UPDATE " & Quote(Tb) & " SET " & Quote(C.Name) &
-                  " = (SELECT IFNULL(MAX(" & Quote(C.Name) & ") + " & C.Incr & ", " & C.Seed & ") FROM " & Quote(Tb) & ") WHERE rowid = NEW.rowid; END")
+            L.Add("CREATE TRIGGER " & Quote("__identity_" & Name & "_" & C.Name) & " AFTER INSERT ON " & Quote(Name) & " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NULL BEGIN UPDATE " & Quote(Name) & " SET " & Quote(C.Name) &
+                  " = (SELECT IFNULL(MAX(" & Quote(C.Name) & ") + " & C.Incr & ", " & C.Seed & ") FROM " & Quote(Name) & ") WHERE rowid = NEW.rowid; END")
         Next
         Return L
     End Function
 
     ''' <summary>Triggers that store what is written to date, bit and uniqueidentifier columns in one form, as SQL Server converts it.</summary>
-    Function DateTriggers(Optional OnTable As String = Nothing) As List(Of String)
+    Function DateTriggers() As List(Of String)
         Dim L As New List(Of String)
-        Dim Tb = If(OnTable, Name)
         For Each C In Columns
             Dim Ty = TypeMap.NetType(C.TypeDecl)
             Dim Norm As String
@@ -361,9 +359,9 @@ Friend Class TableDef
             Else
                 Continue For
             End If
-            Dim Body = " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NOT NULL AND NEW." & Quote(C.Name) & " IS NOT " & Norm & " BEGIN UPDATE " & Quote(Tb) & " SET " & Quote(C.Name) & " = " & Norm & " WHERE rowid = NEW.rowid; END"
-            L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_i") & " AFTER INSERT ON " & Quote(Tb) & Body)
-            L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_u") & " AFTER UPDATE OF " & Quote(C.Name) & " ON " & Quote(Tb) & Body)
+            Dim Body = " FOR EACH ROW WHEN NEW." & Quote(C.Name) & " IS NOT NULL AND NEW." & Quote(C.Name) & " IS NOT " & Norm & " BEGIN UPDATE " & Quote(Name) & " SET " & Quote(C.Name) & " = " & Norm & " WHERE rowid = NEW.rowid; END"
+            L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_i") & " AFTER INSERT ON " & Quote(Name) & Body)
+            L.Add("CREATE TRIGGER " & Quote("__datenorm_" & Name & "_" & C.Name & "_u") & " AFTER UPDATE OF " & Quote(C.Name) & " ON " & Quote(Name) & Body)
         Next
         Return L
     End Function
