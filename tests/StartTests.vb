@@ -51,6 +51,40 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub NewConnectionConnectsToTheServerNameTypedInItsCell()
+        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+        ' The new-connection dialog is answered once as the user would: a server name typed into its cell and Tab, the login,
+        ' the database list, Ok; a message box it shows is closed.
+        Dim Answered As Boolean
+        Dim Answer As EventHandler = Sub()
+                                         Windows.Forms.Application.OpenForms.OfType(Of PolyMsg).FirstOrDefault?.BtnOk.PerformClick()
+                                         Dim Adc As AddConnection = Windows.Forms.Application.OpenForms.OfType(Of AddConnection).FirstOrDefault
+                                         If Answered OrElse Adc Is Nothing OrElse Not Adc.Lbl_Wait.Text.StartsWith("Recherche terminée") Then Return
+                                         Answered = True
+                                         Adc.Pg_Base.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Adc.Pg_Base, 0, 0)
+                                         GlobalPolymorphe.EditCell(Adc.Pg_Base, "localhost")
+                                         Adc.Pg_Base.CmdKey(Nothing, Windows.Forms.Keys.Tab)
+                                         Adc.TxtUser.Text = "sa"
+                                         Adc.TxtPwd.Text = "Secret1"
+                                         Adc.Pg.Select()
+                                         Adc.BtnOk.PerformClick()
+                                         If Adc.DialogResult = Windows.Forms.DialogResult.None Then Adc.DialogResult = Windows.Forms.DialogResult.Cancel
+                                     End Sub
+        AddHandler Windows.Forms.Application.Idle, Answer
+        Try
+            Using Pc As New PolyConnect
+                Pc.Show()
+                Pc.BtnAdd.PerformClick()
+            End Using
+            Assert.Equal({"localhost", "SQPX_TEST"}, {General.Pold.Server, General.Pold.Database})
+        Finally
+            RemoveHandler Windows.Forms.Application.Idle, Answer
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OfflineCopyOnThisMachineIsSynchronisedAtConnection()
         Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
@@ -60,6 +94,8 @@ Public Class StartTests
             General.Pold = PoldServer
             App.Update_DataBase()
             PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
+            PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Tiers', 'Serveur vers local', 2, 'INSERT INTO TIERS SELECT * FROM {SERVEUR}.DBO.TIERS', NULL", True)
+            PoldServer.ExecuteQuery("INSERT TIERS (TIERS) SELECT 'S1'", True)
             Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
             Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
             GlobalFunctions.Pold = PoldServer
@@ -72,6 +108,7 @@ Public Class StartTests
                 Pc.BtnOk.PerformClick()
             End Using
             Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
+            Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
         Finally
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
         End Try
