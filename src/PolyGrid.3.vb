@@ -378,7 +378,19 @@ Partial Public Class PolyGrid
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
         ' Grids with a Pol skip CmdKey and go straight to the base handling.
         If Pol Is Nothing AndAlso CmdKey(msg, keyData) Then Return True
+        ' A shortcut of this grid's own menu runs on this grid, as on Windows; Mono's base handling fires the first item of the window with that shortcut, whichever grid owns it.
+        Dim Item As ToolStripMenuItem = ShortcutItem(ContextMenuStrip?.Items, keyData)
+        If Item IsNot Nothing Then Item.PerformClick() : Return True
         Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
+    Private Function ShortcutItem(Items As ToolStripItemCollection, keyData As Keys) As ToolStripMenuItem
+        If Items Is Nothing Then Return Nothing
+        For Each It As ToolStripMenuItem In Items.OfType(Of ToolStripMenuItem)
+            Dim Found As ToolStripMenuItem = If(It.Enabled AndAlso It.ShortcutKeys = keyData, It, ShortcutItem(It.DropDownItems, keyData))
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
     End Function
 
     Friend TypeOnKeyPress As Boolean

@@ -172,10 +172,10 @@ Public Class GridDatabaseTests
         Db.Dispose()
     End Sub
 
-    Private Sub Build(Columns As String)
+    Private Sub Build(Columns As String, Optional Target As Polymorphe = Nothing)
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe>" & Head & "<polygrid><columns>" & Columns & "</columns></polygrid><polyrows /></polymorphe>")
-        Pol.Build(Xml)
+        Call If(Target, Pol).Build(Xml)
     End Sub
 
     Private Sub EditMessage(Row As Integer, Value As String)
@@ -213,6 +213,19 @@ Public Class GridDatabaseTests
         Assert.Equal(DataRowState.Detached, Pol.Gr.CurrentDr.RowState)
         GlobalPolymorphe.ValueValidate(Pol.Gr, "Nouveau")
         Assert.Equal("Bonjour,Salut,Nouveau", Messages())
+    End Sub
+
+    ' Two screens on the form: F10 (Totaux) pressed on the second one's grid shows the totals of that grid only.
+    <Fact>
+    Public Sub ShortcutKey_ActsOnTheFocusedGrid()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Dim Second As New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Bottom, .Idp = "TEST_MSG"}
+        Frm.Controls.Add(Second)
+        Build("<column field=""{MESSAGE}"" />", Second)
+        Dim Key As Reflection.MethodInfo = GetType(PolyGrid).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Key.Invoke(Second.Gr, {Message.Create(Second.Gr.Handle, &H100, CType(Keys.F10, IntPtr), IntPtr.Zero), Keys.F10})
+        Assert.True(Second.Gr.ViewTotal)
+        Assert.False(Pol.Gr.ViewTotal)
     End Sub
 
     <Fact>
