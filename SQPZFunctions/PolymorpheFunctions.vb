@@ -189,7 +189,11 @@ Namespace Polymorphe
             If BaseCopy IsNot Nothing Then
                 For Each Col As DataColumn In Dt.Columns
                     If Col.AutoIncrement OrElse Col.ReadOnly OrElse Not BaseCopy.Table.Columns.Contains(Col.ColumnName) Then Continue For
-                    If Dt.PrimaryKey.Contains(Col) AndAlso BaseCopy.Table.TableName = Dt.TableName Then Continue For
+                    If Dt.PrimaryKey.Contains(Col) AndAlso BaseCopy.Table.TableName = Dt.TableName Then
+                        ' The key of a copy within the table is left to the server, but a Guid key gets its new value here.
+                        If Col.DataType Is GetType(Guid) Then Dr(Col) = Guid.NewGuid
+                        Continue For
+                    End If
                     If Not IsDBNull(BaseCopy(Col.ColumnName)) Then Dr(Col) = BaseCopy(Col.ColumnName)
                 Next
             End If

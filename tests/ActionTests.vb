@@ -73,7 +73,7 @@ Public Class ActionTests
     End Function
 
     ' Reads the first form of type T that shows (a modal one, while its loop runs) with Look, then closes it.
-    Private Shared Function CloseWhenShown(Of T As Windows.Forms.Form)(Look As Action(Of T)) As Windows.Forms.Timer
+    Friend Shared Function CloseWhenShown(Of T As Windows.Forms.Form)(Look As Action(Of T)) As Windows.Forms.Timer
         Dim Tm As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler Tm.Tick, Sub()
                                 Dim F As T = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault

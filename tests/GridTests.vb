@@ -258,6 +258,21 @@ Public Class GridDatabaseTests
         Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
     End Sub
 
+    <Fact>
+    Public Sub CopyPaste_GuidKeyRowGetsANewKey()
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) VALUES ('6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis')")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.SelectedRow(0)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, False))
+        Using ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = DialogResult.Yes)
+            GlobalPolymorphe.PasteData(Pol.Gr)
+        End Using
+        Assert.Equal(2, Db.Pd.GetDataQuery("SELECT DISTINCT ID FROM LG_GLOBALE WHERE ARTICLE = 'Vis'", "").Rows.Count)
+    End Sub
+
     ' The grid's filter saved under a title through ParamFilter, cleared, then restored from the saved list.
     Private Sub SaveAndRestoreFilter(Title As String)
         Using Save As New ParamFilter
