@@ -80,7 +80,7 @@ Partial Public Class PolyQuery
                     ' An empty answer leaves that variable in place; Cancel stops the prompts for
                     ' the remaining variables.
                     If Rs <> "" Then
-                        Text = Text.Replace("@" & S, Rs)
+                        Text = Regex.Replace(Text, "@" & S & "\b", Function(M) Rs)
                     End If
                 Else
                     Exit For

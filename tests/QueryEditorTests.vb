@@ -147,6 +147,23 @@ Public Class QueryEditorTests
         End Using
     End Sub
 
+    ' "Remplacer les @" answered 7.25 for @Q and 9 for @QMAX: each name takes its own value.
+    <Fact>
+    Public Sub ReplaceArobase_NameSharingAStartKeepsItsOwnValue()
+        Using Ed = NewEditor("SELECT CODE FROM SPECIF_T WHERE ID <> @Q AND ID < @QMAX "), T As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler T.Tick, Sub()
+                                   Dim Ra As ReplaceArobase = Windows.Forms.Application.OpenForms.OfType(Of ReplaceArobase).FirstOrDefault(Function(F) F.Visible)
+                                   If Ra Is Nothing Then Return
+                                   Ra.Pqy.Text = If(Ra.Text.EndsWith("@Q"), "7.25", "9")
+                                   Ra.BtnOk.PerformClick()
+                               End Sub
+            T.Start()
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.TsReplaceArobase.PerformClick()
+            Assert.Equal("SELECT CODE FROM SPECIF_T WHERE ID <> 7.25 AND ID < 9 ", Pq.Text)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Test_SchemaOnlyUpdateLeavesTheRow()
         Exec("CREATE TABLE SPECIF_T([ID] Int IDENTITY (1,1) NOT NULL PRIMARY KEY, [SOLDE] Decimal(18,2) NULL) INSERT SPECIF_T(SOLDE) SELECT 120.5")
