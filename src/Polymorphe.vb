@@ -735,6 +735,8 @@ SuiteFinBuild:
                 ' The excepted child is the one that started a refresh upward. Skipping it avoids
                 ' reloading it in a loop through RefreshCurrentData.
                 If Pol IsNot PolymorpheExcept Then Pol.LoadData(Pol.Where)
+                ' Under Mono the Refresh that ends LoadData repaints only the view's direct children, not its grids.
+                Pol.Gr.Invalidate() : Pol.Un.Invalidate()
 
                 ' When the parent's current row is read-only, the child is fully locked. Otherwise
                 ' it returns to the flags it had when built.
