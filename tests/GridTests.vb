@@ -172,10 +172,10 @@ Public Class GridDatabaseTests
         Db.Dispose()
     End Sub
 
-    Private Sub Build(Columns As String)
+    Private Sub Build(Columns As String, Optional Target As Polymorphe = Nothing)
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe>" & Head & "<polygrid><columns>" & Columns & "</columns></polygrid><polyrows /></polymorphe>")
-        Pol.Build(Xml)
+        Call If(Target, Pol).Build(Xml)
     End Sub
 
     Private Sub EditMessage(Row As Integer, Value As String)
@@ -215,6 +215,19 @@ Public Class GridDatabaseTests
         Assert.Equal("Bonjour,Salut,Nouveau", Messages())
     End Sub
 
+    ' Two screens on the form: F10 (Totaux) pressed on the second one's grid shows the totals of that grid only.
+    <Fact>
+    Public Sub ShortcutKey_ActsOnTheFocusedGrid()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Dim Second As New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Bottom, .Idp = "TEST_MSG"}
+        Frm.Controls.Add(Second)
+        Build("<column field=""{MESSAGE}"" />", Second)
+        Dim Key As Reflection.MethodInfo = GetType(PolyGrid).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Key.Invoke(Second.Gr, {Message.Create(Second.Gr.Handle, &H100, CType(Keys.F10, IntPtr), IntPtr.Zero), Keys.F10})
+        Assert.True(Second.Gr.ViewTotal)
+        Assert.False(Pol.Gr.ViewTotal)
+    End Sub
+
     <Fact>
     Public Sub CopyPaste_CellToCell()
         Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
@@ -243,6 +256,21 @@ Public Class GridDatabaseTests
         Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
         GlobalPolymorphe.PasteData(Pol.Gr)
         Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+    End Sub
+
+    <Fact>
+    Public Sub CopyPaste_GuidKeyRowGetsANewKey()
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) VALUES ('6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis')")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.SelectedRow(0)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, False))
+        Using ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = DialogResult.Yes)
+            GlobalPolymorphe.PasteData(Pol.Gr)
+        End Using
+        Assert.Equal(2, Db.Pd.GetDataQuery("SELECT DISTINCT ID FROM LG_GLOBALE WHERE ARTICLE = 'Vis'", "").Rows.Count)
     End Sub
 
     ' The grid's filter saved under a title through ParamFilter, cleared, then restored from the saved list.
