@@ -8,12 +8,19 @@ Public Class StartTests
     Implements IDisposable
 
     Private ReadOnly Db As New TestDatabase
+    Private ReadOnly ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+
+    ' The local configuration goes to the test folder, not to the user's.
+    Public Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         GlobalFunctions.Pols = Nothing
         GlobalFunctions.Pold = Nothing
         App.Config = Nothing
         Db.Dispose()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
     End Sub
 
     <Fact>
@@ -31,29 +38,20 @@ Public Class StartTests
 
     <Fact>
     Public Sub Connect_RemembersTheConnectionFirst()
-        ' The local configuration goes to the test folder, not to the user's.
-        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
-        Try
-            Using Pc As New PolyConnect
-                Assert.True(Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1"))
-            End Using
-            Assert.Equal("dbo", General.Pold.Username)
-            App.Config = Nothing
-            Using Pc As New PolyConnect
-                Assert.Equal({"127.0.0.1", "SQPX_TEST", "sa", "False"}, Pc.Connections(0))
-                Assert.Equal("sa", Pc.TxtUser.Text)
-                Assert.Equal("", Pc.TxtPwd.Text)
-            End Using
-        Finally
-            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
-        End Try
+        Using Pc As New PolyConnect
+            Assert.True(Pc.Connect("127.0.0.1", "SQPX_TEST", "sa", "Secret1"))
+        End Using
+        Assert.Equal("dbo", General.Pold.Username)
+        App.Config = Nothing
+        Using Pc As New PolyConnect
+            Assert.Equal({"127.0.0.1", "SQPX_TEST", "sa", "False"}, Pc.Connections(0))
+            Assert.Equal("sa", Pc.TxtUser.Text)
+            Assert.Equal("", Pc.TxtPwd.Text)
+        End Using
     End Sub
 
     <Fact>
     Public Sub NewConnectionConnectsToTheServerNameTypedInItsCell()
-        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
         ' The new-connection dialog is answered once as the user would: a server name typed into its cell and Tab, the login,
         ' the database list, Ok; a message box it shows is closed.
         Dim Answered As Boolean
@@ -80,38 +78,31 @@ Public Class StartTests
             Assert.Equal({"localhost", "SQPX_TEST"}, {General.Pold.Server, General.Pold.Database})
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answer
-            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
         End Try
     End Sub
 
     <Fact>
     Public Sub OfflineCopyOnThisMachineIsSynchronisedAtConnection()
-        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
-        Try
-            Call New PolyData("SRVTEST", "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
-            Dim PoldServer As New PolyData("SRVTEST", "SQPX_NOMADE", "sa", "Secret1", False)
-            General.Pold = PoldServer
-            App.Update_DataBase()
-            PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
-            PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Tiers', 'Serveur vers local', 2, 'INSERT INTO TIERS SELECT * FROM {SERVEUR}.DBO.TIERS', NULL", True)
-            PoldServer.ExecuteQuery("INSERT TIERS (TIERS) SELECT 'S1'", True)
-            Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
-            Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
-            GlobalFunctions.Pold = PoldServer
-            Disconnect.UpdateDataBaseStructure(PoldServer, PoldLocal, "SRVTEST")
-            PoldLocal.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT 'Disconnect', 'SRVTEST'", True)
-            Using Pc As New PolyConnect
-                Assert.True(Pc.Connect(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1"))
-                Pc.TxtPwd.Text = "Secret1"
-                Pc.Show()
-                Pc.BtnOk.PerformClick()
-            End Using
-            Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
-            Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
-        Finally
-            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
-        End Try
+        Call New PolyData("SRVTEST", "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
+        Dim PoldServer As New PolyData("SRVTEST", "SQPX_NOMADE", "sa", "Secret1", False)
+        General.Pold = PoldServer
+        App.Update_DataBase()
+        PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
+        PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Tiers', 'Serveur vers local', 2, 'INSERT INTO TIERS SELECT * FROM {SERVEUR}.DBO.TIERS', NULL", True)
+        PoldServer.ExecuteQuery("INSERT TIERS (TIERS) SELECT 'S1'", True)
+        Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
+        Dim PoldLocal As New PolyData(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1", False)
+        GlobalFunctions.Pold = PoldServer
+        Disconnect.UpdateDataBaseStructure(PoldServer, PoldLocal, "SRVTEST")
+        PoldLocal.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT 'Disconnect', 'SRVTEST'", True)
+        Using Pc As New PolyConnect
+            Assert.True(Pc.Connect(Environment.MachineName, "SQPX_NOMADE", "sa", "Secret1"))
+            Pc.TxtPwd.Text = "Secret1"
+            Pc.Show()
+            Pc.BtnOk.PerformClick()
+        End Using
+        Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
+        Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
     End Sub
 
     <Fact>
@@ -132,8 +123,6 @@ Public Class StartTests
     <Fact>
     Public Sub StartFormatsNumbersWithAPointOnTheUiThread()
         Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Dim ConfigHome As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Db.Folder)
         ' The connection dialog of the start is answered as the user would.
         Dim Answer As EventHandler = Sub()
                                          Dim Pc As PolyConnect = Windows.Forms.Application.OpenForms.OfType(Of PolyConnect).FirstOrDefault
@@ -151,7 +140,6 @@ Public Class StartTests
         Finally
             RemoveHandler Windows.Forms.Application.Idle, Answer
             Threading.Thread.CurrentThread.CurrentCulture = Culture
-            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", ConfigHome)
         End Try
     End Sub
 
