@@ -499,7 +499,7 @@ Partial Public Class PolyReportBuild
     ''' <summary>
     ''' CUPS-PDF writes the job in its own folder (~/PDF) a moment after printing: the new file is moved to Target.
     ''' </summary>
-    Private Sub MoveCupsPdf(Folder As String, Before() As String, Target As String)
+    Friend Shared Sub MoveCupsPdf(Folder As String, Before() As String, Target As String)
         Dim Limit As Date = Now.AddSeconds(60)
         Do While Now < Limit
             Threading.Thread.Sleep(300)

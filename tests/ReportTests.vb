@@ -254,16 +254,9 @@ Public Class ReportTests
             D.LoadData("R1", "", RunNewEngine("apercu"), Nothing, Nothing, "")
             D.PolyMenu("__polyreport__print")
         End Using
-        Dim Printed As String = Nothing
-        For i As Integer = 1 To 60
-            Printed = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf").Except(Before).FirstOrDefault, Nothing)
-            If Printed IsNot Nothing Then Exit For
-            Threading.Thread.Sleep(500)
-        Next
-        Assert.NotNull(Printed)
-        Threading.Thread.Sleep(500)
+        Dim Printed As String = IO.Path.Combine(Db.Folder, "preview.pdf")
+        PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Printed)
         Assert.Contains("Ventes", PdfText(Printed))
-        IO.File.Delete(Printed)
     End Sub
 
     <Fact>
