@@ -268,11 +268,11 @@ Public Module Disconnect
                 iSync = 0
                 ' The server login uses the local user name lowercased, with "dbo" replaced by
                 ' "sa".
-                PoldServer = New PolyData(Linkserver, Pold.Database, Pold.Username.ToLower.Replace("dbo", "sa"), Pold.PassWord, False)
+                PoldServer = New PolyData(Linkserver, Pold.Database, Pold.Username.ToLower.Replace("dbo", "sa"), Pold.PassWord)
                 ' Becomes the prefix put in for {SERVEUR}, for example "[SRV01].[Base]", followed
                 ' by ".dbo.TABLE".
                 Linkserver = "[" + Linkserver + "].[" + Pold.Database + "]"
-                Dim dt As DataTable = PoldServer.GetDataQuery("SELECT ID, SENS, SQL, FILTRE FROM Synchro_View ORDER BY SENS, ORDRE", "", False, False, False, Nothing, 30000, False, False)
+                Dim dt As DataTable = If(PoldServer.GetDataQuery("SELECT ID, SENS, SQL, FILTRE FROM Synchro_View ORDER BY SENS, ORDRE", "", False, False, False, Nothing, 30000, False, False), New DataTable)
                 ShowPolyWait("Synchronisation du serveur vers le poste local")
                 For Each dr As DataRow In dt.Rows
                     PolyWaitMsg = "Synchronisation " + dr("SENS") + ", script : " + dr("ID")

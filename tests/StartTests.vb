@@ -103,6 +103,23 @@ Public Class StartTests
         End Using
         Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
         Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
+        ' With the server's database gone, the next login opens the local copy as it is, the server's error shown once.
+        IO.File.Move(IO.Path.Combine(Db.Folder, "SRVTEST", "SQPX_NOMADE.sqlite"), IO.Path.Combine(Db.Folder, "SQPX_NOMADE.sqlite"))
+        Dim Errors As New List(Of String)
+        Dim H As General.MsgEventEventHandler = Sub(s, m) If m.TypeMessage = General.TypeMessage.Err_Message Then Errors.Add(m.Message)
+        AddHandler General.MsgEvent, H
+        Try
+            Using Pc As New PolyConnect
+                Pc.TxtPwd.Text = "Secret1"
+                Pc.Show()
+                Pc.BtnOk.PerformClick()
+                Assert.Equal(Windows.Forms.DialogResult.OK, Pc.DialogResult)
+            End Using
+        Finally
+            RemoveHandler General.MsgEvent, H
+        End Try
+        Assert.StartsWith("Cannot open database ""SQPX_NOMADE""", Errors.Single())
+        Assert.Equal({Environment.MachineName, "S1"}, {General.Pold.Server, General.Pold.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'")})
     End Sub
 
     <Fact>
