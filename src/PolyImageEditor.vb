@@ -22,7 +22,10 @@ Public Class PolyImageEditor
     End Sub
 
     Private Sub TSPaste_Click(sender As Object, e As EventArgs) Handles TSPaste.Click
-        If Clipboard.ContainsImage Then SetImage(Clipboard.GetImage)
+        ' As the grid's paste: the bytes of the grid's own copy (copy.seq) come before the clipboard's image.
+        Dim Img As Image = If(Clipboard.ContainsImage, Clipboard.GetImage, Nothing)
+        If IO.File.Exists(Application.StartupPath & "\copy.seq") Then Img = GetImageFromBytes(IO.File.ReadAllBytes(Application.StartupPath & "\copy.seq"))
+        If Img IsNot Nothing Then SetImage(Img)
     End Sub
 
     Private Sub TSClear_Click(sender As Object, e As EventArgs) Handles TSClear.Click

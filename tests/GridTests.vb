@@ -135,6 +135,27 @@ Public Class GridTests
         End Using
     End Sub
 
+    ' The grid's "Copier" of an image cell, then "Coller" in the image editor: the editor shows that image.
+    <Fact>
+    Public Sub ImageEditorPaste_TakesTheGridsCopy()
+        Dim Dt As New DataTable("PHOTO")
+        Dt.Columns.Add("PHOTO", GetType(Byte()))
+        Using B As New Drawing.Bitmap(30, 20), Ms As New IO.MemoryStream
+            B.SetPixel(3, 4, Drawing.Color.Red)
+            B.Save(Ms, Drawing.Imaging.ImageFormat.Png)
+            Dt.Rows.Add(Ms.ToArray)
+        End Using
+        Pg.LoadData(<polygrid><columns><column field="{PHOTO}"/></columns></polygrid>, Dt, True)
+        GoTo_(0, 0)
+        Assert.True(GlobalPolymorphe.CopySelection(Pg, False))
+        Using Ed As New PolyImageEditor
+            Ed.TSPaste.PerformClick()
+            Assert.Equal(New Drawing.Size(30, 20), Ed.PBox.Image.Size)
+            Assert.Equal(Drawing.Color.Red.ToArgb, CType(Ed.PBox.Image, Drawing.Bitmap).GetPixel(3, 4).ToArgb)
+        End Using
+        IO.File.Delete(Application.StartupPath & "\copy.seq")
+    End Sub
+
     <Fact>
     Public Sub ExportXls_WritesTheFile()
         Dim Dir As String = IO.Path.Combine(Application.StartupPath, "Temp")
