@@ -390,6 +390,42 @@ Public Class ActionTests
         G.Dispose()
     End Sub
 
+    ' A file of the GED: a click on its name opens it (xdg-open, here a script first in PATH that writes down its argument), then "Renommer" renames it.
+    <Fact>
+    Public Sub GedFileIsOpenedAndRenamed()
+        Db.Pd.ExecuteQuery("DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE = 'Chemin_GED'")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Chemin_GED', '" & IO.Path.Combine(Db.Folder, "ged") & "'), ('GED Intégrée', 'true')")
+        Dim Main As Polymorphes = OpenArticle("BOULON")
+        Dim Dir As String = IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "BOULON")
+        IO.Directory.CreateDirectory(Dir)
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "devis.txt"), "devis")
+        Dim Opened As String = IO.Path.Combine(Db.Folder, "opened.txt"), OldPath As String = Environment.GetEnvironmentVariable("PATH")
+        IO.File.WriteAllText(IO.Path.Combine(Db.Folder, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Opened & ".tmp"" && mv """ & Opened & ".tmp"" """ & Opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & IO.Path.Combine(Db.Folder, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Db.Folder & ":" & OldPath)
+        Main.CurrentPolyGrid.TSGed.PerformClick()
+        Dim G As GED = GlobalFunctions._GED
+        Try
+            Dim Cell As PolyCell = GlobalPolymorphe.GetCellByRowColum(G.Pg, 0, 1)
+            Dim P As New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, Cell.Left + If(G.Pg.ViewRowHeader, GlobalPolymorphe.DefaultRowHeaderWidth, 0) + 5, Cell.Top + 5, 0)
+            For Each M In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
+                GetType(Windows.Forms.Control).GetMethod(M, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(G.Pg, {P})
+            Next
+            For i = 1 To 50
+                If IO.File.Exists(Opened) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal(IO.Path.Combine(Dir, "devis.txt"), IO.File.ReadAllText(Opened).Trim)
+            G.Pg.TSGed_Rename.PerformClick()
+            G.Pg.Txt.Text = "facture"
+            GlobalPolymorphe.Txt_Validating(G.Pg.Txt, Nothing)
+            Assert.Equal({IO.Path.Combine(Dir, "facture.txt")}, IO.Directory.GetFiles(Dir))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", OldPath)
+            G.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ConfiguratorSavesTheAnswers()
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
