@@ -467,6 +467,8 @@ Partial Public Class PolyGrid
             Pol.RefreshCurrentData(Pol)
         Catch
         End Try
+        ' Under Mono the view's refresh above doesn't repaint its grid: a row other than the current one kept its old value.
+        Refresh()
     End Sub
 
     Private Sub TSRedo_Click(sender As Object, e As EventArgs) Handles TSRedo.Click
@@ -484,6 +486,7 @@ Partial Public Class PolyGrid
             Pol.RefreshCurrentData(Pol)
         Catch
         End Try
+        Refresh()
     End Sub
 
     Friend Sub TSShowTotal_Click(sender As Object, e As EventArgs) Handles TSShowTotal.Click
