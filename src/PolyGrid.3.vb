@@ -378,16 +378,24 @@ Partial Public Class PolyGrid
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
         ' Grids with a Pol skip CmdKey and go straight to the base handling.
         If Pol Is Nothing AndAlso CmdKey(msg, keyData) Then Return True
-        ' A shortcut of this grid's own menu runs on this grid, as on Windows; Mono's base handling fires the first item of the window with that shortcut, whichever grid owns it.
-        Dim Item As ToolStripMenuItem = ShortcutItem(ContextMenuStrip?.Items, keyData)
-        If Item IsNot Nothing Then Item.PerformClick() : Return True
-        Return MyBase.ProcessCmdKey(msg, keyData)
+        ' A shortcut of this grid's own menu runs on this grid only, as on Windows: the menu keeps it in ShortcutKeyDisplayString, out of the
+        ' application-wide list that Mono fires from any control. An open cell editor keeps its own editing keys.
+        Dim Item As ToolStripMenuItem = If(Txt IsNot Nothing AndAlso {Keys.Control Or Keys.C, Keys.Control Or Keys.V, Keys.Control Or Keys.X, Keys.Control Or Keys.Z}.Contains(keyData), Nothing, ShortcutItem(ContextMenuStrip?.Items, keyData))
+        If Item Is Nothing Then Return MyBase.ProcessCmdKey(msg, keyData)
+        ' Under Mono an error raised while a key is pre-processed never reaches Application.ThreadException: it is shown as for a click.
+        Try
+            Item.PerformClick()
+        Catch ex As Exception
+            Application.OnThreadException(ex)
+        End Try
+        Return True
     End Function
 
     Private Function ShortcutItem(Items As ToolStripItemCollection, keyData As Keys) As ToolStripMenuItem
         If Items Is Nothing Then Return Nothing
         For Each It As ToolStripMenuItem In Items.OfType(Of ToolStripMenuItem)
-            Dim Found As ToolStripMenuItem = If(It.Enabled AndAlso It.ShortcutKeys = keyData, It, ShortcutItem(It.DropDownItems, keyData))
+            Dim Shortcut As Keys = If(It.ShortcutKeyDisplayString = "", It.ShortcutKeys, CType(New KeysConverter().ConvertFromString(It.ShortcutKeyDisplayString), Keys))
+            Dim Found As ToolStripMenuItem = If(It.Enabled AndAlso Shortcut = keyData, It, ShortcutItem(It.DropDownItems, keyData))
             If Found IsNot Nothing Then Return Found
         Next
         Return Nothing

@@ -164,7 +164,7 @@ Partial Class PolyGrid
         '
         Me.TSNew.Image = CType(resources.GetObject("TSNew.Image"), System.Drawing.Image)
         Me.TSNew.Name = "TSNew"
-        Me.TSNew.ShortcutKeys = System.Windows.Forms.Keys.Insert
+        Me.TSNew.ShortcutKeyDisplayString = "Insert"
         Me.TSNew.Size = New System.Drawing.Size(423, 28)
         Me.TSNew.Text = "&Nouvel enregistrement"
         '
@@ -172,7 +172,7 @@ Partial Class PolyGrid
         '
         Me.TSNewUnder.Image = My.Resources.Resources.NewUnder
         Me.TSNewUnder.Name = "TSNewUnder"
-        Me.TSNewUnder.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Insert), System.Windows.Forms.Keys)
+        Me.TSNewUnder.ShortcutKeyDisplayString = "Ctrl+Insert"
         Me.TSNewUnder.Size = New System.Drawing.Size(423, 28)
         Me.TSNewUnder.Text = "Nouvel enregistrement au-dessus"
         '
@@ -192,7 +192,7 @@ Partial Class PolyGrid
         '
         Me.TSGed.Image = My.Resources.Resources.Open
         Me.TSGed.Name = "TSGed"
-        Me.TSGed.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.G), System.Windows.Forms.Keys)
+        Me.TSGed.ShortcutKeyDisplayString = "Ctrl+G"
         Me.TSGed.Size = New System.Drawing.Size(423, 28)
         Me.TSGed.Text = "Gestion électronique de documents"
         '
@@ -205,7 +205,7 @@ Partial Class PolyGrid
         '
         Me.TSCut.Image = My.Resources.Resources.Cut
         Me.TSCut.Name = "TSCut"
-        Me.TSCut.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.X), System.Windows.Forms.Keys)
+        Me.TSCut.ShortcutKeyDisplayString = "Ctrl+X"
         Me.TSCut.Size = New System.Drawing.Size(423, 28)
         Me.TSCut.Text = "Couper"
         Me.TSCut.ToolTipText = "Couper"
@@ -214,7 +214,7 @@ Partial Class PolyGrid
         '
         Me.TSCopySelection.Image = My.Resources.Resources.Copy
         Me.TSCopySelection.Name = "TSCopySelection"
-        Me.TSCopySelection.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.C), System.Windows.Forms.Keys)
+        Me.TSCopySelection.ShortcutKeyDisplayString = "Ctrl+C"
         Me.TSCopySelection.Size = New System.Drawing.Size(423, 28)
         Me.TSCopySelection.Text = "Copier"
         Me.TSCopySelection.ToolTipText = "Copier les données Sélectionnées." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Appuyer sur Shift " &
@@ -224,7 +224,7 @@ Partial Class PolyGrid
         '
         Me.TSPasteData.Image = My.Resources.Resources.Paste
         Me.TSPasteData.Name = "TSPasteData"
-        Me.TSPasteData.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.V), System.Windows.Forms.Keys)
+        Me.TSPasteData.ShortcutKeyDisplayString = "Ctrl+V"
         Me.TSPasteData.Size = New System.Drawing.Size(423, 28)
         Me.TSPasteData.Text = "Coller"
         Me.TSPasteData.ToolTipText = "Coller le contenu du presse papier"
@@ -233,7 +233,7 @@ Partial Class PolyGrid
         '
         Me.TSCopyBas.Image = CType(resources.GetObject("TSCopyBas.Image"), System.Drawing.Image)
         Me.TSCopyBas.Name = "TSCopyBas"
-        Me.TSCopyBas.ShortcutKeys = System.Windows.Forms.Keys.F3
+        Me.TSCopyBas.ShortcutKeyDisplayString = "F3"
         Me.TSCopyBas.Size = New System.Drawing.Size(423, 28)
         Me.TSCopyBas.Text = "Recopier la valeur de la cellule supérieure"
         '
@@ -246,7 +246,7 @@ Partial Class PolyGrid
         '
         Me.TSPrint.Image = My.Resources.Resources.Print
         Me.TSPrint.Name = "TSPrint"
-        Me.TSPrint.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.P), System.Windows.Forms.Keys)
+        Me.TSPrint.ShortcutKeyDisplayString = "Ctrl+P"
         Me.TSPrint.Size = New System.Drawing.Size(423, 28)
         Me.TSPrint.Text = "Imprimer"
         Me.TSPrint.Visible = False
@@ -255,7 +255,7 @@ Partial Class PolyGrid
         '
         Me.TSRefresh.Image = My.Resources.Resources.icon_refresh
         Me.TSRefresh.Name = "TSRefresh"
-        Me.TSRefresh.ShortcutKeys = System.Windows.Forms.Keys.F5
+        Me.TSRefresh.ShortcutKeyDisplayString = "F5"
         Me.TSRefresh.Size = New System.Drawing.Size(423, 28)
         Me.TSRefresh.Text = "Actualiser"
         '
@@ -263,7 +263,7 @@ Partial Class PolyGrid
         '
         Me.TSSearch.Image = My.Resources.Resources.Search
         Me.TSSearch.Name = "TSSearch"
-        Me.TSSearch.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.F), System.Windows.Forms.Keys)
+        Me.TSSearch.ShortcutKeyDisplayString = "Ctrl+F"
         Me.TSSearch.Size = New System.Drawing.Size(423, 28)
         Me.TSSearch.Text = "Rechercher"
         '
@@ -271,8 +271,7 @@ Partial Class PolyGrid
         '
         Me.TSMultiSearch.Image = My.Resources.Resources.Search
         Me.TSMultiSearch.Name = "TSMultiSearch"
-        Me.TSMultiSearch.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) _
-            Or System.Windows.Forms.Keys.F), System.Windows.Forms.Keys)
+        Me.TSMultiSearch.ShortcutKeyDisplayString = "Ctrl+Shift+F"
         Me.TSMultiSearch.Size = New System.Drawing.Size(423, 28)
         Me.TSMultiSearch.Text = "Multi Recherche"
         '
@@ -285,7 +284,7 @@ Partial Class PolyGrid
         '
         Me.TSUndo.Image = My.Resources.Resources.Undo
         Me.TSUndo.Name = "TSUndo"
-        Me.TSUndo.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Z), System.Windows.Forms.Keys)
+        Me.TSUndo.ShortcutKeyDisplayString = "Ctrl+Z"
         Me.TSUndo.Size = New System.Drawing.Size(423, 28)
         Me.TSUndo.Text = "Annuler"
         '
@@ -293,7 +292,7 @@ Partial Class PolyGrid
         '
         Me.TSRedo.Image = My.Resources.Resources.Redo
         Me.TSRedo.Name = "TSRedo"
-        Me.TSRedo.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Y), System.Windows.Forms.Keys)
+        Me.TSRedo.ShortcutKeyDisplayString = "Ctrl+Y"
         Me.TSRedo.Size = New System.Drawing.Size(423, 28)
         Me.TSRedo.Text = "Rétablir"
         '
@@ -306,7 +305,7 @@ Partial Class PolyGrid
         '
         Me.TSNavigator.Image = My.Resources.Resources.ElNavigator
         Me.TSNavigator.Name = "TSNavigator"
-        Me.TSNavigator.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.N), System.Windows.Forms.Keys)
+        Me.TSNavigator.ShortcutKeyDisplayString = "Ctrl+N"
         Me.TSNavigator.Size = New System.Drawing.Size(423, 28)
         Me.TSNavigator.Text = "El Navigator"
         Me.TSNavigator.ToolTipText = "Vous permet de visualiser tous les liens entre les différents flux de Séquoia."
@@ -322,7 +321,7 @@ Partial Class PolyGrid
         '
         Me.TSExportXls.Image = My.Resources.Resources.Import_Export
         Me.TSExportXls.Name = "TSExportXls"
-        Me.TSExportXls.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.E), System.Windows.Forms.Keys)
+        Me.TSExportXls.ShortcutKeyDisplayString = "Ctrl+E"
         Me.TSExportXls.Size = New System.Drawing.Size(371, 28)
         Me.TSExportXls.Text = "Excel"
         '
@@ -351,7 +350,7 @@ Partial Class PolyGrid
         '
         Me.TSDocX.Image = My.Resources.Resources.Import_Export
         Me.TSDocX.Name = "TSDocX"
-        Me.TSDocX.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.W), System.Windows.Forms.Keys)
+        Me.TSDocX.ShortcutKeyDisplayString = "Ctrl+W"
         Me.TSDocX.Size = New System.Drawing.Size(371, 28)
         Me.TSDocX.Text = "Fusionner vers une lettre type"
         '
@@ -371,7 +370,7 @@ Partial Class PolyGrid
         '
         Me.TSSearchOl.Image = CType(resources.GetObject("TSSearchOl.Image"), System.Drawing.Image)
         Me.TSSearchOl.Name = "TSSearchOl"
-        Me.TSSearchOl.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O), System.Windows.Forms.Keys)
+        Me.TSSearchOl.ShortcutKeyDisplayString = "Ctrl+O"
         Me.TSSearchOl.Size = New System.Drawing.Size(371, 28)
         Me.TSSearchOl.Text = "Rechercher dans Outlook"
         Me.TSSearchOl.ToolTipText = "Recherche dans Outlook (A Partir de la version 2007), les " & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "courriers, " &
@@ -388,7 +387,7 @@ Partial Class PolyGrid
         '
         Me.TSTab.Image = CType(resources.GetObject("TSTab.Image"), System.Drawing.Image)
         Me.TSTab.Name = "TSTab"
-        Me.TSTab.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.H), System.Windows.Forms.Keys)
+        Me.TSTab.ShortcutKeyDisplayString = "Ctrl+H"
         Me.TSTab.Size = New System.Drawing.Size(437, 28)
         Me.TSTab.Text = "Travailler sous forme de tableau"
         Me.TSTab.ToolTipText = resources.GetString("TSTab.ToolTipText")
@@ -397,7 +396,7 @@ Partial Class PolyGrid
         '
         Me.Ts_Unlock.Image = My.Resources.Resources.CreateReadonly
         Me.Ts_Unlock.Name = "Ts_Unlock"
-        Me.Ts_Unlock.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.D), System.Windows.Forms.Keys)
+        Me.Ts_Unlock.ShortcutKeyDisplayString = "Ctrl+D"
         Me.Ts_Unlock.Size = New System.Drawing.Size(437, 28)
         Me.Ts_Unlock.Text = "Déverrouiller"
         '
@@ -410,22 +409,21 @@ Partial Class PolyGrid
         '
         Me.TSFrozen.Image = CType(resources.GetObject("TSFrozen.Image"), System.Drawing.Image)
         Me.TSFrozen.Name = "TSFrozen"
-        Me.TSFrozen.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.F8), System.Windows.Forms.Keys)
+        Me.TSFrozen.ShortcutKeyDisplayString = "Ctrl+F8"
         Me.TSFrozen.Size = New System.Drawing.Size(437, 28)
         Me.TSFrozen.Text = "Geler les colonnes"
         '
         'TSHideColumn
         '
         Me.TSHideColumn.Name = "TSHideColumn"
-        Me.TSHideColumn.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+        Me.TSHideColumn.ShortcutKeyDisplayString = "Ctrl+S"
         Me.TSHideColumn.Size = New System.Drawing.Size(437, 28)
         Me.TSHideColumn.Text = "Masquer les colonnes en surbrillance"
         '
         'TSViewAllColumn
         '
         Me.TSViewAllColumn.Name = "TSViewAllColumn"
-        Me.TSViewAllColumn.ShortcutKeys = CType(((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Shift) _
-            Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+        Me.TSViewAllColumn.ShortcutKeyDisplayString = "Ctrl+Shift+S"
         Me.TSViewAllColumn.Size = New System.Drawing.Size(437, 28)
         Me.TSViewAllColumn.Text = "Afficher Toutes les colonnes"
         '
@@ -440,7 +438,7 @@ Partial Class PolyGrid
         Me.TSPreviousRecord.CheckState = System.Windows.Forms.CheckState.Checked
         Me.TSPreviousRecord.Image = CType(resources.GetObject("TSPreviousRecord.Image"), System.Drawing.Image)
         Me.TSPreviousRecord.Name = "TSPreviousRecord"
-        Me.TSPreviousRecord.ShortcutKeys = System.Windows.Forms.Keys.F11
+        Me.TSPreviousRecord.ShortcutKeyDisplayString = "F11"
         Me.TSPreviousRecord.Size = New System.Drawing.Size(437, 28)
         Me.TSPreviousRecord.Text = "Enregistrement Précédent"
         '
@@ -448,14 +446,14 @@ Partial Class PolyGrid
         '
         Me.TSNextRecord.Image = CType(resources.GetObject("TSNextRecord.Image"), System.Drawing.Image)
         Me.TSNextRecord.Name = "TSNextRecord"
-        Me.TSNextRecord.ShortcutKeys = System.Windows.Forms.Keys.F12
+        Me.TSNextRecord.ShortcutKeyDisplayString = "F12"
         Me.TSNextRecord.Size = New System.Drawing.Size(437, 28)
         Me.TSNextRecord.Text = "Enregistrement Suivant"
         '
         'TSShowTotal
         '
         Me.TSShowTotal.Name = "TSShowTotal"
-        Me.TSShowTotal.ShortcutKeys = System.Windows.Forms.Keys.F10
+        Me.TSShowTotal.ShortcutKeyDisplayString = "F10"
         Me.TSShowTotal.Size = New System.Drawing.Size(437, 28)
         Me.TSShowTotal.Text = "Voir la Barre de Totalisation"
         '
@@ -468,7 +466,7 @@ Partial Class PolyGrid
         '
         Me.TS_Traduction.Image = CType(resources.GetObject("TS_Traduction.Image"), System.Drawing.Image)
         Me.TS_Traduction.Name = "TS_Traduction"
-        Me.TS_Traduction.ShortcutKeys = System.Windows.Forms.Keys.F7
+        Me.TS_Traduction.ShortcutKeyDisplayString = "F7"
         Me.TS_Traduction.Size = New System.Drawing.Size(437, 28)
         Me.TS_Traduction.Text = "Traduction"
         '
@@ -476,7 +474,7 @@ Partial Class PolyGrid
         '
         Me.TSProperty.Image = My.Resources.Resources.Parameters
         Me.TSProperty.Name = "TSProperty"
-        Me.TSProperty.ShortcutKeys = System.Windows.Forms.Keys.F8
+        Me.TSProperty.ShortcutKeyDisplayString = "F8"
         Me.TSProperty.Size = New System.Drawing.Size(437, 28)
         Me.TSProperty.Text = "Mode Création"
         '

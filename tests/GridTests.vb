@@ -218,14 +218,59 @@ Public Class GridDatabaseTests
     ' Two screens on the form: F10 (Totaux) pressed on the second one's grid shows the totals of that grid only.
     <Fact>
     Public Sub ShortcutKey_ActsOnTheFocusedGrid()
+        Dim Second As Polymorphe = TwoScreens()
+        Press(Second.Gr, Keys.F10)
+        Assert.True(Second.Gr.ViewTotal)
+        Assert.False(Pol.Gr.ViewTotal)
+    End Sub
+
+    Private Function TwoScreens() As Polymorphe
         Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
         Dim Second As New Polymorphe("TEST_MSG") With {.Dock = DockStyle.Bottom, .Idp = "TEST_MSG"}
         Frm.Controls.Add(Second)
         Build("<column field=""{MESSAGE}"" />", Second)
-        Dim Key As Reflection.MethodInfo = GetType(PolyGrid).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Key.Invoke(Second.Gr, {Message.Create(Second.Gr.Handle, &H100, CType(Keys.F10, IntPtr), IntPtr.Zero), Keys.F10})
-        Assert.True(Second.Gr.ViewTotal)
+        Return Second
+    End Function
+
+    ' The key as the message loop hands it to the focused control, before that control's own handling.
+    Private Shared Sub Press(Target As Control, Key As Keys)
+        Dim CmdKey As Reflection.MethodInfo = GetType(Control).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        CmdKey.Invoke(Target, {Message.Create(Target.Handle, &H100, CType(Key And Keys.KeyCode, IntPtr), IntPtr.Zero), Key})
+    End Sub
+
+    ' F10 (Totaux) typed in a text box of the window fires no grid's item (Mono fires the window's first menu item that holds the key).
+    <Fact>
+    Public Sub ShortcutKey_OnAnotherControlLeavesTheGrids()
+        Dim Second As Polymorphe = TwoScreens()
+        Dim Box As New TextBox With {.Dock = DockStyle.Top}
+        Frm.Controls.Add(Box)
+        Press(Box, Keys.F10)
         Assert.False(Pol.Gr.ViewTotal)
+        Assert.False(Second.Gr.ViewTotal)
+    End Sub
+
+    ' Ctrl+V typed (xdotool, in the dialog loop that pre-processes keys) in an open cell editor pastes the clipboard's text there.
+    <Fact>
+    Public Sub CtrlV_InTheCellEditorPastesItsText()
+        Build("<column field=""{UTILISATEUR}"" /><column field=""{MESSAGE}"" />")
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+        GlobalPolymorphe.EditCell(Pol.Gr, "")
+        Clipboard.SetText("Coucou")
+        Dim Pasted As String = Nothing
+        Dim Steps As New Queue(Of Action)({Sub() Xdotool("mousemove --sync {0} {1} click 1", Pol.Gr.Txt.PointToScreen(New Drawing.Point(Pol.Gr.Txt.Width - 2, 2))),
+                                           Sub() Xdotool("key ctrl+v", Nothing),
+                                           Sub() Pasted = Pol.Gr.Txt.Text, Sub() Frm.DialogResult = DialogResult.OK})
+        Using Tm As New Timer With {.Interval = 300, .Enabled = True}
+            AddHandler Tm.Tick, Sub() Steps.Dequeue()()
+            Frm.Hide()
+            Frm.ShowDialog()
+        End Using
+        Assert.Equal("Coucou", Pasted)
+    End Sub
+
+    Private Shared Sub Xdotool(Args As String, At As Drawing.Point)
+        Process.Start("xdotool", String.Format(Args, At.X, At.Y)).WaitForExit()
     End Sub
 
     <Fact>
