@@ -35,13 +35,7 @@ Namespace Appli
                 If SqlNode Is Nothing OrElse SqlNode.InnerText.Trim = "" Then Return "ERR: l'état " & Id & " n'a pas de requête."
                 Dim Sql As String = Polymorphe.PolymorpheFunctions.ReplaceFields(SqlNode.InnerText, Nothing, RDatas)
                 Dim Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "FILTER"), Nothing, RDatas)
-                If Filter.Trim <> "" Then
-                    Dim iOrder As Integer = Sql.LastIndexOf("ORDER BY", StringComparison.OrdinalIgnoreCase)
-                    Dim Order As String = If(iOrder > 0, Sql.Substring(iOrder), "")
-                    If iOrder > 0 Then Sql = Sql.Substring(0, iOrder)
-                    Sql = "SELECT * FROM (" & Sql & ") PR_DATA WHERE " & Filter & " " & Order
-                End If
-                Dim Dt As DataTable = Pold.GetDataQuery(Sql, "", False, False, True, Nothing, 30000, False, False)
+                Dim Dt As DataTable = GetData(Pold, Sql, Filter)
                 If Dt Is Nothing OrElse Dt.Rows.Count = 0 Then Return "NoData"
                 Dim Title As String = CType(Doc.SelectSingleNode("polyreport/params"), XmlElement)?.GetAttribute("title")
                 If String.IsNullOrEmpty(Title) Then Title = Id
@@ -54,7 +48,7 @@ Namespace Appli
                 Dim Dir As String = IO.Path.Combine(Application.StartupPath, "Temp")
                 IO.Directory.CreateDirectory(Dir)
                 Dim FileName As String = IO.Path.Combine(Dir, IO.Path.GetFileNameWithoutExtension(Name) & ".html")
-                Dim Report As New ReportLayout(Doc, Dt)
+                Dim Report As New ReportLayout(Doc, Dt, Id, RDatas)
                 IO.File.WriteAllText(FileName, Report.GetHtml(Title), Encoding.UTF8)
                 Select Case Value(DrReport, "TYPE").ToLower
                     Case "envoi par mail"
@@ -76,32 +70,47 @@ Namespace Appli
             End Try
         End Function
 
+        ' The report's query with the action's (or the sub-report's) filter, its ORDER BY kept last.
+        Private Shared Function GetData(Pold As PolyData, Sql As String, Filter As String) As DataTable
+            If Filter.Trim <> "" Then
+                Dim iOrder As Integer = Sql.LastIndexOf("ORDER BY", StringComparison.OrdinalIgnoreCase)
+                Dim Order As String = If(iOrder > 0, Sql.Substring(iOrder), "")
+                If iOrder > 0 Then Sql = Sql.Substring(0, iOrder)
+                Sql = "SELECT * FROM (" & Sql & ") PR_DATA WHERE " & Filter & " " & Order
+            End If
+            Return Pold.GetDataQuery(Sql, "", False, False, True, Nothing, 30000, False, False)
+        End Function
+
         ''' <summary>
         ''' The report laid out in pages (mm) as designed: page header and footer on each page, the groups of
         ''' polyreport (headers, nested group or details per row, footers) over the rows sorted by group.
         ''' </summary>
         Private Class ReportLayout
             Private Class Box
-                Public Elt As XmlElement, X, Y, W, H As Single, Text As String
+                Public Elt As XmlElement, X, Y, W, H As Single, Text As String, Img As Image
             End Class
 
             Private ReadOnly Pages As New List(Of List(Of Box))
-            Private ReadOnly Doc As XmlDocument, Dt As DataTable
+            Private ReadOnly Doc As XmlDocument, Dt As DataTable, Id As String, RDatas As List(Of DataRow)
             Private ReadOnly PageW, PageH, MLeft, MTop, MBottom, FooterH As Single
-            Private Y As Single, LastRow As DataRow
+            Private Y, Dx As Single, LastRow As DataRow
             Private Shared ReadOnly Inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
 
-            Public Sub New(Doc As XmlDocument, Dt As DataTable)
-                Me.Doc = Doc
+            Public Sub New(Doc As XmlDocument, Dt As DataTable, Id As String, RDatas As List(Of DataRow))
+                Me.Doc = Doc : Me.Id = Id : Me.RDatas = RDatas
                 Dim Page As XmlElement = Doc.SelectSingleNode("polyreport/params/printersetting/page"), Marge As XmlElement = Doc.SelectSingleNode("polyreport/params/printersetting/marge")
                 PageW = Mm(Page, "width", 210) : PageH = Mm(Page, "height", 297) : MLeft = Mm(Marge, "left", 10) : MTop = Mm(Marge, "top", 10) : MBottom = Mm(Marge, "bottom", 10)
                 FooterH = Doc.SelectNodes("polyreport/pagefooter").Cast(Of XmlElement).Sum(Function(s) Mm(s, "height"))
-                Dim Sort As String = String.Join(",", Doc.SelectNodes("//group").Cast(Of XmlElement).Select(Function(g) g.GetAttribute("fieldname") & If(g.GetAttribute("sort").ToLower = "desc", " DESC", "")))
-                If Sort <> "" Then Dt.DefaultView.Sort = Sort : Dt = Dt.DefaultView.ToTable
-                Me.Dt = Dt
-                Render(Doc.DocumentElement, Dt.Rows.Cast(Of DataRow).ToList)
+                Me.Dt = Sorted(Doc, Dt)
+                Render(Doc.DocumentElement, Me.Dt.Rows.Cast(Of DataRow).ToList)
                 EndPage()
             End Sub
+
+            Private Shared Function Sorted(Doc As XmlDocument, Dt As DataTable) As DataTable
+                Dim Sort As String = String.Join(",", Doc.SelectNodes("//group").Cast(Of XmlElement).Select(Function(g) g.GetAttribute("fieldname") & If(g.GetAttribute("sort").ToLower = "desc", " DESC", "")))
+                If Sort <> "" Then Dt.DefaultView.Sort = Sort : Dt = Dt.DefaultView.ToTable
+                Return Dt
+            End Function
 
             Private Shared Function Mm(E As XmlElement, A As String, Optional D As Single = 0) As Single
                 Dim V As Single
@@ -133,21 +142,68 @@ Namespace Appli
                 LastRow = Dr
             End Sub
 
+            ' The section's elements at its top; then its sub-reports and polygrids, each from that top, the section growing with their rows.
             Private Sub Add(S As XmlElement, Dr As DataRow, Rows As List(Of DataRow), GroupField As String)
-                For Each E As XmlElement In S.ChildNodes.OfType(Of XmlElement)
-                    Pages.Last.Add(New Box With {.Elt = E, .X = MLeft + Mm(E, "left"), .Y = Y + Mm(E, "top"), .W = Mm(E, "width"), .H = Mm(E, "height"),
-                                   .Text = If(E.Name = "cell", Eval(E, Dr, Rows, GroupField), "")})
+                Dim Top As Single = Y, Bottom As Single = Y + Mm(S, "height"), Page As List(Of Box) = Pages.Last
+                For Each E As XmlElement In S.ChildNodes.OfType(Of XmlElement).OrderBy(Function(x) {"subreport", "polygrid"}.Contains(x.Name))
+                    If {"subreport", "polygrid"}.Contains(E.Name) Then
+                        If Pages.Last Is Page Then Y = Top
+                        If E.Name = "subreport" Then SubReport(E, Dr) Else Grid(E, Dr)
+                        Bottom = If(Pages.Last Is Page, Math.Max(Bottom, Y), Y)
+                        Continue For
+                    End If
+                    Dim B As New Box With {.Elt = E, .X = MLeft + Dx + Mm(E, "left"), .Y = Top + Mm(E, "top"), .W = Mm(E, "width"), .H = Mm(E, "height"),
+                                   .Text = If(E.Name = "cell", Eval(E, Dr, Rows, GroupField), "")}
+                    If {"image", "chart", "drawing"}.Contains(E.Name) OrElse E.GetAttribute("qrcode") = "true" Then B.Img = General.GetReportImage(Id, E, Dr, B.Text, B.W, B.H) : B.Text = If(B.Img Is Nothing, B.Text, "")
+                    Page.Add(B)
                 Next
-                Y += Mm(S, "height")
+                Y = Bottom
+            End Sub
+
+            ' A sub-report (as LoadSubReport21): the rows of report reportname whose linkchild is the parent row's linkparent, and its filter, laid out here.
+            Private Sub SubReport(E As XmlElement, Dr As DataRow)
+                Dim Sr As New XmlDocument, Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(E.GetAttribute("filter"), Dr, Nothing)
+                Sr.LoadXml(CStr(General.Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = @p0", False, False, 30000, {E.GetAttribute("reportname")})))
+                If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = '" & Dr(E.GetAttribute("linkparent")).ToString.Replace("'", "''") & "'" & If(Filter = "", "", " AND " & Filter)
+                Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter)
+                If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Return
+                Y += Mm(E, "top") : Dx += Mm(E, "left")
+                Render(Sr.DocumentElement, Sorted(Sr, Rows).Rows.Cast(Of DataRow).ToList)
+                Dx -= Mm(E, "left")
+            End Sub
+
+            ' A polygrid (as LoadPg): the rows of its SQL in a bordered table, under its column titles unless polygrid_header_hidden, over the sums of its number columns with polygrid_total.
+            Private Sub Grid(E As XmlElement, Dr As DataRow)
+                Dim G As DataTable = General.Pold.GetDataQuery(Polymorphe.PolymorpheFunctions.ReplaceFields(XmlUtilities.GetValidXml(E.InnerXml), Dr, RDatas), "", False, False, True, Nothing, 30000, False, False)
+                If G Is Nothing OrElse G.Rows.Count = 0 Then Return
+                Dim Cols As List(Of DataColumn) = G.Columns.Cast(Of DataColumn).ToList, Rows As List(Of DataRow) = G.Rows.Cast(Of DataRow).ToList
+                Y += Mm(E, "top")
+                If E.GetAttribute("polygrid_header_hidden") <> "true" Then GridLine(E, Cols.Select(Function(c) c.ColumnName).ToList, Nothing, Nothing)
+                Rows.ForEach(Sub(r) GridLine(E, Cols.Select(Function(c) "{" & c.ColumnName & "}").ToList, r, Nothing))
+                If E.GetAttribute("polygrid_total") = "true" Then GridLine(E, Cols.Select(Function(c) If(PolyData.DataColumnIsNumeric(c), "=sum({" & c.ColumnName & "})", "")).ToList, Nothing, Rows)
+            End Sub
+
+            Private Sub GridLine(E As XmlElement, Texts As List(Of String), Dr As DataRow, Rows As List(Of DataRow))
+                If Y + 5 > PageH - MBottom - FooterH Then NewPage(LastRow)
+                For i = 0 To Texts.Count - 1
+                    Dim C As XmlElement = E.OwnerDocument.CreateElement("cell")
+                    C.InnerText = Texts(i)
+                    For Each S In {"left", "top", "right", "bottom"} : C.SetAttribute("border-" & S, "solid;1;black") : Next
+                    Pages.Last.Add(New Box With {.Elt = C, .X = MLeft + Dx + Mm(E, "left") + i * Mm(E, "width") / Texts.Count, .Y = Y, .W = Mm(E, "width") / Texts.Count, .H = 5, .Text = Eval(C, Dr, Rows, "")})
+                Next
+                Y += 5
             End Sub
 
             Private Sub NewPage(Dr As DataRow)
+                Dim D As Single = Dx
+                Dx = 0
                 If Pages.Count > 0 Then EndPage()
                 Pages.Add(New List(Of Box))
                 Y = MTop
                 For Each S As XmlElement In Doc.SelectNodes("polyreport/pageheader")
                     Add(S, Dr, Nothing, "")
                 Next
+                Dx = D
             End Sub
 
             Private Sub EndPage()
@@ -205,17 +261,19 @@ Namespace Appli
                     For Each B In P
                         Dim Css As String = String.Join("", {"font-family", "font-size", "font-weight", "font-style", "text-align"}.Where(Function(a) B.Elt.GetAttribute(a) <> "").Select(Function(a) a & ":" & B.Elt.GetAttribute(a).TrimEnd("*"c) & If(a = "font-size", "pt", "") & ";")) &
                             String.Join("", Borders(B).Select(Function(d) String.Format("border-{0}:{1}px {2} {3};", d(0), If(d(2) = "", "1", d(2)), d(1), If(d(3) = "", "black", d(3)))))
-                        Sb.Append(String.Format(Inv, "<div style=""left:{0}mm;top:{1}mm;width:{2}mm;height:{3}mm;{4}"">{5}</div>", B.X, B.Y, B.W, B.H, Css, Enc(GetText(B))))
+                        Sb.Append(String.Format(Inv, "<div style=""left:{0}mm;top:{1}mm;width:{2}mm;height:{3}mm;{4}"">{5}</div>", B.X, B.Y, B.W, B.H, Css,
+                            If(B.Img Is Nothing, Enc(GetText(B)), "<img style=""width:100%;height:100%"" src=""data:image/png;base64," & Convert.ToBase64String(Png(B.Img)) & """>")))
                     Next
                     Sb.Append("</div>")
                 Next
                 Return Sb.Append("</body></html>").ToString
             End Function
 
-            ' Each box of the page through Text(box, text, font, alignment) and Line(x1, y1, x2, y2, width), in mm.
-            Private Sub Draw(Page As Integer, Text As Action(Of Box, String, Font, StringAlignment), Line As Action(Of Single, Single, Single, Single, Single))
+            ' Each box of the page through Text(box, text, font, alignment), Line(x1, y1, x2, y2, width) and Picture(box), in mm.
+            Private Sub Draw(Page As Integer, Text As Action(Of Box, String, Font, StringAlignment), Line As Action(Of Single, Single, Single, Single, Single), Picture As Action(Of Box))
                 For Each B In Pages(Page)
                     Dim E As XmlElement = B.Elt
+                    If B.Img IsNot Nothing Then Picture(B)
                     Text(B, GetText(B), New Font(If(E.GetAttribute("font-family") = "", "Arial", E.GetAttribute("font-family")), If(Mm(E, "font-size") > 0, Mm(E, "font-size"), 10),
                          If(E.GetAttribute("font-weight").ToLower = "bold", FontStyle.Bold, FontStyle.Regular) Or If(E.GetAttribute("font-style").ToLower = "italic", FontStyle.Italic, FontStyle.Regular)),
                          If(E.GetAttribute("text-align") = "right", StringAlignment.Far, If(E.GetAttribute("text-align") = "center", StringAlignment.Center, StringAlignment.Near)))
@@ -234,7 +292,7 @@ Namespace Appli
                 AddHandler Pd.PrintPage, Sub(s, e)
                                              e.Graphics.PageUnit = GraphicsUnit.Point
                                              Draw(P, Sub(B, T, F, A) e.Graphics.DrawString(T, F, Brushes.Black, New RectangleF(B.X * K, B.Y * K, B.W * K, B.H * K), New StringFormat(StringFormatFlags.NoClip) With {.Alignment = A}),
-                                                  Sub(X1, Y1, X2, Y2, W) e.Graphics.DrawLine(New Pen(Color.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K))
+                                                  Sub(X1, Y1, X2, Y2, W) e.Graphics.DrawLine(New Pen(Color.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K), Sub(B) e.Graphics.DrawImage(B.Img, B.X * K, B.Y * K, B.W * K, B.H * K))
                                              P += 1
                                              e.HasMorePages = P < Pages.Count
                                          End Sub
@@ -251,13 +309,21 @@ Namespace Appli
                         Using G As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(Pg)
                             Draw(p, Sub(B, T, F, A) G.DrawString(T, New PdfSharp.Drawing.XFont(F.Name, F.Size, CType(F.Style, PdfSharp.Drawing.XFontStyleEx)), PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(B.X * K, B.Y * K, B.W * K, B.H * K),
                                                     If(A = StringAlignment.Far, PdfSharp.Drawing.XStringFormats.TopRight, If(A = StringAlignment.Center, PdfSharp.Drawing.XStringFormats.TopCenter, PdfSharp.Drawing.XStringFormats.TopLeft))),
-                                 Sub(X1, Y1, X2, Y2, W) G.DrawLine(New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K))
+                                 Sub(X1, Y1, X2, Y2, W) G.DrawLine(New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K),
+                                 Sub(B) G.DrawImage(PdfSharp.Drawing.XImage.FromStream(New IO.MemoryStream(Png(B.Img))), B.X * K, B.Y * K, B.W * K, B.H * K))
                         End Using
                     Next
                     If IO.Path.GetDirectoryName(FileName) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FileName))
                     Pdf.Save(FileName)
                 End Using
             End Sub
+
+            Private Shared Function Png(Img As Image) As Byte()
+                Using Ms As New IO.MemoryStream
+                    Img.Save(Ms, Imaging.ImageFormat.Png)
+                    Return Ms.ToArray
+                End Using
+            End Function
         End Class
 
         Private Shared Function LoadTable(Dt As DataTable, Datas As String) As DataTable

@@ -264,6 +264,25 @@ Partial Public Class PolyReportBuild
 
     End Function
 
+    ''' <summary>
+    ''' The default engine's picture of an element of report Id (General.ReportImageEvent) for the row Dr, W × H mm, drawn by this engine's preview code.
+    ''' </summary>
+    Friend Shared Sub GetReportImage(Id As String, Elt As XmlElement, Dr As DataRow, Value As String, W As Single, H As Single, ByRef Img As Image)
+        Dim B As New PolyReportBuild(Nothing, Id, Nothing, "", True) With {._Create = False}
+        B.PrMain.Datas = Dr.Table
+        B.PrMain.DrPrint = Dr
+        Dim Px As New Size(CInt(W * B._Zoom), CInt(H * B._Zoom))
+        Select Case Elt.Name
+            Case "image" : Img = B.GetImageFromElement(Elt, B.PrMain)
+            Case "chart" : Img = B.GetChart(B.PrMain, Elt, Px.Width, Px.Height)
+            Case "cell" : Img = B.GetQrCode(If(Value = "", "www.editeur-logiciel.example", Value), Px.Width, Px.Height)
+            Case "drawing"
+                If B.LoadDrawing(Elt, B.PrMain).Width = 0 Then Exit Sub
+                Img = New Bitmap(Px.Width, Px.Height)
+                B.PaintDrawing(B.Dt.Rows(B.Dt.Rows.Count - 1)("VALUE"), New RectangleF(0, 0, Px.Width, Px.Height), Graphics.FromImage(Img), 0)
+        End Select
+    End Sub
+
     Private Sub PolyReportBuild_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         Try
             Dt.Rows.Clear()

@@ -33,6 +33,10 @@ Partial Public Class Polymorphes
     Public IsNewReport As Boolean = True
     Private BtnShared As Boolean = True
 
+    Shared Sub New()
+        AddHandler General.ReportImageEvent, AddressOf PolyReportBuild.GetReportImage
+    End Sub
+
     Public Sub New()
         InitializeComponent()
         Sp.Panel2Collapsed = True

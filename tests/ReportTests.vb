@@ -236,6 +236,39 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub DefaultEngineLaysTheSubReportRowsOfEachParentRowUnderIt()
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('O''B', 5)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{CL}/{M}</cell></detail></details></polyreport>')", False, 0)
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""R2"" linkparent=""CLIENT"" linkchild=""CL"" />").Replace("height=""60""", "height=""6""").Replace("'", "''") & "' WHERE ID = 'R1'", False, 0)
+        Dim Cells = Text.RegularExpressions.Regex.Matches(Net.WebUtility.HtmlDecode(IO.File.ReadAllText(RunNewEngine("apercu"))), "top:([\d.]+)mm;[^>]*>([^<]+)</div>").Cast(Of Text.RegularExpressions.Match).ToDictionary(Function(m) m.Groups(2).Value, Function(m) CSng(m.Groups(1).Value))
+        Assert.Equal("A/10.00|A/15.00|A/20.00|B/7.00|B/3.00|O'B/5.00", String.Join("|", Cells.Keys.Where(Function(k) k.Contains("/"))))
+        Assert.True(Cells("10.00") >= Cells("A/20.00") + 5 And Cells("B") >= Cells("10.00") + 18, String.Join(" ", Cells))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEngineImageElementShowsTheFieldPictureInPreviewAndPdf()
+        Db.Pd.ExecuteQuery("CREATE TABLE PHOTO (CLIENT VARCHAR(20), IMG VARBINARY(MAX))", False, 0)
+        For Each C In {"A", "B"}
+            Using Bmp As New Drawing.Bitmap(20, 8), Ms As New IO.MemoryStream
+                Drawing.Graphics.FromImage(Bmp).Clear(Drawing.Color.Red)
+                Bmp.Save(Ms, Drawing.Imaging.ImageFormat.Png)
+                Db.Pd.ExecuteQuery("INSERT INTO PHOTO VALUES (@p0, @p1)", False, 0, {C, Ms.ToArray})
+            End Using
+        Next
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("FROM VENTE", "FROM VENTE JOIN PHOTO ON PHOTO.CLIENT = VENTE.CLIENT").Replace("CLIENT, MONTANT", "VENTE.CLIENT, MONTANT, IMG").Replace("</cell></header>", "</cell><image left=""100"" top=""0"" width=""20"" height=""8"">{IMG}</image></header>") & "' WHERE ID = 'R1'", False, 0)
+        Dim Img = Text.RegularExpressions.Regex.Match(IO.File.ReadAllText(RunNewEngine("apercu")), "<img [^>]*src=""data:image/png;base64,([^""]+)""")
+        Using Bmp As New Drawing.Bitmap(New IO.MemoryStream(Convert.FromBase64String(Img.Groups(1).Value)))
+            Assert.Equal(Drawing.Color.Red.ToArgb, Bmp.GetPixel(Bmp.Width \ 2, Bmp.Height \ 2).ToArgb)
+        End Using
+        Dim F As String = IO.Path.Combine(Db.Folder, "image.pdf")
+        RunNewEngine("export pdf", F)
+        Process.Start(New ProcessStartInfo("pdftoppm", "-r 72 -png -singlefile """ & F & """ """ & F & """") With {.UseShellExecute = False}).WaitForExit()
+        Using Page As New Drawing.Bitmap(F & ".png")
+            Assert.Equal(Drawing.Color.Red.ToArgb, Page.GetPixel(CInt(120 * 72 / 25.4), CInt(24 * 72 / 25.4)).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DefaultEngineExportsThePdfWhereAsked()
         Dim F As String = IO.Path.Combine(Db.Folder, "out", "ventes.pdf")
         Assert.Equal(F, RunNewEngine("export pdf", F))
