@@ -174,6 +174,7 @@ Namespace Appli
                         If Dr Is Nothing OrElse Not Dr.Table.Columns.Contains(N) Then Return f.Value
                         Dim V As Object = Dr(N)
                         If IsDBNull(V) Then Return ""
+                        If Text.StartsWith("=") AndAlso PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return CDec(V).ToString(Inv)
                         If PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return Format(CDec(V), If(Ft = "", General.GetStandardFormatDecimal(Dr.Table, N), Ft))
                         If TypeOf V Is Date Then Return CDate(V).ToString(If(Ft = "", "dd/MM/yyyy", Ft))
                         Return V.ToString

@@ -97,7 +97,7 @@ Partial Public Class PolyReportBuild
             ' Single quotes in the parent value are doubled so the filter expression stays valid.
             ' Any exception while building the filter skips the sub-report.
             If Elt.GetAttribute("linkparent") <> "" Then Filter = Elt.GetAttribute("linkchild") & " = '" & PrParent.DrPrint(Elt.GetAttribute("linkparent")).ToString.Replace("'", "''") & "'"
-            If Elt.GetAttribute("filter") <> "" Then Filter += If(Filter = "", "", " AND ") + ReplaceAccodanceReport21(Elt, Elt.GetAttribute("filter"), PrParent, PrParent.DrPrint, False, True, False)
+            If Elt.GetAttribute("filter") <> "" Then Filter += If(Filter = "", "", " AND ") + ReplaceAccodanceReport21(Elt, Elt.GetAttribute("filter"), PrParent, PrParent.DrPrint, False, True, True)
         Catch
             Return 0
         End Try

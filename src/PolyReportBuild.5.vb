@@ -141,7 +141,7 @@ Partial Public Class PolyReportBuild
                         If IsDBNull(Dr(FieldName)) And NothingIfNullValue Then
                             NewValue = ""
                         Else
-                            NewValue = SetFormat(FieldName, Isnull(Dr(FieldName), 0).ToString, Result, Pr)
+                            NewValue = If(WithoutFormat, Convert.ToString(Isnull(Dr(FieldName), 0), Globalization.CultureInfo.InvariantCulture), SetFormat(FieldName, Isnull(Dr(FieldName), 0).ToString, Result, Pr))
                         End If
                     Else
                         NewValue = SetFormat(FieldName, Isnull(Dr(FieldName), "").ToString, Result, Pr)

@@ -162,7 +162,7 @@ Partial Public Class PolyReportBuild
                         BooleanValue = True
                     End If
                 End If
-                Value = ReplaceAccodanceReport21(Elt, Value, PR, PR.DrPrint, True, False, False)
+                Value = ReplaceAccodanceReport21(Elt, Value, PR, PR.DrPrint, True, False, IsFormula)
                 If IsFormula Then
                     Value = GlobalFunctions.CompileFunction(Value.Substring(1))
                     If IsNumeric(Value) Then

@@ -84,6 +84,13 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub FormulaAndSubReportFilterTakeValuesOfAThousandOrMore()
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{CL}</cell></detail></details></polyreport>')", False, 0)
+        Assert.Matches("detail:2\D501\.50\|1:detail:\|1:detail:C\|", PreviewOf(ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 2 AS QTE").Replace("height=""60""", "height=""6""").Replace("</cell></detail>", "</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" format=""#,##0.00"">={QTE}*{MONTANT}</cell><subreport left=""70"" top=""0"" width=""30"" height=""5"" reportname=""R2"" filter=""M = {MONTANT}"" /></detail>")))
+    End Sub
+
+    <Fact>
     Public Sub RtfCellTextIsDrawnOnThePage()
         PreviewOf(ReportXml.Replace(">Ventes<", ">{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0\fs40 WWWWWWWW\par}<"))
         Dim B As New DesignBuild(False)
@@ -226,10 +233,10 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
-        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 12.5)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
         Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 10 AS QTE").Replace("</cell></detail>", "</cell><cell left=""50"" top=""0"" width=""30"" height=""5"">={QTE}*{MONTANT}</cell></detail>") & "' WHERE ID = 'R1'", False, 0)
         Dim Html As String = IO.File.ReadAllText(RunNewEngine("apercu"))
-        Assert.Matches(">12.50</div><div[^>]*>125</div>", Html)
+        Assert.Matches(">1[^<]+250.75</div><div[^>]*>12507.5</div>", Html)
         Assert.Matches(">A</div>.*>10.00</div>.*>15.00</div>.*>20.00</div>.*>45</div>.*>B</div>.*>7.00</div>", Html)
         Assert.Contains(">10</div>", Html)
         Assert.Contains(">Ventes</div>", Html)
