@@ -21,7 +21,7 @@ Namespace Appli
 
         ''' <summary>
         ''' Runs the report DrReport("ID") (table POLYREPORT, params/sql) with FILTER and the {FIELD} of RDatas.
-        ''' Returns "NoData", "ERR: …", "OK …" when mailed, else the HTML document for the preview.
+        ''' Returns "NoData", "ERR: …", "OK …" when mailed, else the HTML document for the preview (its PDF beside it).
         ''' </summary>
         Public Function PolyReport(Smtp As SmtpImapConnect, DrReport As DataRow, RDatas As List(Of DataRow)) As String
             Try
@@ -70,6 +70,7 @@ Namespace Appli
                         Report.SavePdf(PdfName)
                         Return PdfName
                 End Select
+                Report.SavePdf(IO.Path.ChangeExtension(FileName, ".pdf"))
                 Return FileName
             Catch ex As Exception
                 Return "ERR: " & ex.Message

@@ -108,7 +108,8 @@ Namespace Web
         Public Sub SendMail(Smtp As SmtpImapConnect, MailTo As String, Subject As String, Body As String, AttachFiles As String(), CC As String, CCI As String,
                             DeliveryReport As Boolean, ReadReceipt As Boolean, Importance As String, IsHtml As Boolean, NoMessage As Boolean)
             Try
-                Using M As New MailMessage
+                ' Mono's MailMessage.Dispose leaves the attachment files open: the attachments are disposed with it.
+                Using M As New MailMessage, Files As AttachmentCollection = M.Attachments
                     M.From = New MailAddress(If(Smtp.From <> "", Smtp.From, Smtp.User))
                     AddAddresses(M.To, MailTo)
                     AddAddresses(M.CC, CC)

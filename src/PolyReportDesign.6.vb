@@ -193,7 +193,7 @@ Printmethod:
     Public Sub SendMail()
         If DrParam Is Nothing Then Exit Sub
         ' The main file goes in slot 0, because the overload below renames only Attachments(0).
-        Dim aAttachment() As String = New String() {FileName}
+        Dim aAttachment() As String = New String() {IO.Path.ChangeExtension(FileName, ".pdf")}
         aAttachment = GetFilesAssociatesDocs(CallPolymorphe, aAttachment, DrParam, "DOC")
         aAttachment = GetFilesAssociatesDocs(CallPolymorphe, aAttachment, DrParam, "ATTACH")
         Dim Subject As String = CompileFunction(ReplaceAccodance(Pols.CurrentPol, Pols.CurrentDatarow, Isnull(DrParam("SUBJECT"), "")))
@@ -216,8 +216,7 @@ Printmethod:
     End Sub
     Public Sub AddMail(SQLTrace As String)
         If DrParam Is Nothing Then Exit Sub
-        ' When PDFNAME is null, "export.pdf" is used.
-        Dim NewFileName As String = GetFilename(Isnull(DrParam("PDFNAME"), "export.pdf"))
+        Dim NewFileName As String = GetFilename(IO.Path.ChangeExtension(FileName, ".pdf"))
         GlobalFunctions.AddMail(New String() {NewFileName})
         Trace(SQLTrace, NewFileName)
     End Sub

@@ -222,12 +222,13 @@ Public Class ReportTests
         Return P.StandardOutput.ReadToEnd
     End Function
 
-    Private Function RunNewEngine(Type As String, Optional PdfName As String = "") As String
+    Private Function RunNewEngine(Type As String, Optional PdfName As String = "", Optional ByRef Params As DataRow = Nothing) As String
         Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
         P.Rows.Add(P.NewRow)
         P.Rows(0)("ID") = "R1"
         P.Rows(0)("TYPE") = Type
         P.Rows(0)("PDFNAME") = PdfName
+        Params = P.Rows(0)
         Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(Nothing, P.Rows(0), Nothing)
     End Function
 
@@ -264,6 +265,26 @@ Public Class ReportTests
         Dim Printed As String = IO.Path.Combine(Db.Folder, "preview.pdf")
         PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Printed)
         Assert.Contains("Ventes", PdfText(Printed))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEnginePreviewMailsTheReportAsPdf()
+        Dim Listener As New SmtpListener
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & Listener.Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Dim Params As DataRow = Nothing
+        Dim Preview As String = RunNewEngine("apercu", "", Params)
+        Params("EMAIL") = "client@exemple.fr"
+        Params("DIRECTSEND") = True
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
+            D.LoadData("R1", "", Preview, Nothing, Params, "")
+            D.PolyMenu("__polyreport__send")
+        End Using
+        Dim Mail As String = Listener.Mail()
+        Assert.Contains("filename=R1.pdf", Mail)
+        Assert.Contains("JVBERi0", Mail)
     End Sub
 
     <Fact>
