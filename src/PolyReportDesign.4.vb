@@ -404,6 +404,7 @@ Partial Public Class PolyReportDesign
     End Sub
 
     Private Sub Btn_ClosePreview_Click(sender As Object, e As EventArgs) Handles Btn_ClosePreview.Click
+        Dim ClosedPrb As PolyReportBuild = Prb
         If Wb IsNot Nothing Then
             Appli.App.SetConfigElement("WebView2_ZoomFactor", Wb.ZoomFactor)
         End If
@@ -420,8 +421,8 @@ Partial Public Class PolyReportDesign
             GlobalFunctions.Pols.ViewOrNotSecondPanel(False)
         End If
         CloseWb(Wb)
-        If Prb IsNot Nothing Then
-            Prb.Dispose()
+        If ClosedPrb IsNot Nothing Then
+            ClosedPrb.Dispose()
         End If
 
     End Sub

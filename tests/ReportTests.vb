@@ -27,6 +27,7 @@ Public Class ReportTests
         ' The main window's status labels and Polymorphes.
         GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
         GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
+        GlobalFunctions.StProgress = New Windows.Forms.ToolStripProgressBar
         If Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
     End Sub
 
@@ -285,6 +286,22 @@ Public Class ReportTests
         Dim Mail As String = Listener.Mail()
         Assert.Contains("filename=R1.pdf", Mail)
         Assert.Contains("JVBERi0", Mail)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingAPreviewWithItsButtonRaisesNothing()
+        Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
+        P.Rows.Add(P.NewRow)
+        P.Rows(0)("ID") = "R1"
+        P.Rows(0)("TYPE") = "apercu"
+        Dim Dr As DataRow = SQPZFunctions.Appli.TablesDefinition.GetActionListDatatable.NewRow
+        Dr("PARAMETERS") = GetStringWithDatatable(P, "¦", "¶")
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" />")
+        Pols.ActionPolyReport(Dr, "", Doc.DocumentElement, 0)
+        Dim D As PolyReportDesign = Pols.PTab.CurrentPTab.CurrentObject
+        D.Btn_ClosePreview.PerformClick()
+        Assert.True(D.IsDisposed)
     End Sub
 
     <Fact>
