@@ -78,7 +78,7 @@ Namespace PolyReport
         End Function
 
         Public Shared Function Capture(Ps As PrinterSettings) As PrinterSnapshot
-            Return New PrinterSnapshot With {.PrinterName = Ps.PrinterName, .Copies = Ps.Copies, .Collate = Ps.Collate, .Duplex = Ps.Duplex,
+            Return New PrinterSnapshot With {.PrinterName = Ps.PrinterName, .Copies = Ps.Copies, .Collate = Ps.Collate, .Duplex = If([Enum].IsDefined(GetType(Duplex), Ps.Duplex), Ps.Duplex, Duplex.Default),
                 .Landscape = Ps.DefaultPageSettings.Landscape, .PaperName = If(Ps.DefaultPageSettings.PaperSize?.PaperName, ""),
                 .PaperSourceName = If(Ps.DefaultPageSettings.PaperSource?.SourceName, "")}
         End Function

@@ -305,6 +305,37 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub PrinterOfTheReportIsSavedAndReadBack()
+        Dim Boxes As New List(Of String)
+        Dim Children As Func(Of Windows.Forms.Control, IEnumerable(Of Windows.Forms.Control)) = Nothing
+        Children = Function(C) C.Controls.Cast(Of Windows.Forms.Control).SelectMany(Function(x) {x}.Concat(Children(x)))
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}, T As New Windows.Forms.Timer With {.Interval = 200}
+            ' The print dialog is given 3 copies and OK; any other box (an error) is noted and closed.
+            AddHandler T.Tick, Sub()
+                                   For Each F In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal).ToList
+                                       If TypeOf F Is PolyMsg Then
+                                           Boxes.Add(String.Join(" ", Children(F).Select(Function(c) c.Text)))
+                                           F.DialogResult = Windows.Forms.DialogResult.Cancel
+                                       Else
+                                           Children(F).OfType(Of Windows.Forms.NumericUpDown).First.Value = 3
+                                           F.AcceptButton.PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+            T.Start()
+            D.LoadData("R1", "", RunNewEngine("apercu"), Nothing, Nothing, "")
+            D.PolyMenu("__polyreport__parameter")
+        End Using
+        Dim Read As Drawing.Printing.PrinterSettings = SQPZFunctions.PolyReport.PrinterSettingsSerializer.GetMyPrinterSettings("R1-0")
+        SQPZFunctions.Appli.App.SetConfigElement(SQPZFunctions.PolyReport.PDF.GetStringIdPrint("R1-0"), "")
+        Assert.Empty(Boxes)
+        Assert.Equal(3, Read.Copies)
+        Assert.Equal(New Drawing.Printing.PrinterSettings().PrinterName, Read.PrinterName)
+    End Sub
+
+    <Fact>
     Public Sub PrintGraphActionOpensThePrintOfTheGraph()
         Dim Dialogs As New List(Of String)
         Using P As New Polymorphes, T As New Windows.Forms.Timer With {.Interval = 200}
