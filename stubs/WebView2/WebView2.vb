@@ -47,12 +47,12 @@ Namespace Microsoft.Web.WebView2.WinForms
         End Sub
 
         ''' <summary>
-        ''' Text of the page as shown: markup, scripts and styles dropped, entities decoded.
+        ''' Text of the page as shown: the head, markup, scripts and styles dropped, entities decoded.
         ''' </summary>
         Public ReadOnly Property PageText As String
             Get
                 If CoreWebView2 Is Nothing Then Return ""
-                Dim S As String = Regex.Replace(CoreWebView2.Html, "<(script|style)[^>]*>.*?</\1>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+                Dim S As String = Regex.Replace(CoreWebView2.Html, "<(head|script|style)\b[^>]*>.*?</\1>", "", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
                 S = Regex.Replace(S, "<br\s*/?>|</p>|</div>|</tr>|</h\d>", vbCrLf, RegexOptions.IgnoreCase)
                 S = Regex.Replace(S, "<[^>]+>", "")
                 Return Net.WebUtility.HtmlDecode(S).Trim
