@@ -21,7 +21,7 @@ Namespace Appli
 
         ''' <summary>
         ''' Runs the report DrReport("ID") (table POLYREPORT, params/sql) with FILTER and the {FIELD} of RDatas.
-        ''' Returns "NoData", "ERR: …", "OK …" when mailed, else the HTML document for the preview.
+        ''' Returns "NoData", "ERR: …", "OK …" when mailed, else the HTML document for the preview (its PDF beside it).
         ''' </summary>
         Public Function PolyReport(Smtp As SmtpImapConnect, DrReport As DataRow, RDatas As List(Of DataRow)) As String
             Try
@@ -64,6 +64,7 @@ Namespace Appli
                         Report.SavePdf(PdfName)
                         Return PdfName
                 End Select
+                Report.SavePdf(IO.Path.ChangeExtension(FileName, ".pdf"))
                 Return FileName
             Catch ex As Exception
                 Return "ERR: " & ex.Message
@@ -230,6 +231,7 @@ Namespace Appli
                         If Dr Is Nothing OrElse Not Dr.Table.Columns.Contains(N) Then Return f.Value
                         Dim V As Object = Dr(N)
                         If IsDBNull(V) Then Return ""
+                        If Text.StartsWith("=") AndAlso PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return CDec(V).ToString(Inv)
                         If PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return Format(CDec(V), If(Ft = "", General.GetStandardFormatDecimal(Dr.Table, N), Ft))
                         If TypeOf V Is Date Then Return CDate(V).ToString(If(Ft = "", "dd/MM/yyyy", Ft))
                         Return V.ToString

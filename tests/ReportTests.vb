@@ -27,6 +27,7 @@ Public Class ReportTests
         ' The main window's status labels and Polymorphes.
         GlobalFunctions.StInfos = New Windows.Forms.ToolStripStatusLabel
         GlobalFunctions.StOperations = New Windows.Forms.ToolStripStatusLabel
+        GlobalFunctions.StProgress = New Windows.Forms.ToolStripProgressBar
         If Pols Is Nothing Then GlobalFunctions.Pols = New Polymorphes
     End Sub
 
@@ -81,6 +82,13 @@ Public Class ReportTests
         Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{M}</cell></detail></details></polyreport>')", False, 0)
         Assert.Equal("1:pageheader:Ventes|1:header:|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:header:A|1:detail:10.00|1:detail:15.00|1:detail:20.00|1:footer:45|" &
                      "1:header:|1:detail:7.00|1:detail:3.00|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:pagefooter:1", PreviewOf(ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""R2"" linkparent=""CLIENT"" linkchild=""CL"" />").Replace("height=""60""", "height=""6""")))
+    End Sub
+
+    <Fact>
+    Public Sub FormulaAndSubReportFilterTakeValuesOfAThousandOrMore()
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{CL}</cell></detail></details></polyreport>')", False, 0)
+        Assert.Matches("detail:2\D501\.50\|1:detail:\|1:detail:C\|", PreviewOf(ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 2 AS QTE").Replace("height=""60""", "height=""6""").Replace("</cell></detail>", "</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" format=""#,##0.00"">={QTE}*{MONTANT}</cell><subreport left=""70"" top=""0"" width=""30"" height=""5"" reportname=""R2"" filter=""M = {MONTANT}"" /></detail>")))
     End Sub
 
     <Fact>
@@ -215,21 +223,22 @@ Public Class ReportTests
         Return P.StandardOutput.ReadToEnd
     End Function
 
-    Private Function RunNewEngine(Type As String, Optional PdfName As String = "") As String
+    Private Function RunNewEngine(Type As String, Optional PdfName As String = "", Optional ByRef Params As DataRow = Nothing) As String
         Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
         P.Rows.Add(P.NewRow)
         P.Rows(0)("ID") = "R1"
         P.Rows(0)("TYPE") = Type
         P.Rows(0)("PDFNAME") = PdfName
+        Params = P.Rows(0)
         Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(Nothing, P.Rows(0), Nothing)
     End Function
 
     <Fact>
     Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
-        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 12.5)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
         Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 10 AS QTE").Replace("</cell></detail>", "</cell><cell left=""50"" top=""0"" width=""30"" height=""5"">={QTE}*{MONTANT}</cell></detail>") & "' WHERE ID = 'R1'", False, 0)
         Dim Html As String = IO.File.ReadAllText(RunNewEngine("apercu"))
-        Assert.Matches(">12.50</div><div[^>]*>125</div>", Html)
+        Assert.Matches(">1[^<]+250.75</div><div[^>]*>12507.5</div>", Html)
         Assert.Matches(">A</div>.*>10.00</div>.*>15.00</div>.*>20.00</div>.*>45</div>.*>B</div>.*>7.00</div>", Html)
         Assert.Contains(">10</div>", Html)
         Assert.Contains(">Ventes</div>", Html)
@@ -290,6 +299,73 @@ Public Class ReportTests
         Dim Printed As String = IO.Path.Combine(Db.Folder, "preview.pdf")
         PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Printed)
         Assert.Contains("Ventes", PdfText(Printed))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEnginePreviewMailsTheReportAsPdf()
+        Dim Listener As New SmtpListener
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & Listener.Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Dim Params As DataRow = Nothing
+        Dim Preview As String = RunNewEngine("apercu", "", Params)
+        Params("EMAIL") = "client@exemple.fr"
+        Params("DIRECTSEND") = True
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
+            D.LoadData("R1", "", Preview, Nothing, Params, "")
+            D.PolyMenu("__polyreport__send")
+        End Using
+        Dim Mail As String = Listener.Mail()
+        Assert.Contains("filename=R1.pdf", Mail)
+        Assert.Contains("JVBERi0", Mail)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingAPreviewWithItsButtonRaisesNothing()
+        Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
+        P.Rows.Add(P.NewRow)
+        P.Rows(0)("ID") = "R1"
+        P.Rows(0)("TYPE") = "apercu"
+        Dim Dr As DataRow = SQPZFunctions.Appli.TablesDefinition.GetActionListDatatable.NewRow
+        Dr("PARAMETERS") = GetStringWithDatatable(P, "¦", "¶")
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" />")
+        Pols.ActionPolyReport(Dr, "", Doc.DocumentElement, 0)
+        Dim D As PolyReportDesign = Pols.PTab.CurrentPTab.CurrentObject
+        D.Btn_ClosePreview.PerformClick()
+        Assert.True(D.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub PrinterOfTheReportIsSavedAndReadBack()
+        Dim Boxes As New List(Of String)
+        Dim Children As Func(Of Windows.Forms.Control, IEnumerable(Of Windows.Forms.Control)) = Nothing
+        Children = Function(C) C.Controls.Cast(Of Windows.Forms.Control).SelectMany(Function(x) {x}.Concat(Children(x)))
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}, T As New Windows.Forms.Timer With {.Interval = 200}
+            ' The print dialog is given 3 copies and OK; any other box (an error) is noted and closed.
+            AddHandler T.Tick, Sub()
+                                   For Each F In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Modal).ToList
+                                       If TypeOf F Is PolyMsg Then
+                                           Boxes.Add(String.Join(" ", Children(F).Select(Function(c) c.Text)))
+                                           F.DialogResult = Windows.Forms.DialogResult.Cancel
+                                       Else
+                                           Children(F).OfType(Of Windows.Forms.NumericUpDown).First.Value = 3
+                                           F.AcceptButton.PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+            T.Start()
+            D.LoadData("R1", "", RunNewEngine("apercu"), Nothing, Nothing, "")
+            D.PolyMenu("__polyreport__parameter")
+        End Using
+        Dim Read As Drawing.Printing.PrinterSettings = SQPZFunctions.PolyReport.PrinterSettingsSerializer.GetMyPrinterSettings("R1-0")
+        SQPZFunctions.Appli.App.SetConfigElement(SQPZFunctions.PolyReport.PDF.GetStringIdPrint("R1-0"), "")
+        Assert.Empty(Boxes)
+        Assert.Equal(3, Read.Copies)
+        Assert.Equal(New Drawing.Printing.PrinterSettings().PrinterName, Read.PrinterName)
     End Sub
 
     <Fact>
