@@ -72,14 +72,14 @@ Namespace Appli
         End Function
 
         ' The report's query with the action's (or the sub-report's) filter, its ORDER BY kept last.
-        Private Shared Function GetData(Pold As PolyData, Sql As String, Filter As String) As DataTable
+        Private Shared Function GetData(Pold As PolyData, Sql As String, Filter As String, Optional Parameters As Object() = Nothing) As DataTable
             If Filter.Trim <> "" Then
                 Dim iOrder As Integer = Sql.LastIndexOf("ORDER BY", StringComparison.OrdinalIgnoreCase)
                 Dim Order As String = If(iOrder > 0, Sql.Substring(iOrder), "")
                 If iOrder > 0 Then Sql = Sql.Substring(0, iOrder)
                 Sql = "SELECT * FROM (" & Sql & ") PR_DATA WHERE " & Filter & " " & Order
             End If
-            Return Pold.GetDataQuery(Sql, "", False, False, True, Nothing, 30000, False, False)
+            Return Pold.GetDataQuery(Sql, "", False, False, True, Nothing, 30000, False, False, Parameters)
         End Function
 
         ''' <summary>
@@ -161,12 +161,12 @@ Namespace Appli
                 Y = Bottom
             End Sub
 
-            ' A sub-report (as LoadSubReport21): the rows of report reportname whose linkchild is the parent row's linkparent, and its filter, laid out here.
+            ' A sub-report (as LoadSubReport21): the rows of report reportname whose linkchild is the parent row's linkparent (a parameter), and its filter, laid out here.
             Private Sub SubReport(E As XmlElement, Dr As DataRow)
                 Dim Sr As New XmlDocument, Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(E.GetAttribute("filter"), Dr, Nothing)
                 Sr.LoadXml(CStr(General.Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = @p0", False, False, 30000, {E.GetAttribute("reportname")})))
-                If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = '" & Dr(E.GetAttribute("linkparent")).ToString.Replace("'", "''") & "'" & If(Filter = "", "", " AND " & Filter)
-                Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter)
+                If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = @p0" & If(Filter = "", "", " AND " & Filter)
+                Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter, {Dr(E.GetAttribute("linkparent")).ToString})
                 If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Return
                 Y += Mm(E, "top") : Dx += Mm(E, "left")
                 Render(Sr.DocumentElement, Sorted(Sr, Rows).Rows.Cast(Of DataRow).ToList)
