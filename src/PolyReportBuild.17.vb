@@ -444,6 +444,10 @@ Partial Public Class PolyReportBuild
             If IO.Path.GetDirectoryName(Target) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Target))
             If IO.File.Exists(Target) Then IO.File.Delete(Target)
         ElseIf ShowDialog Then
+            Dim PageCount As Integer = CInt(Dt.Compute("MAX(PAGE)", ""))
+            With PDoc.PrinterSettings
+                .MinimumPage = 1 : .MaximumPage = PageCount : .FromPage = 1 : .ToPage = PageCount
+            End With
             Using D As New PrintDialog With {.Document = PDoc, .AllowSomePages = True}
                 If D.ShowDialog <> DialogResult.OK Then Exit Sub
             End Using
@@ -516,7 +520,10 @@ Partial Public Class PolyReportBuild
     End Sub
 
     Private Sub PrintPages()
+        Dim ShownPage As Integer = CurrentPage
         PDoc.DocumentName = Id
+        ' Mono's print dialog leaves a controller that opens a status window, which hangs a print run off the UI thread.
+        PDoc.PrintController = New StandardPrintController
         If PDoc.PrinterSettings.PrintRange = PrintRange.SomePages Then
             CurrentPage = PDoc.PrinterSettings.FromPage
             PrintToPage = PDoc.PrinterSettings.ToPage
@@ -528,7 +535,7 @@ Partial Public Class PolyReportBuild
         Try
             PDoc.Print()
         Finally
-            CurrentPage = 1
+            CurrentPage = ShownPage
             Refresh()
         End Try
     End Sub
