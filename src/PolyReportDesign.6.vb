@@ -72,6 +72,8 @@ Partial Public Class PolyReportDesign
             End If
             ' The Bit result drives the button: it is shown only when XML_SAVE is not null. On any
             ' error the button is hidden.
+            ' Mono leaves a hidden anchored button where it was when its panel is resized: it is put beside BtnSave.
+            BtnRecup.Left = BtnSave.Left - BtnRecup.Width - 4
             BtnRecup.Visible = Pold.GetDataScalar("SELECT CONVERT(Bit, IIF(XML_SAVE IS NULL, 0, 1)) " &
                                                   " FROM POLYREPORT WHERE ID = '" & Prb.Id.Replace("'", "''") & "'")
         Catch
