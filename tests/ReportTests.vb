@@ -259,6 +259,61 @@ Public Class ReportTests
         Assert.Contains("Ventes", PdfText(Printed))
     End Sub
 
+    ' The classic preview of R1 (2 pages) after "Imprimer la sélection", each box it opens answered by Answer.
+    Private Function PreviewPrintedThroughTheDialog(Answer As Action(Of Windows.Forms.Form)) As PolyReportDesign
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Dim D As New PolyReportDesign(Doc.DocumentElement)
+        D.LoadData("R1", "1=1")
+        Using T As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler T.Tick, Sub()
+                                   T.Stop()
+                                   Dim F = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).LastOrDefault(Function(x) x.Modal)
+                                   If F IsNot Nothing Then Answer(F)
+                                   T.Start()
+                               End Sub
+            T.Start()
+            D.PolyMenu("__polyreport__printselection")
+        End Using
+        Return D
+    End Function
+
+    <Fact>
+    Public Sub PagesPrintedFromTheMenuAfterThePrintDialogReachThePrinter()
+        Dim CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
+        Using D As PolyReportDesign = PreviewPrintedThroughTheDialog(Sub(F) F.BeginInvoke(Sub() F.AcceptButton.PerformClick()))
+            PolyReportBuild.MoveCupsPdf(CupsPdf, Before, IO.Path.Combine(Db.Folder, "selection.pdf"))
+            Before = IO.Directory.GetFiles(CupsPdf, "*.pdf")
+            ' "Imprimer des pages" prints on a thread-pool thread.
+            D.PolyMenu("__polyreport__printrange")
+            Dim Printed As String = IO.Path.Combine(Db.Folder, "pages.pdf")
+            PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Printed)
+            Assert.Matches("(?s)Ventes.*45.*Ventes.*3\.00", PdfText(Printed))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintDialogOffersTheReportPagesOnly()
+        Dim Seen As New List(Of String)
+        Using D As PolyReportDesign = PreviewPrintedThroughTheDialog(
+            Sub(F)
+                Dim Pages = F.Controls.OfType(Of Windows.Forms.GroupBox).SelectMany(Function(g) g.Controls.OfType(Of Windows.Forms.TextBox)).ToList
+                If Seen.Count = 0 Then
+                    Seen.Add(Pages(0).Text & "-" & Pages(1).Text)
+                    Pages(0).Text = "5" : Pages(1).Text = "7"
+                    F.BeginInvoke(Sub() F.AcceptButton.PerformClick())
+                ElseIf Pages.Count = 0 Then
+                    Seen.Add(F.GetType.Name)
+                    F.DialogResult = Windows.Forms.DialogResult.OK
+                Else
+                    F.DialogResult = Windows.Forms.DialogResult.Cancel
+                End If
+            End Sub)
+        End Using
+        Assert.Equal({"1-2", "MessageBoxForm"}, Seen)
+    End Sub
+
     <Fact>
     Public Sub PrintGraphActionOpensThePrintOfTheGraph()
         Dim Dialogs As New List(Of String)
