@@ -163,10 +163,10 @@ Namespace Appli
 
             ' A sub-report (as LoadSubReport21): the rows of report reportname whose linkchild is the parent row's linkparent (a parameter), and its filter, laid out here.
             Private Sub SubReport(E As XmlElement, Dr As DataRow)
-                Dim Sr As New XmlDocument, Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(E.GetAttribute("filter"), Dr, Nothing)
+                Dim Sr As New XmlDocument, Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(E.GetAttribute("filter"), Dr, Nothing), Link As Object() = Nothing
                 Sr.LoadXml(CStr(General.Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = @p0", False, False, 30000, {E.GetAttribute("reportname")})))
-                If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = @p0" & If(Filter = "", "", " AND " & Filter)
-                Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter, {Dr(E.GetAttribute("linkparent")).ToString})
+                If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = @p0" & If(Filter = "", "", " AND " & Filter) : Link = {Dr(E.GetAttribute("linkparent")).ToString}
+                Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter, Link)
                 If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Return
                 Y += Mm(E, "top") : Dx += Mm(E, "left")
                 Render(Sr.DocumentElement, Sorted(Sr, Rows).Rows.Cast(Of DataRow).ToList)
