@@ -175,7 +175,7 @@ Namespace Appli
 
             ' A polygrid (as LoadPg): the rows of its SQL in a bordered table, under its column titles unless polygrid_header_hidden, over the sums of its number columns with polygrid_total.
             Private Sub Grid(E As XmlElement, Dr As DataRow)
-                Dim G As DataTable = General.Pold.GetDataQuery(Polymorphe.PolymorpheFunctions.ReplaceFields(XmlUtilities.GetValidXml(E.InnerXml), Dr, RDatas), "", False, False, True, Nothing, 30000, False, False)
+                Dim G As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(XmlUtilities.GetValidXml(E.InnerXml), Dr, RDatas), "")
                 If G Is Nothing OrElse G.Rows.Count = 0 Then Return
                 Dim Cols As List(Of DataColumn) = G.Columns.Cast(Of DataColumn).ToList, Rows As List(Of DataRow) = G.Rows.Cast(Of DataRow).ToList
                 Y += Mm(E, "top")
@@ -231,8 +231,7 @@ Namespace Appli
                         If Dr Is Nothing OrElse Not Dr.Table.Columns.Contains(N) Then Return f.Value
                         Dim V As Object = Dr(N)
                         If IsDBNull(V) Then Return ""
-                        If Text.StartsWith("=") AndAlso PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return CDec(V).ToString(Inv)
-                        If PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return Format(CDec(V), If(Ft = "", General.GetStandardFormatDecimal(Dr.Table, N), Ft))
+                        If PolyData.DataColumnIsNumeric(Dr.Table.Columns(N)) Then Return If(Text.StartsWith("="), CDec(V).ToString(Inv), Format(CDec(V), If(Ft = "", General.GetStandardFormatDecimal(Dr.Table, N), Ft)))
                         If TypeOf V Is Date Then Return CDate(V).ToString(If(Ft = "", "dd/MM/yyyy", Ft))
                         Return V.ToString
                     End Function)

@@ -23,8 +23,8 @@ Public Class PolyImageEditor
 
     Private Sub TSPaste_Click(sender As Object, e As EventArgs) Handles TSPaste.Click
         ' As the grid's paste: the bytes of the grid's own copy (copy.seq) come before the clipboard's image.
-        Dim Img As Image = If(Clipboard.ContainsImage, Clipboard.GetImage, Nothing)
-        If IO.File.Exists(Application.StartupPath & "\copy.seq") Then Img = GetImageFromBytes(IO.File.ReadAllBytes(Application.StartupPath & "\copy.seq"))
+        Dim Copy As String = Application.StartupPath & "\copy.seq"
+        Dim Img As Image = If(IO.File.Exists(Copy), GetImageFromBytes(IO.File.ReadAllBytes(Copy)), If(Clipboard.ContainsImage, Clipboard.GetImage, Nothing))
         If Img IsNot Nothing Then SetImage(Img)
     End Sub
 
