@@ -327,9 +327,7 @@ Public Class GridDatabaseTests
     <Fact>
     Public Sub CopyPaste_GuidKeyRowGetsANewKey()
         Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) VALUES ('6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis')")
-        Dim Xml As New XmlDocument
-        Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
-        Pol.Build(Xml)
+        BuildLines()
         Pol.Gr.SelectedRow(0)
         Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
         Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, False))
@@ -411,12 +409,17 @@ Public Class GridDatabaseTests
         Assert.Equal({"UTILISATEUR", "@@Paul@@MESSAGE"}, Pv.Gr.Columns.Select(Function(c) c.FieldNameWithoutAccodance).ToArray)
     End Sub
 
-    <Fact>
-    Public Sub DragDropRow_WithoutProcedureRenumbersTheLines()
-        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) SELECT '6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 2, 'Clou' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 3, 'Boulon'")
+    ' A screen of the document lines (LG_GLOBALE, Guid key ID) in their order.
+    Private Sub BuildLines()
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe><head><sql>SELECT ID, ID_ET, LIGNE, ARTICLE FROM LG_GLOBALE ORDER BY LIGNE</sql><tablemain>LG_GLOBALE</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{LIGNE}"" /><column field=""{ARTICLE}"" /></columns></polygrid><polyrows /></polymorphe>")
         Pol.Build(Xml)
+    End Sub
+
+    <Fact>
+    Public Sub DragDropRow_WithoutProcedureRenumbersTheLines()
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE(ID_ET, LIGNE, ARTICLE) SELECT '6f1c2a4e-0000-4000-8000-000000000001', 1, 'Vis' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 2, 'Clou' UNION ALL SELECT '6f1c2a4e-0000-4000-8000-000000000001', 3, 'Boulon'")
+        BuildLines()
         Using Main As New Samarkand
             Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 2, 1)
             Main.P.PolymorpheDragDropRow(Pol.Gr, New List(Of DataRow) From {Pol.Gr.Bs(2).Row}, Pol.Gr.Bs(0).Row, 1, False)

@@ -217,6 +217,19 @@ Public Class ReportTests
         Next
     End Sub
 
+    ' The folder where CUPS-PDF writes what the PDF queue prints.
+    Private Shared ReadOnly CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+
+    ' The default engine's preview of R1 (Preview, with its action parameters Params) in its tab, its menu entry Action clicked.
+    Private Shared Sub ClickDefaultPreviewMenu(Preview As String, Params As DataRow, Action As String)
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
+            D.LoadData("R1", "", Preview, Nothing, Params, "")
+            D.PolyMenu(Action)
+        End Using
+    End Sub
+
     ' pdftotext (poppler-utils) reads back the text the printer was given.
     Private Shared Function PdfText(F As String) As String
         Dim P As Process = Process.Start(New ProcessStartInfo("pdftotext", """" & F & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
@@ -288,14 +301,8 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DefaultEnginePreviewPrintsItsPageOnThePrinter()
-        Dim CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
-        Dim Doc As New XmlDocument
-        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
-        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
-            D.LoadData("R1", "", RunNewEngine("apercu"), Nothing, Nothing, "")
-            D.PolyMenu("__polyreport__print")
-        End Using
+        ClickDefaultPreviewMenu(RunNewEngine("apercu"), Nothing, "__polyreport__print")
         Dim Printed As String = IO.Path.Combine(Db.Folder, "preview.pdf")
         PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Printed)
         Assert.Contains("Ventes", PdfText(Printed))
@@ -322,7 +329,6 @@ Public Class ReportTests
 
     <Fact>
     Public Sub PagesPrintedFromTheMenuAfterThePrintDialogReachThePrinter()
-        Dim CupsPdf As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
         Using D As PolyReportDesign = PreviewPrintedThroughTheDialog(Sub(F) F.BeginInvoke(Sub() F.AcceptButton.PerformClick()))
             PolyReportBuild.MoveCupsPdf(CupsPdf, Before, IO.Path.Combine(Db.Folder, "selection.pdf"))
@@ -365,12 +371,7 @@ Public Class ReportTests
         Dim Preview As String = RunNewEngine("apercu", "", Params)
         Params("EMAIL") = "client@exemple.fr"
         Params("DIRECTSEND") = True
-        Dim Doc As New XmlDocument
-        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
-        Using D As New PolyReportDesign(Doc.DocumentElement) With {.IsNewReport = True}
-            D.LoadData("R1", "", Preview, Nothing, Params, "")
-            D.PolyMenu("__polyreport__send")
-        End Using
+        ClickDefaultPreviewMenu(Preview, Params, "__polyreport__send")
         Dim Mail As String = Listener.Mail()
         Assert.Contains("filename=R1.pdf", Mail)
         Assert.Contains("JVBERi0", Mail)
