@@ -41,7 +41,7 @@ Namespace Appli
                 If String.IsNullOrEmpty(Title) Then Title = Id
                 Dim Name As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "PDFNAME"), Dt.Rows(0), RDatas)
                 Dim PdfName As String = GetOutput(If(Name = "", Id, Name), ".pdf")
-                If Name = "" Then Name = Id
+                Name = If(Name = "", Id, IO.Path.GetFileName(Name.Replace("\"c, "/"c)))
                 For Each C In IO.Path.GetInvalidFileNameChars
                     Name = Name.Replace(C, "-"c)
                 Next
@@ -137,10 +137,10 @@ Namespace Appli
 
             Private Sub Place(Sections As XmlNodeList, Dr As DataRow, Rows As List(Of DataRow), GroupField As String)
                 For Each S As XmlElement In Sections
-                    If Pages.Count = 0 OrElse Y + Mm(S, "height") > PageH - MBottom - FooterH Then NewPage(Dr)
+                    If Pages.Count = 0 OrElse Y + Mm(S, "height") > PageH - MBottom - FooterH Then NewPage(If(Dr.Table Is Dt, Dr, LastRow))
                     Add(S, Dr, Rows, GroupField)
                 Next
-                LastRow = Dr
+                If Dr.Table Is Dt Then LastRow = Dr
             End Sub
 
             ' The section's elements at its top; then its sub-reports and polygrids, each from that top, the section growing with their rows.
@@ -164,11 +164,14 @@ Namespace Appli
             ' A sub-report (as LoadSubReport21): the rows of report reportname whose linkchild is the parent row's linkparent (a parameter), and its filter, laid out here.
             Private Sub SubReport(E As XmlElement, Dr As DataRow)
                 Dim Sr As New XmlDocument, Filter As String = Polymorphe.PolymorpheFunctions.ReplaceFields(E.GetAttribute("filter"), Dr, Nothing), Link As Object() = Nothing
-                Sr.LoadXml(CStr(General.Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = @p0", False, False, 30000, {E.GetAttribute("reportname")})))
+                Dim Xml As String = General.Isnull(General.Pold.GetDataScalar("SELECT XML FROM POLYREPORT WHERE ID = @p0", False, False, 30000, {E.GetAttribute("reportname")}), "").ToString
+                If Xml = "" Then Return
+                Sr.LoadXml(Xml)
                 If E.GetAttribute("linkparent") <> "" Then Filter = E.GetAttribute("linkchild") & " = @p0" & If(Filter = "", "", " AND " & Filter) : Link = {Dr(E.GetAttribute("linkparent")).ToString}
                 Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter, Link)
                 If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Return
                 Y += Mm(E, "top") : Dx += Mm(E, "left")
+                If Dr?.Table Is Dt Then LastRow = Dr
                 Render(Sr.DocumentElement, Sorted(Sr, Rows).Rows.Cast(Of DataRow).ToList)
                 Dx -= Mm(E, "left")
             End Sub
@@ -189,6 +192,7 @@ Namespace Appli
                 For i = 0 To Texts.Count - 1
                     Dim C As XmlElement = E.OwnerDocument.CreateElement("cell")
                     C.InnerText = Texts(i)
+                    If Rows IsNot Nothing Then C.SetAttribute("format", General.GetStandardFormatDecimal(Rows(0).Table, Rows(0).Table.Columns(i).ColumnName))
                     For Each S In {"left", "top", "right", "bottom"} : C.SetAttribute("border-" & S, "solid;1;black") : Next
                     Pages.Last.Add(New Box With {.Elt = C, .X = MLeft + Dx + Mm(E, "left") + i * Mm(E, "width") / Texts.Count, .Y = Y, .W = Mm(E, "width") / Texts.Count, .H = 5, .Text = Eval(C, Dr, Rows, "")})
                 Next
@@ -219,8 +223,8 @@ Namespace Appli
                 Dim Text As String = XmlUtilities.GetValidXml(E.InnerXml), Fmt As String = E.GetAttribute("format")
                 Dim M = RegularExpressions.Regex.Match(Text.Replace(" ", ""), "^=(sum|avg|min|max|count)\(\{([^}]+)\}\)", RegularExpressions.RegexOptions.IgnoreCase)
                 If M.Success AndAlso Rows IsNot Nothing Then
-                    Dim V = Rows.Select(Function(r) If(r.Table.Columns.Contains(M.Groups(2).Value), CDec(General.Isnull(r(M.Groups(2).Value), 0)), 0D)).ToList
                     Dim Fn As String = M.Groups(1).Value.ToLower
+                    Dim V = Rows.Select(Function(r) If(Fn <> "count" AndAlso r.Table.Columns.Contains(M.Groups(2).Value), CDec(General.Isnull(r(M.Groups(2).Value), 0)), 0D)).ToList
                     Dim Total As Decimal = If(Fn = "count", V.Count, If(Fn = "min", V.Min, If(Fn = "max", V.Max, If(Fn = "avg", V.Average, V.Sum))))
                     Return Format(Total, If(Fmt = "", General.GetStandardFormatDecimal(Dt, GroupField), Fmt))
                 End If
@@ -237,7 +241,7 @@ Namespace Appli
                     End Function)
                 If Not Text.StartsWith("=") Then Return Text
                 Dim S As Object = General.Pold.GetDataScalar("SELECT 1.0*" & Text.Substring(1).Replace("(", "(1.0*"), True)
-                Return If(IsNumeric(S), Format(CDec(S), Fmt), Text)
+                Return If(IsNumeric(S), Format(CDec(S), Fmt), "Erreur Formule")
             End Function
 
             Private Shared Function Format(V As Decimal, Fmt As String) As String
@@ -311,7 +315,7 @@ Namespace Appli
                             Draw(p, Sub(B, T, F, A) G.DrawString(T, New PdfSharp.Drawing.XFont(F.Name, F.Size, CType(F.Style, PdfSharp.Drawing.XFontStyleEx)), PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(B.X * K, B.Y * K, B.W * K, B.H * K),
                                                     If(A = StringAlignment.Far, PdfSharp.Drawing.XStringFormats.TopRight, If(A = StringAlignment.Center, PdfSharp.Drawing.XStringFormats.TopCenter, PdfSharp.Drawing.XStringFormats.TopLeft))),
                                  Sub(X1, Y1, X2, Y2, W) G.DrawLine(New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K),
-                                 Sub(B) G.DrawImage(PdfSharp.Drawing.XImage.FromStream(New IO.MemoryStream(Png(B.Img))), B.X * K, B.Y * K, B.W * K, B.H * K))
+                                 Sub(B) G.DrawImage(PdfSharp.Drawing.XImage.FromStream(New IO.MemoryStream(Png(New Bitmap(B.Img)))), B.X * K, B.Y * K, B.W * K, B.H * K))
                         End Using
                     Next
                     If IO.Path.GetDirectoryName(FileName) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FileName))

@@ -300,6 +300,19 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub DefaultEngineLeavesOutASubReportWhoseReportIsMissing()
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""U_ABSENT"" />") & "' WHERE ID = 'R1'", False, 0)
+        Assert.Matches(">A</div>.*>10.00</div>.*>B</div>.*>3.00</div>", IO.File.ReadAllText(RunNewEngine("apercu")))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultEnginePageFooterAndHeaderAroundSubReportRowsHoldTheMainRow()
+        Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""100""><cell left=""0"" top=""0"" width=""20"" height=""5"">{CL}/{M}</cell></detail></details></polyreport>')", False, 0)
+        Db.Pd.ExecuteQuery("UPDATE POLYREPORT SET XML = '" & ReportXml.Replace("<header height=""8"">", "<header height=""8""><subreport left=""60"" top=""0"" width=""40"" height=""5"" reportname=""R2"" linkparent=""CLIENT"" linkchild=""CL"" />").Replace(">Ventes<", ">Entete {CLIENT}<").Replace(">{pagenumber}<", ">pied {CLIENT}<") & "' WHERE ID = 'R1'", False, 0)
+        Assert.Matches(">A/15.00</div>.*>pied A</div>.*>Entete A</div>.*>A/20.00</div>", IO.File.ReadAllText(RunNewEngine("apercu")))
+    End Sub
+
+    <Fact>
     Public Sub DefaultEnginePreviewPrintsItsPageOnThePrinter()
         Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
         ClickDefaultPreviewMenu(RunNewEngine("apercu"), Nothing, "__polyreport__print")
