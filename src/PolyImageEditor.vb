@@ -22,9 +22,9 @@ Public Class PolyImageEditor
     End Sub
 
     Private Sub TSPaste_Click(sender As Object, e As EventArgs) Handles TSPaste.Click
-        ' As the grid's paste: the bytes of the grid's own copy (copy.seq) come before the clipboard's image.
+        ' As the grid's paste: only when the clipboard holds an image, the bytes of the grid's own copy (copy.seq) before it.
         Dim Copy As String = Application.StartupPath & "\copy.seq"
-        Dim Img As Image = If(IO.File.Exists(Copy), GetImageFromBytes(IO.File.ReadAllBytes(Copy)), If(Clipboard.ContainsImage, Clipboard.GetImage, Nothing))
+        Dim Img As Image = If(Not Clipboard.ContainsImage, Nothing, If(IO.File.Exists(Copy), GetImageFromBytes(IO.File.ReadAllBytes(Copy)), Clipboard.GetImage))
         If Img IsNot Nothing Then SetImage(Img)
     End Sub
 
