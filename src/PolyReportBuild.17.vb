@@ -536,6 +536,8 @@ Partial Public Class PolyReportBuild
             PDoc.Print()
         Finally
             CurrentPage = ShownPage
+            ' The dialog's page range serves its own print only.
+            PDoc.PrinterSettings.PrintRange = PrintRange.AllPages
             Refresh()
         End Try
     End Sub

@@ -129,9 +129,11 @@ Partial Public Class PolyReportBuild
         If Elt.Name = "chart" Then Img = GetChart(PR, Elt, r.Width, r.Height)
         If Elt.Name = "polygrid" Then
             Dim polyGr As PolyGrid
+            ' As in the designer, the grid shows no scroll bar, which would lift its total over its last row.
             polyGr = New PolyGrid With {
                     .Width = r.Width,
-                    .Height = 1000000000
+                    .Height = 1000000000,
+                    .PRBCreate = Me
                 }
             Dim Ft() As String = Elt.GetAttribute("defaultfont").Split(",")
             If Ft.Length >= 3 Then polyGr.DefaultPolygridFont = New Font(Ft(0), CSng(Ft(1)))

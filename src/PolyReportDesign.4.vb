@@ -297,9 +297,9 @@ Partial Public Class PolyReportDesign
                         End If
                         fid.Dispose()
                     Case DialogResult.Retry
-                        Dim fichiers(1) As String
+                        Dim fichiers(0) As String
                         fichiers(0) = fi
-                        GlobalFunctions.SendMail(GlobalFunctions.Pols.CurrentPol, "", "", Nothing, Nothing, Nothing, False, Nothing, Nothing, "Default", False, False, False, "")
+                        GlobalFunctions.SendMail(GlobalFunctions.Pols.CurrentPol, "", "", Nothing, fichiers, Nothing, False, Nothing, Nothing, "Default", False, False, False, "")
                 End Select
                 FrmExport.Dispose()
                 FrmExport = Nothing

@@ -308,12 +308,19 @@ Public Class ReportTests
         Assert.Contains("Ventes", PdfText(Printed))
     End Sub
 
-    ' The classic preview of R1 (2 pages) after "Imprimer la sélection", each box it opens answered by Answer.
-    Private Function PreviewPrintedThroughTheDialog(Answer As Action(Of Windows.Forms.Form)) As PolyReportDesign
+    ' The classic preview of R1 (2 pages, exported to export.pdf).
+    Private Function ClassicPreview() As PolyReportDesign
         Dim Doc As New XmlDocument
-        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1"" />")
-        Dim D As New PolyReportDesign(Doc.DocumentElement)
-        D.LoadData("R1", "1=1")
+        Doc.LoadXml("<actions title=""R1"" action=""__polyreport__R1""><params><DocumentElement><actionparams><ID>R1</ID></actionparams></DocumentElement></params></actions>")
+        Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
+        P.Rows.Add(P.NewRow)
+        P.Rows(0)("PDFNAME") = IO.Path.Combine(Db.Folder, "export.pdf")
+        ClassicPreview = New PolyReportDesign(Doc.DocumentElement)
+        ClassicPreview.LoadData("R1", "1=1", False, False, P.Rows(0))
+    End Function
+
+    ' The menu entry Action of the preview D, each box it opens answered by Answer.
+    Private Shared Sub ClickAnswering(D As PolyReportDesign, Action As String, Answer As Action(Of Windows.Forms.Form))
         Using T As New Windows.Forms.Timer With {.Interval = 200}
             AddHandler T.Tick, Sub()
                                    T.Stop()
@@ -322,9 +329,14 @@ Public Class ReportTests
                                    T.Start()
                                End Sub
             T.Start()
-            D.PolyMenu("__polyreport__printselection")
+            D.PolyMenu(Action)
         End Using
-        Return D
+    End Sub
+
+    ' The classic preview of R1 after "Imprimer la sélection", each box it opens answered by Answer.
+    Private Function PreviewPrintedThroughTheDialog(Answer As Action(Of Windows.Forms.Form)) As PolyReportDesign
+        PreviewPrintedThroughTheDialog = ClassicPreview()
+        ClickAnswering(PreviewPrintedThroughTheDialog, "__polyreport__printselection", Answer)
     End Function
 
     <Fact>
@@ -360,6 +372,46 @@ Public Class ReportTests
             End Sub)
         End Using
         Assert.Equal({"1-2", "MessageBoxForm"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub ExportAfterPagesPrintedThroughTheDialogHoldsEveryPage()
+        Dim Before() As String = If(IO.Directory.Exists(CupsPdf), IO.Directory.GetFiles(CupsPdf, "*.pdf"), {})
+        Using D As PolyReportDesign = PreviewPrintedThroughTheDialog(
+            Sub(F)
+                F.Controls.OfType(Of Windows.Forms.GroupBox).SelectMany(Function(g) g.Controls.OfType(Of Windows.Forms.TextBox)).First.Text = "2"
+                F.BeginInvoke(Sub() F.AcceptButton.PerformClick())
+            End Sub)
+            Dim Selection As String = IO.Path.Combine(Db.Folder, "selection.pdf")
+            PolyReportBuild.MoveCupsPdf(CupsPdf, Before, Selection)
+            Assert.DoesNotContain("45", PdfText(Selection))
+            ClickAnswering(D, "__polyreport__exportpdf", Sub(F) F.DialogResult = Windows.Forms.DialogResult.Cancel)
+        End Using
+        Assert.Matches("(?s)Ventes.*45.*Ventes.*3\.00", PdfText(IO.Path.Combine(Db.Folder, "export.pdf")))
+    End Sub
+
+    <Fact>
+    Public Sub MailOfTheExportBoxAttachesTheExportedFile()
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie par défaut', 'Outlook')")
+        Environment.SetEnvironmentVariable("OUTLOOK_STUB_FOLDER", IO.Path.Combine(Db.Folder, "outlook"))
+        Using D As PolyReportDesign = ClassicPreview()
+            ' "Mail" of the export box.
+            ClickAnswering(D, "__polyreport__exportpdf", Sub(F) F.DialogResult = Windows.Forms.DialogResult.Retry)
+        End Using
+        Dim Draft = System.Xml.Linq.XElement.Load(IO.Directory.GetFiles(IO.Path.Combine(Db.Folder, "outlook", "Drafts")).Single)
+        Assert.Equal(IO.Path.Combine(Db.Folder, "export.pdf"), Draft.Element("Attachments").Value)
+    End Sub
+
+    <Fact>
+    Public Sub ClassicPageShowsEveryRowOfAGridAboveItsTotal()
+        ' A grid of 100.3 mm does not split into two columns of whole pixels.
+        PreviewOf(ReportXml.Replace("<pageheader height=""10"">", "<pageheader height=""40""><polygrid left=""0"" top=""6"" width=""100.3"" height=""20"" polygrid_total=""true"">SELECT CLIENT, MONTANT FROM VENTE WHERE CLIENT = 'B'</polygrid>"))
+        Dim B As New DesignBuild(False)
+        Dim Img As Drawing.Bitmap = B.Draw()
+        Dim G As DataRow = B.Dt.Rows.Cast(Of DataRow).First(Function(r) CType(r("ELT"), XmlElement).Name = "polygrid")
+        ' The lines of the grid holding text, in runs: its title, its two rows and its total.
+        Dim Dark = Enumerable.Range(CInt(G("Y")), CInt(G("H"))).Where(Function(y) Enumerable.Range(CInt(G("X")), CInt(G("W"))).Any(Function(x) Img.GetPixel(x, y).GetBrightness < 0.3)).ToList
+        Assert.Equal(4, Dark.Where(Function(y, i) i = 0 OrElse Dark(i - 1) < y - 1).Count)
     End Sub
 
     <Fact>
