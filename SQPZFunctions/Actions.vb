@@ -149,6 +149,8 @@ Namespace Appli
                 For Each E As XmlElement In S.ChildNodes.OfType(Of XmlElement).OrderBy(Function(x) {"subreport", "polygrid"}.Contains(x.Name))
                     If {"subreport", "polygrid"}.Contains(E.Name) Then
                         If Pages.Last Is Page Then Y = Top
+                        ' A page break among its rows ends and starts pages with this main row.
+                        If Dr?.Table Is Dt Then LastRow = Dr
                         If E.Name = "subreport" Then SubReport(E, Dr) Else Grid(E, Dr)
                         Bottom = If(Pages.Last Is Page, Math.Max(Bottom, Y), Y)
                         Continue For
@@ -171,7 +173,6 @@ Namespace Appli
                 Dim Rows As DataTable = GetData(General.Pold, Polymorphe.PolymorpheFunctions.ReplaceFields(Sr.SelectSingleNode("polyreport/params/sql").InnerText, Nothing, RDatas), Filter, Link)
                 If Rows Is Nothing OrElse Rows.Rows.Count = 0 Then Return
                 Y += Mm(E, "top") : Dx += Mm(E, "left")
-                If Dr?.Table Is Dt Then LastRow = Dr
                 Render(Sr.DocumentElement, Sorted(Sr, Rows).Rows.Cast(Of DataRow).ToList)
                 Dx -= Mm(E, "left")
             End Sub
