@@ -50,13 +50,15 @@ Namespace Appli
                 Dim FileName As String = IO.Path.Combine(Dir, IO.Path.GetFileNameWithoutExtension(Name) & ".html")
                 Dim Report As New ReportLayout(Doc, Dt, Id, RDatas)
                 IO.File.WriteAllText(FileName, Report.GetHtml(Title), Encoding.UTF8)
+                Dim PdfFile As String = IO.Path.ChangeExtension(FileName, ".pdf")
                 Select Case Value(DrReport, "TYPE").ToLower
                     Case "envoi par mail"
                         Dim MailTo As String = Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "EMAIL"), Dt.Rows(0), RDatas)
                         If MailTo.IndexOf("@") = -1 Then Return "ERR: pas d'adresse mail pour l'état " & Id
+                        Report.SavePdf(PdfFile)
                         Web.Mail.SendMail(Smtp, MailTo, Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "SUBJECT"), Dt.Rows(0), RDatas),
                                           Polymorphe.PolymorpheFunctions.ReplaceFields(Value(DrReport, "BODY"), Dt.Rows(0), RDatas) & If(Smtp.SmtpSignature <> "", vbCrLf & Smtp.SmtpSignature, ""),
-                                          {FileName}, Value(DrReport, "CC"), Value(DrReport, "CCI"), False, False, "", False, True)
+                                          {PdfFile}, Value(DrReport, "CC"), Value(DrReport, "CCI"), False, False, "", False, True)
                         Return "OK: état envoyé à " & MailTo
                     Case "imprimer"
                         Report.Print(Title, Value(DrReport, "IMP"), CShort(Val(Value(DrReport, "COPY"))))
@@ -64,7 +66,7 @@ Namespace Appli
                         Report.SavePdf(PdfName)
                         Return PdfName
                 End Select
-                Report.SavePdf(IO.Path.ChangeExtension(FileName, ".pdf"))
+                Report.SavePdf(PdfFile)
                 Return FileName
             Catch ex As Exception
                 Return "ERR: " & ex.Message

@@ -236,15 +236,35 @@ Public Class ReportTests
         Return P.StandardOutput.ReadToEnd
     End Function
 
-    Private Function RunNewEngine(Type As String, Optional PdfName As String = "", Optional ByRef Params As DataRow = Nothing) As String
+    Private Function RunNewEngine(Type As String, Optional PdfName As String = "", Optional ByRef Params As DataRow = Nothing, Optional Email As String = "") As String
         Dim P As DataTable = SQPZFunctions.Appli.TablesDefinition.GetPolyReportParams
         P.Rows.Add(P.NewRow)
         P.Rows(0)("ID") = "R1"
         P.Rows(0)("TYPE") = Type
         P.Rows(0)("PDFNAME") = PdfName
+        P.Rows(0)("EMAIL") = Email
         Params = P.Rows(0)
-        Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(Nothing, P.Rows(0), Nothing)
+        Return New SQPZFunctions.Appli.Actions(Db.Pd).PolyReport(New SmtpImapConnect(Db.Pd, True), P.Rows(0), Nothing)
     End Function
+
+    ' An SMTP server on this machine, set as the program's, mails forced through it.
+    Private Function SmtpServer() As SmtpListener
+        Dim Listener As New SmtpListener
+        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & Listener.Port & ", 'moi@exemple.fr')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Return Listener
+    End Function
+
+    <Fact>
+    Public Sub DefaultEngineMailReportSendsItsPdf()
+        Dim Listener As SmtpListener = SmtpServer()
+        Assert.StartsWith("OK", RunNewEngine("envoi par mail", Email:="client@exemple.fr"))
+        Dim Mail As String = Listener.Mail()
+        Assert.Equal(1, Text.RegularExpressions.Regex.Matches(Mail, "filename=").Count)
+        Dim Pdf As String = IO.Path.Combine(Db.Folder, "mail.pdf")
+        IO.File.WriteAllBytes(Pdf, Convert.FromBase64String(Text.RegularExpressions.Regex.Match(Mail, "filename=R1\.pdf.*?\n\n([\w+/=\n]+)", Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value.Replace(vbLf, "")))
+        Assert.Contains("Ventes", PdfText(Pdf))
+    End Sub
 
     <Fact>
     Public Sub DefaultEngineDocumentHoldsGroupHeadersDetailsAndSums()
@@ -429,9 +449,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DefaultEnginePreviewMailsTheReportAsPdf()
-        Dim Listener As New SmtpListener
-        Db.Pd.ExecuteQuery("INSERT SMTP (UTILISATEUR, SERVEUR, PORT, EXPEDITEUR) VALUES ('', '127.0.0.1', " & Listener.Port & ", 'moi@exemple.fr')")
-        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie smtp Obligatoire', 'true')")
+        Dim Listener As SmtpListener = SmtpServer()
         Dim Params As DataRow = Nothing
         Dim Preview As String = RunNewEngine("apercu", "", Params)
         Params("EMAIL") = "client@exemple.fr"
