@@ -244,7 +244,8 @@ Partial Public Class PolyReportBuild
                         Dim SP As New Point(GetAttribute(ElY, "left", True) * _Zoom, _y + GetAttribute(ElY, "top", True) * _Zoom)
                         Dim EP As New Point((GetAttribute(ElY, "left", True) + GetAttribute(ElY, "width", True)) * _Zoom, _y + (GetAttribute(ElY, "top", True) + GetAttribute(ElY, "height", True)) * _Zoom)
                         Dim rd As RectangleF = New Rectangle(_Vrl + SP.X, SP.Y, EP.X - SP.X, EP.Y - SP.Y)
-                        Dim PG As PolyGrid = If(ElY.Name = "polygrid", New PolyGrid, Nothing)
+                        ' The element keeps its grid from one paint to the next, so its child control is not replaced.
+                        Dim PG As PolyGrid = If(ElY.Name <> "polygrid", Nothing, If(Controls.OfType(Of PolyGrid).FirstOrDefault(Function(c) c.Tag Is ElY), New PolyGrid With {.Tag = ElY}))
                         If PG IsNot Nothing Then
                             ' The grid is sized to the element's rectangle before LoadPg fills
                             ' it.

@@ -139,7 +139,7 @@ Partial Public Class PolyReportBuild
         If Elt.GetAttribute("columnswidth") <> "" Then Pg.AutoColumnsWidth = Elt.GetAttribute("columnswidth").Split(";").Where(Function(s) IsNumeric(s)).Select(Function(s) CInt(s)).ToList
         If Sql.Trim = "" Then Exit Sub
         Try
-            Dim Dtg As DataTable = Pold.GetDataQuery(Sql, "", False, Create, Create, Nothing, 30000, False, False)
+            Dim Dtg As DataTable = Pold.GetDataQuery(Sql, "", False, False, Create, Nothing, 30000, False, False)
             If Dtg Is Nothing Then Exit Sub
             Pg.LoadData(Dtg, False, Elt.GetAttribute("polygrid_header_hidden") <> "true", False, 0)
             Pg.ViewTotal = Elt.GetAttribute("polygrid_total") = "true"

@@ -19,11 +19,10 @@ Partial Public Class PolyReportBuild
 
     Private Sub PaintAllObjects(ByVal g As Graphics)
         Dim RedimRect As RectangleF
-        ' Walks backwards because RemoveAt shifts the later indices. Every grid is removed here
-        ' because design mode adds them back as child controls further down, so each paint starts
-        ' without stale grids.
+        ' Walks backwards because Dispose removes the control. A grid whose element is no longer
+        ' laid out is disposed; design mode adds the others once as child controls further down.
         For r As Int16 = CType(Me.Controls.Count - 1, Int16) To 0 Step -1
-            If Me.Controls(r).GetType() Is GetType(PolyGrid) Then Me.Controls.RemoveAt(r)
+            If Me.Controls(r).GetType() Is GetType(PolyGrid) AndAlso Not Dt.Rows.Cast(Of DataRow).Any(Function(d) d("VALUE") Is Me.Controls(r)) Then Me.Controls(r).Dispose()
         Next
         Dim BrBl As SolidBrush = _BrBl
         Dim RedimHeight As Decimal
@@ -212,14 +211,14 @@ Partial Public Class PolyReportBuild
                             df.PDefaultFontColorTitleColumn = GetColor(elt.GetAttribute("forecolor"), DefaultFontColorTitleColumn)
                             df.CurrentCell = Nothing
                             ' In design mode the grid is a live child control placed over rect.
-                            ' The loop at the top removes it again on the next paint.
+                            ' The loop at the top disposes it once its element is gone.
                             If Create Then
                                 g.DrawRectangle(Pens.LightGray, New Rectangle(rect.Left, rect.Top, rect.Width, rect.Height))
                                 df.Left = rect.Left
                                 df.Top = rect.Top
                                 df.Width = rect.Width
                                 df.Height = rect.Height
-                                Me.Controls.Add(df)
+                                If df.Parent IsNot Me Then Me.Controls.Add(df)
                                 df.Visible = True
                             Else
                                 If df.CurrentDt Is Nothing Then g.DrawString("Grille de données vide", New Font("Arial", 16), New SolidBrush(Color.Tan), rect, New StringFormat() With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
