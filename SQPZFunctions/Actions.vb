@@ -160,6 +160,8 @@ Namespace Appli
                     Dim B As New Box With {.Elt = E, .X = MLeft + Dx + Mm(E, "left"), .Y = Top + Mm(E, "top"), .W = Mm(E, "width"), .H = Mm(E, "height"),
                                    .Text = If(E.Name = "cell", Eval(E, Dr, Rows, GroupField), "")}
                     If {"image", "chart", "drawing"}.Contains(E.Name) OrElse E.GetAttribute("qrcode") = "true" Then B.Img = General.GetReportImage(Id, E, Dr, B.Text, B.W, B.H) : B.Text = If(B.Img Is Nothing, B.Text, "")
+                    ' A drawing has the size of its picture (as the classic engine's), its section growing with it.
+                    If E.Name = "drawing" AndAlso B.Img IsNot Nothing Then B.W = B.Img.Width * 25.4F / B.Img.HorizontalResolution : B.H = B.Img.Height * 25.4F / B.Img.VerticalResolution : Bottom = Math.Max(Bottom, B.Y + B.H)
                     Page.Add(B)
                 Next
                 Y = Bottom

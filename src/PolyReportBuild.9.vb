@@ -265,7 +265,8 @@ Partial Public Class PolyReportBuild
     End Function
 
     ''' <summary>
-    ''' The default engine's picture of an element of report Id (General.ReportImageEvent) for the row Dr, W × H mm, drawn by this engine's preview code.
+    ''' The default engine's picture of an element of report Id (General.ReportImageEvent) for the row Dr, W × H mm, drawn by this engine's preview code;
+    ''' a drawing takes the size LoadDrawing gives its cell, its resolution telling that size in mm.
     ''' </summary>
     Friend Shared Sub GetReportImage(Id As String, Elt As XmlElement, Dr As DataRow, Value As String, W As Single, H As Single, ByRef Img As Image)
         Dim B As New PolyReportBuild(Nothing, Id, Nothing, "", True) With {._Create = False}
@@ -277,9 +278,11 @@ Partial Public Class PolyReportBuild
             Case "chart" : Img = B.GetChart(B.PrMain, Elt, Px.Width, Px.Height)
             Case "cell" : Img = B.GetQrCode(If(Value = "", "www.editeur-logiciel.example", Value), Px.Width, Px.Height)
             Case "drawing"
-                If B.LoadDrawing(Elt, B.PrMain).Width = 0 Then Exit Sub
-                Img = New Bitmap(Px.Width, Px.Height)
-                B.PaintDrawing(B.Dt.Rows(B.Dt.Rows.Count - 1)("VALUE"), New RectangleF(0, 0, Px.Width, Px.Height), Graphics.FromImage(Img), 0)
+                Dim R As RectangleF = B.LoadDrawing(Elt, B.PrMain)
+                If R.Width = 0 Then Exit Sub
+                Img = New Bitmap(CInt(R.Width), CInt(R.Height))
+                CType(Img, Bitmap).SetResolution(B._Zoom * 25.4, B._Zoom * 25.4)
+                B.PaintDrawing(B.Dt.Rows(B.Dt.Rows.Count - 1)("VALUE"), New RectangleF(0, 0, R.Width, R.Height), Graphics.FromImage(Img), 0)
         End Select
     End Sub
 
