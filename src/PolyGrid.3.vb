@@ -376,6 +376,8 @@ Partial Public Class PolyGrid
     End Sub
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+        ' In the report designer a grid's keys go to the designer, as where the report holds no grid.
+        If PRBCreate IsNot Nothing AndAlso PRBCreate.Create Then Return MyBase.ProcessCmdKey(msg, keyData)
         ' Grids with a Pol skip CmdKey and go straight to the base handling.
         If Pol Is Nothing AndAlso CmdKey(msg, keyData) Then Return True
         ' A shortcut of this grid's own menu runs on this grid only, as on Windows: the menu keeps it in ShortcutKeyDisplayString, out of the

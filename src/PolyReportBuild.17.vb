@@ -137,11 +137,14 @@ Partial Public Class PolyReportBuild
         If Pr IsNot Nothing AndAlso Pr.DrPrint IsNot Nothing Then Sql = ReplaceAccodanceReport21(Elt, Sql, Pr, Pr.DrPrint, False, False, True)
         If IsNumeric(Elt.GetAttribute("zoom")) Then Pg.Zoom = CSng(Elt.GetAttribute("zoom"))
         If Elt.GetAttribute("columnswidth") <> "" Then Pg.AutoColumnsWidth = Elt.GetAttribute("columnswidth").Split(";").Where(Function(s) IsNumeric(s)).Select(Function(s) CInt(s)).ToList
-        If Sql.Trim = "" Then Exit Sub
+        Dim Dtg As DataTable = Nothing
         Try
-            Dim Dtg As DataTable = Pold.GetDataQuery(Sql, "", False, False, Create, Nothing, 30000, False, False)
-            If Dtg Is Nothing Then Exit Sub
-            Pg.LoadData(Dtg, False, Elt.GetAttribute("polygrid_header_hidden") <> "true", False, 0)
+            If Sql.Trim <> "" Then Dtg = Pold.GetDataQuery(Sql, "", False, False, Create, Nothing, 30000, False, False)
+        Catch
+        End Try
+        Try
+            ' A query that gives no table empties the grid, which then keeps no rows of its last query.
+            Pg.LoadData(If(Dtg, New DataTable), False, Elt.GetAttribute("polygrid_header_hidden") <> "true", False, 0)
             Pg.ViewTotal = Elt.GetAttribute("polygrid_total") = "true"
         Catch
         End Try

@@ -23,9 +23,9 @@ Partial Public Class PolyReportBuild
         If Value.ToUpper.StartsWith("SELECT ") Or Value.ToUpper.StartsWith("IIF") Or Value.ToUpper.StartsWith("CASE ") Then
             IsSQLFunction = True
             If Elt IsNot Nothing Then
-                ' A polygrid element is never treated as SQL, so its quotes are not doubled and
-                ' CompileFunction is not run.
-                If Elt.Name = "polygrid" Then
+                ' The query of a polygrid, a drawing or a chart is a table, never an SQL function,
+                ' so its quotes are not doubled and CompileFunction is not run.
+                If {"polygrid", "drawing", "chart"}.Contains(Elt.Name) Then
                     IsSQLFunction = False
                 End If
             End If
