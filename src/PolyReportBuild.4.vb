@@ -136,7 +136,7 @@ Partial Public Class PolyReportBuild
         Dim Sql As String
         Try
             Sql = Elt.InnerXml
-            Sql = ReplaceAccodanceReport21(Elt, Sql, Pr, Pr.DrPrint, True, False, False)
+            Sql = ReplaceAccodanceReport21(Elt, Sql, Pr, Pr.DrPrint, True, False, True)
             If Sql = "" Then Return Nothing
             DtDrawing = Pold.GetDataQuery(Sql, "", True, False, True, Nothing, 30000, False, False)
             If DtDrawing Is Nothing Then Return Nothing

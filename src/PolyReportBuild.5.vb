@@ -154,11 +154,11 @@ Partial Public Class PolyReportBuild
                 If Value.StartsWith("{\rtf1") Then
                     ' A leading space before a digit stops RTF from reading it as a parameter of a
                     ' preceding control word. CrLf goes first so each pair gives one \par.
-                    Value = Value.Replace("\{" & FieldName & If(_IsRTF, ";" & Result, "") & "\}", If(NewValue = "", "", If(IsNumeric(NewValue(0)), " ", "")) & Isnull(NewValue, "").ToString.Replace(ControlChars.CrLf, "\par ").Replace(ControlChars.Lf, "\par ").Replace(ControlChars.Cr, "\par "))
+                    Value = Value.Replace("\{" & Source(i) & "\}", If(NewValue = "", "", If(IsNumeric(NewValue(0)), " ", "")) & Isnull(NewValue, "").ToString.Replace(ControlChars.CrLf, "\par ").Replace(ControlChars.Lf, "\par ").Replace(ControlChars.Cr, "\par "))
 
                 Else
                     If ReplaceApostrophe Then NewValue = NewValue.Replace("'", "''")
-                    Value = Value.Replace("{" & FieldName & If(_IsRTF, ";" & Result, "") & "}", Isnull(NewValue, "").ToString)
+                    Value = Value.Replace("{" & Source(i) & "}", Isnull(NewValue, "").ToString)
                 End If
             End If
         Next

@@ -129,10 +129,13 @@ Public Class ReportTests
     <Fact>
     Public Sub DrawingQueryTakesTheFieldsOfItsRow()
         Db.Pd.ExecuteQuery("CREATE TABLE DESSIN (X INT, Y INT, W DECIMAL(10,2), H INT, X1 INT, Y1 INT)", False, 0)
-        Db.Pd.ExecuteQuery("INSERT INTO DESSIN VALUES (0, 0, 3, 1, 0, 0), (0, 0, 7, 1, 0, 0), (0, 0, 10, 1, 0, 0), (0, 0, 15, 1, 0, 0), (0, 0, 20, 1, 0, 0)", False, 0)
-        PreviewOf(ReportXml.Replace("<details><detail height=""60"">", "<details><detail height=""60""><drawing left=""50"" top=""0"" width=""10"" height=""5"">SELECT X, Y, W, H, X1, Y1 FROM DESSIN WHERE W = {MONTANT}</drawing>"))
-        Dim W = Last.Dt.Rows.Cast(Of DataRow).Where(Function(r) CType(r("ELT"), XmlElement).Name = "drawing").Select(Function(r) CDec(CType(r("VALUE"), DataTable).Rows(0)("W"))).ToList
-        Assert.Equal({10D, 15D, 20D, 7D, 3D}, W.Select(Function(x) Math.Round(x * 10 / W(0), 2)))
+        Db.Pd.ExecuteQuery("INSERT INTO DESSIN VALUES (0, 0, 3, 1, 0, 0), (0, 0, 7, 1, 0, 0), (0, 0, 10, 1, 0, 0), (0, 0, 15, 1, 0, 0), (0, 0, 20, 1, 0, 0), (0, 0, 1250.75, 1, 0, 0)", False, 0)
+        Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
+        For Each Field In {"{MONTANT}", "{MONTANT;0.00}"}
+            PreviewOf(ReportXml.Replace("<details><detail height=""60"">", "<details><detail height=""60""><drawing left=""50"" top=""0"" width=""10"" height=""5"" fixedsize=""true"">SELECT X, Y, W, H, X1, Y1 FROM DESSIN WHERE W = " & Field & "</drawing>"))
+            Dim W = Last.Dt.Rows.Cast(Of DataRow).Where(Function(r) CType(r("ELT"), XmlElement).Name = "drawing").Select(Function(r) CDec(CType(r("VALUE"), DataTable).Rows(0)("W"))).ToList
+            Assert.Equal({10D, 15D, 20D, 7D, 3D, 1250.75D}, W.Select(Function(x) Math.Round(x * 10 / W(0), 2)))
+        Next
     End Sub
 
     <Fact>
