@@ -18,7 +18,6 @@ Partial Public Class PolyReportBuild
         Dim format As String = ""
         Dim IsSQLFunction As Boolean = False
         Dim Result As String
-        Dim _IsRTF As Boolean
 
         If Value.ToUpper.StartsWith("SELECT ") Or Value.ToUpper.StartsWith("IIF") Or Value.ToUpper.StartsWith("CASE ") Then
             IsSQLFunction = True
@@ -53,17 +52,15 @@ Partial Public Class PolyReportBuild
             FieldName = Source(i)
 
             NewValue = FieldName
-            ' A "field;format" token carries its own format, and the text to replace must then
-            ' include ";format".
+            ' A "field;format" token carries its own format. The whole token, ";format" included,
+            ' is what gets replaced below.
             If Not FieldName.IndexOf(";") = -1 Then
                 Result = FieldName.Split(";")(1)
                 FieldName = FieldName.Split(";")(0)
-                _IsRTF = True
             Else
                 If Elt IsNot Nothing Then
                     Result = Elt.GetAttribute("format")
                 End If
-                _IsRTF = False
 
             End If
             If WithoutFormat Then Result = ""
