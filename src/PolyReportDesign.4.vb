@@ -364,7 +364,7 @@ Partial Public Class PolyReportDesign
 
                 Return True
             Case Keys.Control Or Keys.Alt Or Keys.Q
-                GlobalFunctions.Pols.CmdKey(Nothing, keyData)
+                GlobalFunctions.Pols.CmdKey(Nothing, Keys.Alt Or Keys.Q)
                 Return True
             Case Keys.Control Or Keys.Alt Or Keys.O
                 Call TS_OpenPolyReport_Click(Nothing, Nothing)
