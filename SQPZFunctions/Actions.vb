@@ -320,7 +320,11 @@ Namespace Appli
                             Draw(p, Sub(B, T, F, A) G.DrawString(T, New PdfSharp.Drawing.XFont(F.Name, F.Size, CType(F.Style, PdfSharp.Drawing.XFontStyleEx)), PdfSharp.Drawing.XBrushes.Black, New PdfSharp.Drawing.XRect(B.X * K, B.Y * K, B.W * K, B.H * K),
                                                     If(A = StringAlignment.Far, PdfSharp.Drawing.XStringFormats.TopRight, If(A = StringAlignment.Center, PdfSharp.Drawing.XStringFormats.TopCenter, PdfSharp.Drawing.XStringFormats.TopLeft))),
                                  Sub(X1, Y1, X2, Y2, W) G.DrawLine(New PdfSharp.Drawing.XPen(PdfSharp.Drawing.XColors.Black, W * K), X1 * K, Y1 * K, X2 * K, Y2 * K),
-                                 Sub(B) G.DrawImage(PdfSharp.Drawing.XImage.FromStream(New IO.MemoryStream(Png(New Bitmap(B.Img)))), B.X * K, B.Y * K, B.W * K, B.H * K))
+                                 Sub(B)
+                                     Using Copy As New Bitmap(B.Img)
+                                         G.DrawImage(PdfSharp.Drawing.XImage.FromStream(New IO.MemoryStream(Png(Copy))), B.X * K, B.Y * K, B.W * K, B.H * K)
+                                     End Using
+                                 End Sub)
                         End Using
                     Next
                     If IO.Path.GetDirectoryName(FileName) <> "" Then IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FileName))

@@ -282,7 +282,9 @@ Partial Public Class PolyReportBuild
                 If R.Width = 0 Then Exit Sub
                 Img = New Bitmap(CInt(R.Width), CInt(R.Height))
                 CType(Img, Bitmap).SetResolution(B._Zoom * 25.4, B._Zoom * 25.4)
-                B.PaintDrawing(B.Dt.Rows(B.Dt.Rows.Count - 1)("VALUE"), New RectangleF(0, 0, R.Width, R.Height), Graphics.FromImage(Img), 0)
+                Using G As Graphics = Graphics.FromImage(Img)
+                    B.PaintDrawing(B.Dt.Rows(B.Dt.Rows.Count - 1)("VALUE"), New RectangleF(0, 0, R.Width, R.Height), G, 0)
+                End Using
         End Select
     End Sub
 
