@@ -113,6 +113,7 @@ Public Class ActionPolymorphe
       RedrawBtn()
       SaveDr()
     End If
+    F.Dispose()
   End Sub
   Private Sub RedrawBtn()
     ' A button turns red when at least one user row has NON_VISIBLE = 1.
