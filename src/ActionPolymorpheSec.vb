@@ -139,7 +139,7 @@ Public Class ActionPolymorpheSec
     End Sub
 
     Private Sub Btn_ReadOnly_Click(sender As Object, e As EventArgs) Handles Btn_ReadOnly.Click, Btn_Insert.Click, Btn_Delete.Click
-        Dim Menu As New MenuVisibility With {.Text = "Définition de la propriété " + sender.text}
+        Using Menu As New MenuVisibility With {.Text = "Définition de la propriété " + sender.text}
         Dim LaDt As DataTable = Nothing
         With Menu
             Dim Xcols As XElement = Appli.Xelt("xUserList")
@@ -179,6 +179,7 @@ Public Class ActionPolymorpheSec
                 SaveDr()
             End If
         End With
+        End Using
     End Sub
     Private Sub RedrawBtn()
         ' Red marks a property with at least one user restriction.
