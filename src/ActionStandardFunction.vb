@@ -44,7 +44,7 @@ Public Class ActionStandardFunction
         Try
             ' Empty PARAMETERS gives "SQ_", which finds no method. A method without the attribute
             ' throws on (0) and is caught, clearing the help.
-            Dim Meth As System.Reflection.MethodInfo = GlobalFunctions.StdFunctions.GetType.GetMethod("SQ_" & _Values(0))
+            Dim Meth As System.Reflection.MethodInfo = Array.Find(GlobalFunctions.StdFunctions.GetType.GetMethods, Function(mi As System.Reflection.MethodInfo) mi.Name = "SQ_" & _Values(0))
             If Meth IsNot Nothing Then
                 LblHelp.Text = Meth.GetCustomAttributes(GetType(StandardFunctionsAttribute), True)(0).Help
             End If
@@ -57,7 +57,7 @@ Public Class ActionStandardFunction
         Try
             ' The combo lists names without "SQ_", so the prefix is restored before the lookup.
             NewValue = "SQ_" + NewValue
-            Dim Meth As System.Reflection.MethodInfo = GlobalFunctions.StdFunctions.GetType.GetMethod(NewValue)
+            Dim Meth As System.Reflection.MethodInfo = Array.Find(GlobalFunctions.StdFunctions.GetType.GetMethods, Function(mi As System.Reflection.MethodInfo) mi.Name = CStr(NewValue))
             Dim Parameters As System.Reflection.ParameterInfo() = Meth.GetParameters
 
             Try
