@@ -28,6 +28,7 @@ Public Class AddConnection
 
         Task.Run(Sub()
 
+                     Try
                      ' GetDataSources blocks until servers on the network have answered, so it
                      ' runs off the form's thread. The timer below polls for the result.
                      DtServers = SqlDataSourceEnumerator.Instance.GetDataSources()
@@ -35,8 +36,8 @@ Public Class AddConnection
 
                      Dim Result As String
                      If Not ListIsLoaded Then
-                         ' Entries are separated by ";" and each one ends with one. Tps_Tick cuts
-                         ' the last character, so "LIST:A;B;" becomes "LIST:A;B".
+                         ' Entries are separated by ";" and each one ends with one. Tps_Tick trims
+                         ' the trailing ";", so "LIST:A;B;" becomes "LIST:A;B".
                          List = "LIST:"
                          For Each dr As DataRow In DtServers.Rows
                              ' Column 0 is the server name and column 1 is the instance. "SRV"
@@ -49,7 +50,7 @@ Public Class AddConnection
                                      First = Result
                                  End If
                                  List &= Result & ";"
-                             Else
+                             ElseIf Not PrepareDisconnect Then
                                  If First = "" Then
                                      First = Result
                                  End If
@@ -59,6 +60,7 @@ Public Class AddConnection
                          Next
                          ' An installer opened before the search finished gets the server list
                          ' now, and its refresh button is enabled.
+                         Me.Invoke(New MethodInvoker(Sub()
                          If Not Ads Is Nothing Then
                              Ads.LoadServerList(DtServers)
                              Ads.BtnRefresh.Enabled = True
@@ -67,7 +69,12 @@ Public Class AddConnection
                          ' as soon as it sees this flag.
                          ListIsLoaded = True
                          Me.BtnAddServer.Enabled = True
+                         End Sub))
                      End If
+                     Catch
+                         ' When the search fails, the timer stops waiting and loads what was found.
+                         ListIsLoaded = True
+                     End Try
                  End Sub)
         Tps.Start()
 
@@ -165,7 +172,7 @@ Public Class AddConnection
             Lbl_Wait.Visible = True
             Lbl_Wait.Text = "Recherche terminée." & vbCrLf & "Sélectionnez un serveur dans la liste ci-dessous."
 
-            GlobalPolymorphe.LoadComboList(Pg_Base, Nothing, List?.Substring(0, List.Length - 1), False, False, Pg_Base.Width, 400, "")
+            GlobalPolymorphe.LoadComboList(Pg_Base, Nothing, List?.TrimEnd(";"c), False, False, Pg_Base.Width, 400, "")
             Pg_Base.SelectedValue = First
             Pg_Base.Refresh()
             Exit Sub
