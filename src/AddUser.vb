@@ -2,11 +2,11 @@ Public Class AddUser : Inherits BaseForm
 
     Private _SpeakerCorner As Boolean
     Private Sub Txt_TextChanged(sender As Object, e As EventArgs) Handles TxtPwdConfirm.TextChanged, TxtUSer.TextChanged, TxtPwd.TextChanged
-        ' Without the strong policy, only a non-empty name and matching passwords are required, so
-        ' two empty password boxes pass. The length, character and category rules below apply only
-        ' while the box is checked.
+        ' Without the strong policy, outside forum mode only a non-empty name and matching passwords
+        ' are required, so two empty password boxes pass. In forum mode BtnEnabled's rules apply;
+        ' the digit and letter-case rules below apply only while the box is checked.
         If Not Ch_Strategie_pwd.Checked Then
-            BtnAdd.Enabled = TxtPwd.Text = TxtPwdConfirm.Text And Not TxtUSer.Text = ""
+            BtnAdd.Enabled = If(SpeakerCorner, BtnEnabled(), TxtPwd.Text = TxtPwdConfirm.Text And Not TxtUSer.Text = "")
         Else
             Dim nb, Maj, Min As Boolean
             If BtnEnabled() Then
