@@ -9,8 +9,8 @@ Public Class ChangePassWord
     End Sub
     
     Private Sub TxtPwd_TextChanged(sender As Object, e As EventArgs) Handles TxtPwd.TextChanged, TxtPwdConfirm.TextChanged
-        ' Two empty boxes also match, so clearing both after an edit enables the button.
-        BtnAdd.Enabled = (TxtPwd.Text = TxtPwdConfirm.Text)
+        ' Two empty boxes also match, so an empty password keeps the button disabled.
+        BtnAdd.Enabled = (TxtPwd.Text <> "" AndAlso TxtPwd.Text = TxtPwdConfirm.Text)
     End Sub
 
     Private Sub BtnAdd_Click(sender As Object, e As EventArgs) Handles BtnAdd.Click
