@@ -1,4 +1,5 @@
 Imports System.Data.Common
+Imports System.Text.RegularExpressions
 Imports SQPZFunctions
 Imports SQPZFunctions.General
 Public Module Disconnect
@@ -30,8 +31,8 @@ Public Module Disconnect
         _SQLNoExec = New List(Of NoEx)
         If PoldServer IsNot Nothing Then
             CreateTables(PoldServer, PoldLocal)
+            CreateFunctionsProceduresAndTriggers(PoldServer, PoldLocal, "")
         End If
-        CreateFunctionsProceduresAndTriggers(PoldServer, PoldLocal, "")
         NoExecute(PoldLocal)
         ShowPolyWaitMsg = False
     End Sub
@@ -86,9 +87,9 @@ Public Module Disconnect
         For Each dr In d.Rows
             DataType = "[" + dr("DATA_TYPE") + "]"
             Select Case DataType
-                Case "[decimal]" : DataType += "(" + dr("NUMERIC_PRECISION").ToString + "," + dr("NUMERIC_SCALE").ToString + ")"
+                Case "[decimal]", "[numeric]" : DataType += "(" + dr("NUMERIC_PRECISION").ToString + "," + dr("NUMERIC_SCALE").ToString + ")"
                 ' A CHARACTER_MAXIMUM_LENGTH of -1 is how INFORMATION_SCHEMA reports MAX.
-                Case "[nvarchar]", "[varchar]", "[char]", "[varbinary]" : DataType += "(" + If(dr("CHARACTER_MAXIMUM_LENGTH") = -1, "MAX", dr("CHARACTER_MAXIMUM_LENGTH").ToString) + ")"
+                Case "[nvarchar]", "[varchar]", "[char]", "[nchar]", "[varbinary]", "[binary]" : DataType += "(" + If(dr("CHARACTER_MAXIMUM_LENGTH") = -1, "MAX", dr("CHARACTER_MAXIMUM_LENGTH").ToString) + ")"
             End Select
             If Pold.GetDataScalar("SELECT DISTINCT S.NAME FROM sys.identity_columns S INNER JOIN sysobjects O ON S.OBJECT_ID = O.ID WHERE S.NAME = '" + Replace(dr("COLUMN_NAME").ToString, "'", "''") + "' AND O.NAME = '" + Replace(TableName, "'", "''") + "'", False, False, 30000) = dr("COLUMN_NAME") Then
                 ' The identity is always written with seed 1 and increment 1.
@@ -103,7 +104,7 @@ Public Module Disconnect
         If d IsNot Nothing Then
             ' The constraint name comes from the first row, so every returned row is taken as a
             ' column of that one primary key.
-            SQL += "CONSTRAINT [" + d.Rows(0).Item("CONSTRAINT_NAME") + "] PRIMARY KEY CLUSTERED (" + vbCrLf
+            SQL += "CONSTRAINT [" + d.Rows(0).Item("CONSTRAINT_NAME") + "] PRIMARY KEY " + Isnull(Pold.GetDataScalar("SELECT I.type_desc FROM sys.indexes I INNER JOIN sys.tables T ON I.object_id = T.object_id WHERE I.is_primary_key = 1 AND T.name = @p0", False, False, 30000, {TableName}), "CLUSTERED").ToString + " (" + vbCrLf
             For Each dr In d.Rows
                 SQL += dr("COLUMN_NAME") + " ASC,"
             Next
@@ -132,16 +133,17 @@ Public Module Disconnect
         SQL += "--CREATION DES INDEX" + vbCrLf
         SQL += "--------------------" + vbCrLf
         SQL += "GO" + vbCrLf
-        d = Pold.GetDataQuery("SELECT Idx.name, Col.name, Idx.is_unique
+        d = Pold.GetDataQuery("SELECT Idx.name, Col.name, Idx.is_unique, Idx.type_desc, IdxCol.is_included_column
                                 FROM sys.tables Tab
                                 INNER JOIN sys.indexes  Idx ON Tab.object_id = Idx.object_id 
                                 INNER JOIN sys.index_columns IdxCol ON IdxCol.object_id = Idx.object_id And IdxCol.index_id  = Idx.index_id 
                                 INNER JOIN sys.columns Col ON Col.object_id = IdxCol.object_id And Col.column_id    = IdxCol.column_id 
                                 WHERE Tab.type_desc = 'USER_TABLE' AND TAB.NAME = '" + Replace(TableName, "'", "''") + "' AND ISNULL(Idx.is_primary_key,0) = 0
-                                ORDER BY Idx.name, Idxcol.key_ordinal", "", False, False, False, Nothing, 30000, False, False)
+                                ORDER BY Idx.name, IdxCol.is_included_column, Idxcol.key_ordinal, IdxCol.index_column_id", "", False, False, False, Nothing, 30000, False, False)
 
         Dim LastName As String = ""
         Dim SQL2 As String = ""
+        Dim Included As Boolean = False
         ' Rows arrive ordered by index name and key position; a new name flushes the pending
         ' statement. Index IX_A with rows X then Y gives "CREATE NONCLUSTERED INDEX [IX_A] ON
         ' [T]([X], [Y])".
@@ -152,7 +154,11 @@ Public Module Disconnect
                     SQL += SQL2 + ")" + vbCrLf + "WITH (PAD_INDEX = OFF, STATISTICS_NORECOMPUTE = OFF, SORT_IN_TEMPDB = OFF, DROP_EXISTING = OFF, ONLINE = OFF, ALLOW_ROW_LOCKS = ON, ALLOW_PAGE_LOCKS = ON) ON [PRIMARY]" + GO1
                 End If
                 ' A null is_unique is treated as not unique.
-                SQL2 = "CREATE " + If(Isnull(dr(2), False), "UNIQUE ", "") + "NONCLUSTERED INDEX [" + dr(0) + "] ON [" + TableName + "]([" + dr(1) + "]"
+                SQL2 = "CREATE " + If(Isnull(dr(2), False), "UNIQUE ", "") + If(dr(3).ToString = "CLUSTERED", "CLUSTERED", "NONCLUSTERED") + " INDEX [" + dr(0) + "] ON [" + TableName + "]([" + dr(1) + "]"
+                Included = False
+            ElseIf dr(4) AndAlso Not Included Then
+                SQL2 += ") INCLUDE ([" + dr(1) + "]"
+                Included = True
             Else
                 SQL2 += ", [" + dr(1) + "]"
             End If
@@ -177,6 +183,7 @@ Public Module Disconnect
                                     WHERE tab1.name = '" + Replace(TableName, "'", "''") + "'", "", False, False, False, Nothing, 30000, False, False)
         LastName = ""
         SQL2 = ""
+        Dim SQL3 As String = ""
         Dim LastRow As DataRow = Nothing
         ' Columns of one constraint are merged only while rows with that name arrive one after
         ' another.
@@ -184,7 +191,7 @@ Public Module Disconnect
             If LastName <> dr("Name") Then
                 LastName = dr("Name")
                 If SQL2 <> "" Then
-                    SQL += SQL2 + ")" + vbCrLf + "REFERENCES [" + LastRow(3) + "] ([" + LastRow(4) + "])" + vbCrLf
+                    SQL += SQL2 + ")" + vbCrLf + "REFERENCES [" + LastRow(3) + "] (" + SQL3 + ")" + vbCrLf
                     ' NO_ACTION or an empty value writes no clause.
                     If ({"", "NO_ACTION"}).Contains(Isnull(LastRow(5), "")) = False Then SQL += "ON DELETE " + LastRow(5) + vbCrLf
                     If ({"", "NO_ACTION"}).Contains(Isnull(LastRow(6), "")) = False Then SQL += "ON UPDATE " + LastRow(6) + vbCrLf
@@ -193,13 +200,15 @@ Public Module Disconnect
                     SQL += "ALTER TABLE " + TableName + " CHECK CONSTRAINT [" + LastRow(0) + "]" + GO1
                 End If
                 SQL2 = "ALTER TABLE [" + TableName + "] WITH CHECK ADD  CONSTRAINT [" + dr(0) + "] FOREIGN KEY([" + dr(2) + "]"
+                SQL3 = "[" + dr(4) + "]"
             Else
-                SQL2 += ", [" + dr(1) + "]"
+                SQL2 += ", [" + dr(2) + "]"
+                SQL3 += ", [" + dr(4) + "]"
             End If
             LastRow = dr
         Next
         If SQL2 <> "" Then
-            SQL += SQL2 + ")" + vbCrLf + "REFERENCES [" + LastRow(3) + "] ([" + LastRow(4) + "])" + vbCrLf
+            SQL += SQL2 + ")" + vbCrLf + "REFERENCES [" + LastRow(3) + "] (" + SQL3 + ")" + vbCrLf
             If ({"", "NO_ACTION"}).Contains(Isnull(LastRow(5), "")) = False Then SQL += "ON DELETE " + LastRow(5) + vbCrLf
             If ({"", "NO_ACTION"}).Contains(Isnull(LastRow(6), "")) = False Then SQL += "ON UPDATE " + LastRow(6) + vbCrLf
             SQL += "GO" + vbCrLf
@@ -227,9 +236,9 @@ Public Module Disconnect
             Incr += 1
             PolyWaitMsg = "Création " + dr("XTYPE") + " - " + dr("NAME")
             PolyWaitProgress = Incr / d.Rows.Count * 100
-            ' When the name already exists locally, every "CREATE " in the text becomes "ALTER ",
-            ' not only the header.
-            If PoldLocal.GetDataScalar("SELECT COUNT(*) FROM sysobjects WHERE NAME = '" + dr("NAME").replace("'", "''") + "'", False, False, 30000) = 1 Then dr("DEFINITION") = dr("DEFINITION").ToString.Replace("CREATE ", "ALTER ")
+            ' When the name already exists locally, only the first "CREATE " in the text, the
+            ' header, becomes "ALTER ".
+            If PoldLocal.GetDataScalar("SELECT COUNT(*) FROM sysobjects WHERE NAME = '" + dr("NAME").replace("'", "''") + "'", False, False, 30000) = 1 Then dr("DEFINITION") = New Regex("CREATE ").Replace(dr("DEFINITION").ToString, "ALTER ", 1)
             If PoldLocal.ExecuteQuery(dr("DEFINITION"), False, 0) = -2 Then _SQLNoExec.Add(New NoEx(dr("Name"), dr("DEFINITION")))
         Next
         Return True
@@ -266,9 +275,9 @@ Public Module Disconnect
             ' An empty or missing 'Disconnect' parameter disables synchronization.
             If Linkserver <> "" Then
                 iSync = 0
-                ' The server login uses the local user name lowercased, with "dbo" replaced by
+                ' The server login uses the local user name lowercased, with the user "dbo" as
                 ' "sa".
-                PoldServer = New PolyData(Linkserver, Pold.Database, Pold.Username.ToLower.Replace("dbo", "sa"), Pold.PassWord)
+                PoldServer = New PolyData(Linkserver, Pold.Database, If(Pold.Username.ToLower = "dbo", "sa", Pold.Username.ToLower), Pold.PassWord)
                 ' Becomes the prefix put in for {SERVEUR}, for example "[SRV01].[Base]", followed
                 ' by ".dbo.TABLE".
                 Linkserver = "[" + Linkserver + "].[" + Pold.Database + "]"
@@ -281,10 +290,10 @@ Public Module Disconnect
                     PolyWaitProgress = iSync / dt.Rows.Count * 100
                     iSync += 1
                     If Isnull(dr("SQL"), "") <> "" Then
-                        ' The script is uppercased before substitution, so placeholders must match
-                        ' in uppercase, while the inserted FILTRE value keeps its case. Line ends
+                        ' Placeholders are matched ignoring case, and the script and the inserted
+                        ' FILTRE value keep their case. Line ends
                         ' become a lone CR.
-                        SQL = dr("SQL").ToString.ToUpper().Replace("{SERVEUR}", Linkserver).Replace("{FILTRE}", Isnull(dr("FILTRE"), "")).Replace(vbCrLf, Chr(13)).Replace(vbLf, Chr(13))
+                        SQL = Regex.Replace(Regex.Replace(dr("SQL").ToString, "\{SERVEUR\}", Function(m) Linkserver, RegexOptions.IgnoreCase), "\{FILTRE\}", Function(m) Isnull(dr("FILTRE"), "").ToString, RegexOptions.IgnoreCase).Replace(vbCrLf, Chr(13)).Replace(vbLf, Chr(13))
                         ' The trailing GO makes sure the last batch is split off.
                         SQL += Chr(13) + "GO" + Chr(13)
                         SQL = GetGoodSQL(SQL)
@@ -316,8 +325,8 @@ Public Module Disconnect
         For Each Line As String In SQL.Split(Chr(13))
             ' Only lines that begin with "--" are dropped; indented comments stay.
             If Line.StartsWith("--") = False Then
-                ' Any line beginning with GO becomes a bare GO, so "GO 5" is reduced to "GO".
-                If Line.ToUpper.StartsWith("GO") Then Line = "GO"
+                ' A line that is the word GO, alone or followed by more text, becomes a bare GO, so "GO 5" is reduced to "GO".
+                If Regex.IsMatch(Line, "^GO(\s|$)", RegexOptions.IgnoreCase) Then Line = "GO"
                 NewSQL += Line + Chr(13)
             End If
         Next

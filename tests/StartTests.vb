@@ -87,7 +87,7 @@ Public Class StartTests
         Dim PoldServer As New PolyData("SRVTEST", "SQPX_NOMADE", "sa", "Secret1", False)
         General.Pold = PoldServer
         App.Update_DataBase()
-        PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE}''', 'faite'", True)
+        PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Paramètres', 'Serveur vers local', 1, 'INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) SELECT ''SYNCHRO'', ''{FILTRE} le soir''', 'faite'", True)
         PoldServer.ExecuteQuery("INSERT SYNCHRO (ID, SENS, ORDRE, SQL, FILTRE) SELECT 'Tiers', 'Serveur vers local', 2, 'INSERT INTO TIERS SELECT * FROM {SERVEUR}.DBO.TIERS', NULL", True)
         PoldServer.ExecuteQuery("INSERT TIERS (TIERS) SELECT 'S1'", True)
         Call New PolyData(Environment.MachineName, "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
@@ -101,7 +101,7 @@ Public Class StartTests
             Pc.Show()
             Pc.BtnOk.PerformClick()
         End Using
-        Assert.Equal("faite", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
+        Assert.Equal("faite le soir", PoldLocal.GetDataScalar("SELECT VALEUR FROM SYS_PARAMETRE WHERE SYS_PARAMETRE = 'SYNCHRO'"))
         Assert.Equal("S1", PoldLocal.GetDataScalar("SELECT TIERS FROM TIERS WHERE TIERS = 'S1'"))
         ' With the server's database gone, the next login opens the local copy as it is, the server's error shown once.
         IO.File.Move(IO.Path.Combine(Db.Folder, "SRVTEST", "SQPX_NOMADE.sqlite"), IO.Path.Combine(Db.Folder, "SQPX_NOMADE.sqlite"))
