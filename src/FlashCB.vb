@@ -105,7 +105,7 @@ Public Class FlashCB
             End If
         End If
         ' Callers test for Blue to decide whether a scan passed.
-        Lbl.ForeColor = If(Lbl.Text.StartsWith("ERR:"), Color.Red, Color.Blue)
+        Lbl.ForeColor = If(Lbl.Text.ToUpper.StartsWith("ERR:"), Color.Red, Color.Blue)
         If SoundSignal And Lbl.ForeColor = Color.Red Then
             Dim MySound As String
             ' The sound file is named after ExecProcedure and plays only on errors when
@@ -129,7 +129,7 @@ Public Class FlashCB
             ' The procedure gets one quoted string and an unquoted quantity. For example, order
             ' "OF12", item "A7" and quantity 3 give EXEC proc 'OF12;A7',3, and without the order
             ' panel 'A7',3.
-            Lbl_Qte_Infos.Text = Pold.GetDataScalar("EXEC " & ExecProcedure & " '" & If(Txt_CB0.Visible, Txt_CB0.Text.Replace("'", "''") & ";", "") & Txt_CB.Text.Replace("'", "''") & "'," & Txt_Qte.Text, False, False, 30000)
+            Lbl_Qte_Infos.Text = Pold.GetDataScalar("EXEC " & ExecProcedure & " '" & If(Txt_CB0.Visible, Txt_CB0.Text.Replace("'", "''") & ";", "") & Txt_CB.Text.Replace("'", "''") & "'," & CDbl(Txt_Qte.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), False, False, 30000)
             If Not Pols.CurrentPol Is Nothing Then
                 If RefreshAllData.ToLower <> "false" Then
                     Pol = GetPolRefreshAllData()
