@@ -62,6 +62,10 @@ Public Class Gen_FSaisie
         Else
             'Génération de la période
             Dim Period As String = (If(ChLundi.Checked, "Lundi,", "") & If(ChMardi.Checked, "Mardi,", "") & If(ChMercredi.Checked, "Mercredi,", "") & If(ChJeudi.Checked, "Jeudi,", "") & If(ChVendredi.Checked, "Vendredi,", "") & If(ChSamedi.Checked, "Samedi,", "") & If(ChDimanche.Checked, "Dimanche,", ""))
+            If Period = "" Then
+                PolyMessage(App.Traduction("Vous devez sélectionner au moins un jour."), "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End If
             ' Drops the trailing comma. At least one day must be checked, since Substring throws
             ' on an empty string.
             Period = Period.Substring(0, Period.Length - 1)
@@ -151,6 +155,7 @@ Public Class Gen_FSaisie
                 UpdateField()
             Case Else
         End Select
+        Cal.Dispose()
 
     End Sub
 
