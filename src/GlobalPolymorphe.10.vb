@@ -123,9 +123,9 @@ Partial Public Module GlobalPolymorphe
             If IsNumeric(list.GetAttribute("height")) Then heightCombo = CInt(list.GetAttribute("height"))
         End If
 
-        ' Default height 500; the width always starts at the cell width.
+        ' Default height 500; the width defaults to the cell width.
         If heightCombo = 0 Then heightCombo = 500
-        widthCombo = CInt(P.CurrentCell.Width)
+        If widthCombo = 0 Then widthCombo = CInt(P.CurrentCell.Width)
         Dim fieldName As String = P.CurrentCell.FieldName
         ' Combos are cached per field name, so the handlers below are attached once per cached
         ' instance.
