@@ -138,7 +138,7 @@ Partial Public Module GlobalPolymorphe
                                         ' An exact whole hour, such as 14:00, matches that hour,
                                         ' 14:00 up to 15:00.
                                         If DTM.Hour > 0 And DTM.Minute = 0 Then
-                                            GetFilter += "[" + Fieldz + "] >= '" + DTM.ToShortDateString + " " + DTM.ToString("HH") + ":00:00' AND [" + Fieldz + "] < '" + DTM.ToShortDateString + " " + DTM.AddHours(1).ToString("HH") + ":00:00' AND "
+                                            GetFilter += "[" + Fieldz + "] >= '" + DTM.ToShortDateString + " " + DTM.ToString("HH") + ":00:00' AND [" + Fieldz + "] < '" + DTM.AddHours(1).ToShortDateString + " " + DTM.AddHours(1).ToString("HH") + ":00:00' AND "
                                         Else
                                             GetFilter += "[" + Fieldz + "] " + Operateur + DTM.ToString("dd/MM/yy HH:mm") + "' AND "
                                         End If

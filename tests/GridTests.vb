@@ -95,6 +95,12 @@ Public Class GridTests
         Pg.CurrentFilter.Add("LIVRAISON", "31/12/2026")
         GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
         Assert.Equal(2, Pg.Bs.Count)
+        ' An exact hour of 23:00 runs up to midnight of the next day.
+        Pg.CurrentDt.Rows.Add("Ecrou", 1, 1.0, New Date(2026, 12, 31, 23, 30, 0), True)
+        Pg.CurrentFilter("LIVRAISON") = "31/12/2026 23:00"
+        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
+        Assert.Equal("Ecrou", Pg.Bs.Cast(Of DataRowView).Single()("ARTICLE"))
+        Pg.CurrentFilter("LIVRAISON") = "31/12/2026"
         Pg.CurrentFilter.Add("ARTICLE", "*o")
         Pg.CurrentFilter.Add("QTE", ">= 10")
         Pg.CurrentFilter.Add("PRIX", "<2,5")
