@@ -475,7 +475,7 @@ Partial Public Module GlobalPolymorphe
                     St = CInt(P.StartRow)
                     St1 = P.StartColumn
                     Ed = If(P.CurrentCell Is Nothing, St, P.CurrentCell.Row)
-                    Ed1 = If(P.CurrentCell Is Nothing, St, P.CurrentCell.Column)
+                    Ed1 = If(P.CurrentCell Is Nothing, St1, P.CurrentCell.Column)
                 End If
             End If
             ' The corners are swapped so that start is no greater than end, which CellIsSelected
@@ -501,7 +501,7 @@ Partial Public Module GlobalPolymorphe
         For i As Integer = P.SelectedZones.Count - 1 To 0 Step -1
             Dim S() As String = P.SelectedZones(i).Split(CChar(","))
 
-            If CInt(S(0)) = P.StartRow And CInt(S(1)) = P.StartColumn Then P.SelectedZones.RemoveAt(i)
+            If (CInt(S(0)) = P.StartRow Or CInt(S(2)) = P.StartRow) And (CInt(S(1)) = P.StartColumn Or CInt(S(3)) = P.StartColumn) Then P.SelectedZones.RemoveAt(i)
         Next
         AddSelectedZones(P, C)
 
