@@ -258,12 +258,15 @@ Partial Public Module GlobalPolymorphe
         If Sz.Width = 0 Then Return F
         If Text = "" Then Return F
         Dim Sza As SizeF = New SizeF(Sz.Width, 5000)
+        Dim OriginalF As Font = F
 
 
         Dim Szr As SizeF = GetSizeString(Text, F, -1, Nothing, Sza)
         Do While Szr.Height > Sz.Height
             If F.Size - 0.8 < MinimumSizeFont Then Exit Do
-            F = New Font(F.FontFamily, CSng(F.Size - 0.2), F.Style)
+            Dim NewF As New Font(F.FontFamily, CSng(F.Size - 0.2), F.Style)
+            If F IsNot OriginalF Then F.Dispose()
+            F = NewF
 
             Szr = GetSizeString(Text, F, -1, Nothing, Sza)
         Loop
