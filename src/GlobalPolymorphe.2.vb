@@ -66,6 +66,8 @@ Partial Public Module GlobalPolymorphe
                     End If
                     If col = -1 Then
                         col = P.Columns.Count - 1
+                        RowAdd = -1
+                        GoPrev = True
                         cpt += 1
                     End If
                 End While
