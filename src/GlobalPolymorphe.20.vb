@@ -23,6 +23,7 @@ Partial Module GlobalPolymorphe
 				P.Pl.Pp._StopDo = True
 			End If
 			If P.CurrentDr Is Nothing OrElse P.CurrentDr.RowState = DataRowState.Deleted Then
+				If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 				Exit Sub
 			End If
 
@@ -32,6 +33,7 @@ Partial Module GlobalPolymorphe
 
 			If P.CurrentDt.TableName = "TIERS" And Not NewValue Is DBNull.Value AndAlso Appli.App.ControlTvaSiren Then
 				If Not Await Appli.App.UpdatePolymorpheTiers(P.CurrentDr, NewValue.ToString, P.CurrentCell.FieldNameWithoutAccodance) Then
+					If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 					Exit Sub
 				End If
 			End If
@@ -40,12 +42,14 @@ Partial Module GlobalPolymorphe
 				If P.CurrentDr(1).ToString.Contains("TVA") Then
 					If Not Appli.App.IsValidVatNumber(NewValue).Item1 Then
 						GlobalFunctions.PolyMessage("Erreur dans le numéro de TVA Intracommunautaire.", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+						If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 						Exit Sub
 					End If
 				End If
 				If P.CurrentDr(1).ToString.Contains("SIRET") Then
 					If Not Appli.App.IsValidSiret(NewValue) Then
 						GlobalFunctions.PolyMessage("Erreur dans le numéro de SIRET.", "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+						If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 						Exit Sub
 					End If
 				End If
@@ -61,10 +65,12 @@ Partial Module GlobalPolymorphe
 
 			Dim xml As XmlElement = P.CurrentCell.Xml
 			Dim OldValueData As Object
+			Dim DontSaveBefore As Boolean = P.Pol IsNot Nothing AndAlso P.Pol.DontSaveNewValue
 			Try
 
 				OldValueData = P.CurrentDr(Col.ColumnName)
 			Catch
+				If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 				Exit Sub
 			End Try
 			Try
@@ -79,10 +85,12 @@ Partial Module GlobalPolymorphe
 						NewValue = CompileFunction(NewValue.Replace("%", "/100.00").Replace(" ", "").Replace(",", "."))
 						If NewValue Is Nothing Then
 							GlobalFunctions.PolyMessage(Appli.App.Traduction("Vous ne pouvez pas saisir une valeur alphabétique dans un champ numérique"), "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+							If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 							Exit Sub
 						End If
 					Catch ex As Exception
 						GlobalFunctions.PolyMessage(Appli.App.Traduction("Erreur dans votre formule.") & vbCrLf & ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+						If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 						Exit Sub
 					End Try
 				End If
@@ -152,15 +160,18 @@ Partial Module GlobalPolymorphe
 											GlobalFunctions.PolyMessage(Appli.App.Traduction("Alerte") & vbCrLf & sqls.Split(":")(1), "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
 										ElseIf sqls.ToUpper.StartsWith("CONFIRMER:") Or sqls.ToUpper.StartsWith("CONFIRM:") Then
 											If GlobalFunctions.PolyMessage(Appli.App.Traduction("Alerte") & vbCrLf & sqls.Split(":")(1), "Séquoia PX.NET", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.No Then
+												If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 												Exit Sub
 											End If
 										Else
 											GlobalFunctions.PolyMessage(Appli.App.Traduction("La donnée ne peut pas être validée.") & vbCrLf & Appli.App.Traduction("Elle ne répond pas aux critères de test définis en mode création.") & vbCrLf & sqls, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+											If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 											Exit Sub
 										End If
 									End If
 								Catch ex As Exception
 									GlobalFunctions.PolyMessage(Appli.App.Traduction("La donnée ne peut pas être validée. Vous avez une erreur dans votre formule de test.") & vbCrLf & sqls.ToString, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+									If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 									Exit Sub
 								End Try
 							End If
@@ -196,6 +207,7 @@ Partial Module GlobalPolymorphe
 					SQPZFunctions.Polymorphe.PolymorpheFunctions.ControlDefaultValueAfterValidate(P.Pol?.Xml, P.CurrentDr, Col.ColumnName, GetRDatas(P.Pol, Nothing))
 				Catch ex As Exception
 					GlobalFunctions.PolyMessage(ex.Message, "Polymorphe.ValueValidate1", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+					If P.Pl IsNot Nothing Then P.Pl.Pp._StopDo = False
 					Exit Sub
 				End Try
 
@@ -204,8 +216,9 @@ Partial Module GlobalPolymorphe
 				End If
 
 				If P.Pol IsNot Nothing Then
+					Dim DontSave As Boolean = P.Pol.DontSaveNewValue And Not DontSaveBefore
 					P.Pol.DontSaveNewValue = False
-					If P.Pol.DontSaveNewValue Then GoTo EndSave
+					If DontSave Then GoTo EndSave
 				End If
 
 				If P.CurrentDr.RowState = DataRowState.Detached Then
