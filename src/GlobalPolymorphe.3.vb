@@ -211,11 +211,11 @@ Partial Public Module GlobalPolymorphe
                         ' The popup is flipped left when it would pass the screen's right edge. It
                         ' is flipped above when it would pass the bottom, and then clamped at Y 5
                         ' by reducing its height.
-                        If Pos.X + .Width >= P.ParentForm.Left + My.Computer.Screen.Bounds.Width Then Pos.X = Pos.X - (.Width - Pc.Width)
-                        If Pos.Y + .Height >= P.ParentForm.Top + My.Computer.Screen.Bounds.Height - 30 Then
+                        If Pos.X + .Width >= Screen.FromPoint(Pos).Bounds.Right Then Pos.X = Pos.X - (.Width - Pc.Width)
+                        If Pos.Y + .Height >= Screen.FromPoint(Pos).Bounds.Bottom - 30 Then
                             Pos.Y = Pos.Y - (.Height - Pc.Height)
                             If Pos.Y < 5 Then
-                                .Height -= (Math.Abs(Pos.Y) + 5)
+                                .Height -= (5 - Pos.Y)
                                 Pos.Y = 5
                             End If
                         End If
