@@ -135,7 +135,7 @@ Partial Public Module GlobalPolymorphe
             End If
         End If
         DoWhileXml(P, GetMyXml(P, P.Xml))
-        AdjustHorizontalScrollBar(P)
+        AdjustVerticalScrollBar(P)
         AdjustHorizontalScrollBar(P)
         P.FontTitle = New Font(DefaultFontTitleColumn, DefaultFontSizeTitleColumn * P.Zoom)
         CalculatePolygridTotal(P)
