@@ -214,7 +214,9 @@ Partial Public Module GlobalPolymorphe
                 If ArboViewSign > -1 Then
                     Dim r2 = New RectangleF(xc - (DefaultWidthArboView * P.Zoom / 2) + 2, r.Top + (r.Height / 2) - (DefaultWidthArboView * P.Zoom / 2) + 2, (DefaultWidthArboView * P.Zoom) - 4, (DefaultWidthArboView * P.Zoom) - 4)
                     C = If(ArboViewSign = 1, Color.IndianRed, Color.YellowGreen)
-                    g.FillRectangle(New SolidBrush(C), r2)
+                    Using B As New SolidBrush(C)
+                        g.FillRectangle(B, r2)
+                    End Using
                     g.DrawRectangle(PColor, r2.Left, r2.Top, r2.Width, r2.Height)
                     g.DrawLine(PCross, r2.Left + 2 * P.Zoom, r2.Top + r2.Height / 2, r2.Left + r2.Width - 2 * P.Zoom, r2.Top + r2.Height / 2)
                     If ArboViewSign = 0 Then
@@ -224,6 +226,8 @@ Partial Public Module GlobalPolymorphe
 
             End If
         Next
+        PColor.Dispose()
+        PCross.Dispose()
         ' This is the width used by the tree, so the caller can shift the cell text. For example,
         ' 3 levels with width 16 at zoom 1 give 48.
         Return KeyLength * DefaultWidthArboView * P.Zoom
@@ -251,7 +255,7 @@ Partial Public Module GlobalPolymorphe
                 Return Nothing
             End If
             Try
-                If P.CurrentDt.Columns.Item(P.CurrentCell.FieldNameWithoutAccodance).DataType Is GetType(Byte()) Then
+                If P.CurrentDt.Columns.Item(Pc.FieldNameWithoutAccodance).DataType Is GetType(Byte()) Then
                     ' n'arrive jamais avec image 
                     Return Nothing
                 End If
@@ -351,22 +355,24 @@ Partial Public Module GlobalPolymorphe
         If DrawRowState = 0 Then
             'Exemple cas field serveur
             If Not P.CurrentDt?.Columns(FieldName).DataType.ToString = "System.Boolean" Then
-                g.DrawString("...", ff, New SolidBrush(Color.Black), New Rectangle(r_Frame.Left, r_Frame.Top, r_Frame.Width, r_Frame.Height / 2), sf)
+                g.DrawString("...", ff, Brushes.Black, New Rectangle(r_Frame.Left, r_Frame.Top, r_Frame.Width, r_Frame.Height / 2), sf)
             End If
 
             g.DrawLine(Pens.DarkGray, New Point(r_Frame.Left + 2, r_Frame.Top + r_Frame.Height / 2), New Point(r_Frame.Left + r_Frame.Width - 4, r_Frame.Top + r_Frame.Height / 2))
-            g.DrawString("V", ff, New SolidBrush(Color.Black), New Rectangle(r_Frame.Left, r_Frame.Top + r_Frame.Height / 2, r_Frame.Width, r_Frame.Height / 2), sf)
+            g.DrawString("V", ff, Brushes.Black, New Rectangle(r_Frame.Left, r_Frame.Top + r_Frame.Height / 2, r_Frame.Width, r_Frame.Height / 2), sf)
         Else
             ' "3D" goes in the top half and the image goes below, shifted 7 px left of centre.
             ' When 3D is hidden, only the image is drawn.
             If Not Hidden3D And Not P.No3D And Not No3d Then
-                g.DrawString("3D", ff, New SolidBrush(Color.Red), New Rectangle(r_Frame.Left, r_Frame.Top, r_Frame.Width, r_Frame.Height / 2), sf)
+                g.DrawString("3D", ff, Brushes.Red, New Rectangle(r_Frame.Left, r_Frame.Top, r_Frame.Width, r_Frame.Height / 2), sf)
                 g.DrawLine(Pens.DarkGray, New Point(r_Frame.Left + 2, r_Frame.Top + r_Frame.Height / 2), New Point(r_Frame.Left + r_Frame.Width - 4, r_Frame.Top + r_Frame.Height / 2))
                 If Not Img Is Nothing Then g.DrawImage(Img, New Point(r_Frame.Left + r_Frame.Width / 2 - 7, r_Frame.Top + r_Frame.Height / 2))
             Else
                 If Not Img Is Nothing Then g.DrawImage(Img, New Point(r_Frame.Left + r_Frame.Width / 2 - 7, r_Frame.Top + r_Frame.Height / 2))
             End If
         End If
+        ff.Dispose()
+        sf.Dispose()
     End Sub
 
     Friend Sub InitRowHeight(ByVal P As PolyGrid)
