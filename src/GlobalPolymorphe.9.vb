@@ -157,7 +157,7 @@ Partial Public Module GlobalPolymorphe
                 End If
                 ' A large step of 5 is kept only while it fits under Maximum. Otherwise the scroll
                 ' moves one column at a time.
-                If P.Hs.LargeChange > P.Hs.Maximum Then
+                If 5 > P.Hs.Maximum Then
                     P.Hs.LargeChange = 1
                 Else
                     P.Hs.LargeChange = 5
@@ -197,7 +197,7 @@ Partial Public Module GlobalPolymorphe
                         P.Vs.Value = 0
                     End If
                     P.Vs.Maximum = P.Bs.Count
-                    If P.Vs.LargeChange > P.Vs.Maximum Then
+                    If 5 > P.Vs.Maximum Then
                         P.Vs.LargeChange = 1
                     Else
                         P.Vs.LargeChange = 5
@@ -529,7 +529,7 @@ Partial Public Module GlobalPolymorphe
             P.SelectedZones.Clear()
             GotoCell(P, 0, 0, False)
             TactileKeyValueValidate = False
-            Dim Clc As New PolyKeyboard With {
+            Using Clc As New PolyKeyboard With {
              .Pol = P
             }
             ' The tactilekey attribute needs at least four parts separated by ';': the key list,
@@ -572,6 +572,7 @@ Partial Public Module GlobalPolymorphe
                 Return False
             End If
             Return True
+            End Using
         Else
 
             ' With no tactilekey attribute, the Windows on-screen keyboard may be launched, and
@@ -585,7 +586,7 @@ Partial Public Module GlobalPolymorphe
 
     Public Function ShowTactileKey(ByVal Title As String, ByVal List As String, ByVal ColQty As Int16, ByVal LineQty As Int16, ByVal StartValue As String, ByVal Width As Int16, ByVal Height As Int16) As String
 
-        Dim Clc As New PolyKeyboard With {
+        Using Clc As New PolyKeyboard With {
             .Text = Title
         }
         Clc.Pnl1.Visible = False
@@ -601,6 +602,7 @@ Partial Public Module GlobalPolymorphe
             ' Cancel returns "", the same result as confirming an empty entry.
             Return ""
         End If
+        End Using
     End Function
 
 End Module
