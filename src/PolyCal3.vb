@@ -9,6 +9,8 @@ Public Class PolyCal3
     Public NoWeekEnd As Boolean
     Dim ColumnWidth As Integer
     Dim RowHeight As Integer
+    ' Set while the two dates are held swapped, after a drag ended before the pressed day.
+    Dim Reversed As Boolean
 
     ''' <summary>
     ''' Twelve months of 42 days each (six weeks of seven), each month starting on the Monday on or
@@ -94,8 +96,8 @@ Public Class PolyCal3
 
     Private Sub CBYear_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CBYear.SelectedIndexChanged
         For Month As Integer = 0 To 11
-            ' The string is built as day/month/year and CDate reads it with the current culture.
-            Dim d As Date = CDate("01/" & (Month + 1).ToString("00") & "/" & CBYear.SelectedItem.ToString)
+            ' The 1st of the month is built from its numeric parts, whatever the current culture.
+            Dim d As Date = New Date(CInt(CBYear.SelectedItem), Month + 1, 1)
             ' Back up to Monday: Sunday (0) goes back 6 days, any other day goes back DayOfWeek -
             ' 1. For example, a Wednesday 1st (3) goes back 2 days.
             d = d.AddDays(If(d.DayOfWeek = 0, -6, -d.DayOfWeek + 1))
@@ -159,7 +161,7 @@ Public Class PolyCal3
                     Case 7
                         txt = "Dim"
                 End Select
-                Dim fn As New Font("Arial", 9)     'font normale
+                Dim fn As Font = fb     'font normale
                 Dim black As Color = Color.Black
                 For col As Integer = 0 To 3
                     r = New Rectangle(3 + ColumnWidth * i + ColumnWidth * col * 8, top, ColumnWidth, RowHeight)
@@ -167,7 +169,7 @@ Public Class PolyCal3
                     e.Graphics.DrawRectangle(Pens.Black, r)
                     fn = fb
                     black = Color.Black
-                    If FirstSelectedDate.DayOfWeek = i Then
+                    If (CInt(FirstSelectedDate.DayOfWeek) + 6) Mod 7 + 1 = i Then
                         ' Column (0-3) of the first selected month within its row of four. For
                         ' example, June gives 6 - 4 - 1 = 1.
                         If FirstSelectedDate.Month - (If(FirstSelectedDate.Month <= 4, 0, If(FirstSelectedDate.Month <= 8, 4, 8))) - 1 = col Then
@@ -175,10 +177,14 @@ Public Class PolyCal3
                             black = Color.Blue
                         End If
                     End If
-                    e.Graphics.DrawString(txt, fn, New SolidBrush(black), r, sf)
+                    Using br As New SolidBrush(black)
+                        e.Graphics.DrawString(txt, fn, br, r, sf)
+                    End Using
+                    If fn IsNot fb Then fn.Dispose()
                 Next
             Next
             top += RowHeight
+            fb.Dispose()
             fb = New Font("Arial", 9, FontStyle.Regular)    ' font small
 
             For NM = 0 To 2
@@ -188,7 +194,9 @@ Public Class PolyCal3
                     d = Months(deco_month + NM * 4, 7)
                     d = d.AddDays(-d.Day + 1)
                     r = New Rectangle(3 + deco_month * ColumnWidth * 8, top, ColumnWidth * 8, RowHeight)
-                    e.Graphics.FillRectangle(New SolidBrush(GetColorSeason(d.Month)), r)
+                    Using sb As New SolidBrush(GetColorSeason(d.Month))
+                        e.Graphics.FillRectangle(sb, r)
+                    End Using
                     e.Graphics.DrawRectangle(Pens.LightGray, r)
                     e.Graphics.DrawString(d.ToString("MMMM yy"), fd, Brushes.Black, r, sf)
                     ' Clicking a month title selects that whole month.
@@ -223,13 +231,21 @@ Public Class PolyCal3
                             e.Graphics.DrawRectangle(Pens.LightGray, r)
                             e.Graphics.DrawString(d.ToString("dd"), fb, If(d.DayOfWeek = DayOfWeek.Sunday Or d.DayOfWeek = DayOfWeek.Saturday, If(d >= MinDate And d <= MaxDate, If(NoWeekEnd, Brushes.LightGray, Brushes.SteelBlue), Brushes.LightGray), If(d >= MinDate And d <= MaxDate, Brushes.Black, Brushes.LightGray)), r, sf)
                             ' Today is circled in red.
-                            If d.Date = Now.Date() Then e.Graphics.DrawEllipse(New Pen(Color.Red, 3), New Rectangle(r.Left + 5, r.Top + 5, r.Width - 10, r.Height - 10))
+                            If d.Date = Now.Date() Then
+                                Using rp As New Pen(Color.Red, 3)
+                                    e.Graphics.DrawEllipse(rp, New Rectangle(r.Left + 5, r.Top + 5, r.Width - 10, r.Height - 10))
+                                End Using
+                            End If
                             DtX.Rows.Add(r.Left, r.Top, r.Width, r.Height, d, d)
                         Next
                     Next
                     top += RowHeight
                 Next
             Next
+            fb.Dispose()
+            fd.Dispose()
+            sf.Dispose()
+            brush.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -269,6 +285,12 @@ Public Class PolyCal3
         End Try
     End Sub
     Private Sub SetSelectedDates(x As Integer, y As Integer, WhatsDate As String)
+        If Reversed Then
+            Dim t0 As Date = FirstSelectedDate
+            FirstSelectedDate = LastSelectedDate
+            LastSelectedDate = t0
+            Reversed = False
+        End If
         ' The top-left "Sem" header cell selects the whole displayed year.
         If x < ColumnWidth And y < TS.Height + 3 + RowHeight Then
             FirstSelectedDate = CDate("01/01/" & CBYear.SelectedItem.ToString)
@@ -286,6 +308,12 @@ Public Class PolyCal3
         ' In multi-select, only the start is raised to MinDate and only the end is lowered to
         ' MaxDate. In single mode, the start is clamped to both and the end follows it.
         If MultiSelect Then
+            If LastSelectedDate < FirstSelectedDate Then
+                Dim t As Date = FirstSelectedDate
+                FirstSelectedDate = LastSelectedDate
+                LastSelectedDate = t
+                Reversed = True
+            End If
             If FirstSelectedDate < MinDate Then FirstSelectedDate = MinDate
             If LastSelectedDate > MaxDate Then LastSelectedDate = MaxDate
         Else
@@ -293,13 +321,13 @@ Public Class PolyCal3
             If FirstSelectedDate > MaxDate Then FirstSelectedDate = MaxDate
             LastSelectedDate = FirstSelectedDate
         End If
-        ' Saturday and Sunday are pulled back to the preceding Friday. This runs after the min/max
-        ' clamp.
+        ' Saturday and Sunday are pulled back to the preceding Friday, or moved on to the next
+        ' Monday when that Friday is below MinDate. This runs after the min/max clamp.
         If NoWeekEnd = True Then
-            If FirstSelectedDate.DayOfWeek = DayOfWeek.Sunday Then FirstSelectedDate = FirstSelectedDate.AddDays(-2)
-            If FirstSelectedDate.DayOfWeek = DayOfWeek.Saturday Then FirstSelectedDate = FirstSelectedDate.AddDays(-1)
-            If LastSelectedDate.DayOfWeek = DayOfWeek.Sunday Then LastSelectedDate = LastSelectedDate.AddDays(-2)
-            If LastSelectedDate.DayOfWeek = DayOfWeek.Saturday Then LastSelectedDate = LastSelectedDate.AddDays(-1)
+            If FirstSelectedDate.DayOfWeek = DayOfWeek.Sunday Then FirstSelectedDate = FirstSelectedDate.AddDays(If(FirstSelectedDate.AddDays(-2) < MinDate, 1, -2))
+            If FirstSelectedDate.DayOfWeek = DayOfWeek.Saturday Then FirstSelectedDate = FirstSelectedDate.AddDays(If(FirstSelectedDate.AddDays(-1) < MinDate, 2, -1))
+            If LastSelectedDate.DayOfWeek = DayOfWeek.Sunday Then LastSelectedDate = LastSelectedDate.AddDays(If(LastSelectedDate.AddDays(-2) < MinDate, 1, -2))
+            If LastSelectedDate.DayOfWeek = DayOfWeek.Saturday Then LastSelectedDate = LastSelectedDate.AddDays(If(LastSelectedDate.AddDays(-1) < MinDate, 2, -1))
         End If
 
         UpdateLblDate()
