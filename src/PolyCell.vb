@@ -308,6 +308,7 @@ Public Class PolyCell
             Return PolyStructure.Xml
         End Get
         Set(value As XmlElement)
+            If PolyStructure Is Nothing Then Exit Property
             PolyStructure.Xml = value
         End Set
     End Property
