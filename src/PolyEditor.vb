@@ -346,7 +346,7 @@ Public Class PolyEditor
     Private Sub RTB_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RTB.MouseWheel
         ' The zoom is stored only when Ctrl is held, as Ctrl+wheel is what changes the RichTextBox
         ' zoom.
-        If My.Computer.Keyboard.CtrlKeyDown Then Appli.App.SetConfigElement("Editor/Zoom", CStr(RTB.ZoomFactor))
+        If My.Computer.Keyboard.CtrlKeyDown Then RTB.BeginInvoke(New MethodInvoker(Sub() Appli.App.SetConfigElement("Editor/Zoom", CStr(RTB.ZoomFactor))))
     End Sub
 
 End Class
