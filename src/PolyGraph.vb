@@ -44,10 +44,16 @@ Public Class PolyGraph
             Ch.ChartAreas.Add(idx.ToString)
             Ch.Legends.Add(idx.ToString)
         Else
-            ' Series are cleared before reloading because RefreshGraph names each series after its
+            ' This area's series are cleared before reloading because RefreshGraph names each series after its
             ' value column, and a second series with the same name throws and stops the load.
-            Ch.Series.Clear()
-            Ch.Titles.Clear()
+            For i As Integer = Ch.Series.Count - 1 To 0 Step -1
+                If idx = 0 OrElse Ch.Series(i).ChartArea = Ch.ChartAreas(idx).Name Then
+                    Ch.Series.RemoveAt(i)
+                End If
+            Next
+            While Ch.Titles.Count > idx
+                Ch.Titles.RemoveAt(idx)
+            End While
             Ch.ChartAreas(idx).Name = idx.ToString
             Ch.Legends(idx).Name = idx.ToString
         End If
@@ -84,8 +90,8 @@ Public Class PolyGraph
         Ch.Titles(idx).ForeColor = GetColor(Isnull(Dr("TITRE_POLICE_COULEUR"), ""), Color.Black)
         Ch.Titles(idx).DockedToChartArea = idx.ToString
 
-        ' TitleX writes to the first chart area, whatever idx is. The same holds for TitleY.
-        TitleX = ReplaceAccodanceAndExecuteSQL(Pols.CurrentPol, Pols.CurrentDatarow, CStr(Isnull(Dr("TITRE_X"), "")), False, False, Nothing, Nothing, False, False)
+        ' The axis titles are written to the chart area at idx.
+        Ch.ChartAreas(idx).AxisX.Title = ReplaceAccodanceAndExecuteSQL(Pols.CurrentPol, Pols.CurrentDatarow, CStr(Isnull(Dr("TITRE_X"), "")), False, False, Nothing, Nothing, False, False)
         If IsDBNull(Dr("TITRE_X_POLICE")) Then
             Dr("TITRE_X_POLICE") = "[Font: Name=Arial, Size=14]"
         End If
@@ -94,7 +100,7 @@ Public Class PolyGraph
         ' An interval of 1 labels every X category.
         Ch.ChartAreas(idx).AxisX.Interval = 1
 
-        TitleY = ReplaceAccodanceAndExecuteSQL(Pols.CurrentPol, Pols.CurrentDatarow, CStr(Isnull(Dr("TITRE_Y"), "")), False, False, Nothing, Nothing, False, False)
+        Ch.ChartAreas(idx).AxisY.Title = ReplaceAccodanceAndExecuteSQL(Pols.CurrentPol, Pols.CurrentDatarow, CStr(Isnull(Dr("TITRE_Y"), "")), False, False, Nothing, Nothing, False, False)
         If IsDBNull(Dr("TITRE_Y_POLICE")) Then
             Dr("TITRE_Y_POLICE") = "[Font: Name=Arial, Size=14]"
         End If
@@ -206,9 +212,9 @@ Public Class PolyGraph
     End Sub
     Private Overloads Sub Ch_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles Ch.MouseDoubleClick
 
-        Dim Pos = Ch.Titles(0).Position
+        Dim Hit = Ch.HitTest(e.X, e.Y)
 
-        If Pos.X <= e.X And Pos.X + Pos.Width >= e.X And Pos.Y <= e.Y And Pos.Y + Pos.Height >= e.Y Then
+        If Hit.ChartElementType = ChartElementType.Title AndAlso Hit.Object Is Ch.Titles(0) Then
             MsgBox("")
         End If
 

@@ -43,6 +43,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Sub Clear()
             Items.Clear()
         End Sub
+        Public Sub RemoveAt(index As Integer)
+            Items.RemoveAt(index)
+        End Sub
         Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
             Return Items.GetEnumerator()
         End Function
@@ -89,6 +92,10 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property DockedToChartArea As String = ""
         Public Property Alignment As ContentAlignment = ContentAlignment.MiddleCenter
         Public Property Position As New ElementPosition
+    End Class
+    Public Class HitTestResult
+        Public Property ChartElementType As ChartElementType
+        Public Property [Object] As Object
     End Class
 
     Public Class DataPoint
@@ -199,6 +206,12 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             MyBase.OnPaint(e)
             Render(e.Graphics, ClientRectangle)
         End Sub
+
+        ' A title is hit inside the rectangle where Render last drew it.
+        Public Function HitTest(x As Integer, y As Integer) As HitTestResult
+            Dim t = Titles.FirstOrDefault(Function(i) i.Position.X <= x AndAlso x <= i.Position.X + i.Position.Width AndAlso i.Position.Y <= y AndAlso y <= i.Position.Y + i.Position.Height)
+            Return New HitTestResult With {.ChartElementType = If(t Is Nothing, ChartElementType.Nothing, ChartElementType.Title), .Object = t}
+        End Function
 
         Private Function SeriesColor(s As Series, i As Integer) As Color
             If s.Color <> Color.Empty Then Return s.Color

@@ -78,4 +78,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Bmp
     End Enum
 
+    Public Enum ChartElementType
+        [Nothing]
+        Title
+    End Enum
+
 End Namespace
