@@ -22,7 +22,9 @@ Partial Public Class PolyGrid
                 If Me.Parent IsNot Nothing AndAlso Me.Parent.GetType = GetType(PolyCombo) Then
                     DefaultBackColorPolymorphe = BackColorComboPolyList
                 End If
-                e.Graphics.FillRectangle(New SolidBrush(DefaultBackColorPolymorphe), 0, RowsHeight + 1, Me.Width, Me.Height)
+                Using BackBrush As New SolidBrush(DefaultBackColorPolymorphe)
+                    e.Graphics.FillRectangle(BackBrush, 0, RowsHeight + 1, Me.Width, Me.Height)
+                End Using
 
                 If Me.Create Then
                     ' The grid named "Gr" is the upper part. Any other name shows the lower-part
