@@ -140,13 +140,10 @@ Partial Public Class PolyGrid
                         Dim Data As String = My.Computer.Clipboard.GetText()
                         If Data.Contains("<sequoia_copypolymorphes") Then
                             TSPasteData.Enabled = True
-                            ' Exit Sub here returns before the rest of the menu setup runs, so the
-                            ' item text, undo and redo, lock rules and export items below keep
-                            ' whatever state they had when the menu last opened.
-                            Exit Sub
+                            ' The rest of the menu setup still runs, so the item text, undo and
+                            ' redo, lock rules and export items below are updated as well.
                         ElseIf PolymorpheFunctions.DataIsTable(Data) Then
                             TSPasteData.Enabled = True
-                            Exit Sub
                         End If
                     End If
                 Catch
@@ -191,7 +188,10 @@ Partial Public Class PolyGrid
                 End Try
             End If
             ' These lock checks run after the enabling steps above so that they override them.
-            If GlobalPolymorphe.IsSolde(Pol, Pol) Then TSDelete.Enabled = False
+            If GlobalPolymorphe.IsSolde(Pol, Pol) Then
+                TSDelete.Enabled = False
+                TSCut.Enabled = False
+            End If
             If Not Pol.ParentPolymorphe Is Nothing Then
                 If GlobalPolymorphe.IsSolde(Pol.ParentPolymorphe, Pol.ParentPolymorphe) And Not Pol.NotCascadeLock Then
                     TSNew.Enabled = False
@@ -202,12 +202,12 @@ Partial Public Class PolyGrid
             End If
 
             If IsGrid Then
-                ' AndAlso binds looser than And, so the null test guards all three row checks.
+                ' AndAlso short-circuits, so the null test guards all three row checks.
                 ' Insert-under is offered only on a data row from 0 to Bs.Count - 1, only while no
                 ' DrUnder row is pending, and it follows TSNew so the lock rules above also apply
                 ' to it.
-                If Not CurrentCell Is Nothing AndAlso CurrentCell.Row <= Bs.Count - 1 And
-                    DrUnder Is Nothing And CurrentCell.Row >= 0 Then TSNewUnder.Visible = TSNew.Enabled
+                If Not CurrentCell Is Nothing AndAlso CurrentCell.Row <= Bs.Count - 1 AndAlso
+                    DrUnder Is Nothing AndAlso CurrentCell.Row >= 0 Then TSNewUnder.Visible = TSNew.Enabled
             End If
             Ts_Unlock.Enabled = False
             If Not CurrentDr Is Nothing AndAlso UserHasUnlockRight AndAlso CurrentDr.Table.Columns.Contains("SOLDE") Then
@@ -239,6 +239,7 @@ Partial Public Class PolyGrid
         Dim Frm As New ParamFilter
         Frm.Init(Me, True)
         Frm.ShowDialog()
+        Frm.Dispose()
     End Sub
 
 
@@ -403,7 +404,7 @@ Partial Public Class PolyGrid
     Private Sub TSSearch_Click(sender As Object, e As EventArgs) Handles TSSearch.Click
         Dim Frm As New PolySearch
         Frm.LoadData(Me)
-        Frm.CbSearch.SelectedValue = CurrentCell.FieldNameWithoutAccodance
+        If Not CurrentCell Is Nothing Then Frm.CbSearch.SelectedValue = CurrentCell.FieldNameWithoutAccodance
         Frm.Show(Me)
     End Sub
 
@@ -460,10 +461,19 @@ Partial Public Class PolyGrid
         ' restore it.
         Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Redo.Push(NewUR)
-        ' If the write or the save fails, the entry has already moved from undo to redo.
+        ' If the write or the save fails, the entry goes back from redo to undo and the field is restored.
+        Dim OldValue As Object = UR.Dr(UR.FieldName)
         Try
             UR.Dr(UR.FieldName) = UR.Value
-            Pold.SaveDataRow(UR.Dr, False, "")
+            If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(UR.Dr, False, "")) Then Throw New Exception(Pold.LastError)
+        Catch ex As Exception
+            UR.Dr(UR.FieldName) = OldValue
+            Pol.Redo.Pop()
+            Pol.Undo.Push(UR)
+            PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            Exit Sub
+        End Try
+        Try
             Pol.RefreshCurrentData(Pol)
         Catch
         End Try
@@ -480,9 +490,18 @@ Partial Public Class PolyGrid
         ' applied.
         Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Undo.Push(NewUR)
+        Dim OldValue As Object = UR.Dr(UR.FieldName)
         Try
             UR.Dr(UR.FieldName) = UR.Value
-            Pold.SaveDataRow(UR.Dr, False, "")
+            If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(UR.Dr, False, "")) Then Throw New Exception(Pold.LastError)
+        Catch ex As Exception
+            UR.Dr(UR.FieldName) = OldValue
+            Pol.Undo.Pop()
+            Pol.Redo.Push(UR)
+            PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            Exit Sub
+        End Try
+        Try
             Pol.RefreshCurrentData(Pol)
         Catch
         End Try
@@ -513,6 +532,7 @@ Partial Public Class PolyGrid
             Dim Frm As New PolyTrad
             Frm.LoadData(S)
             Frm.ShowDialog()
+            Frm.Dispose()
         End If
     End Sub
     ''' <summary>
