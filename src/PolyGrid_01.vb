@@ -162,12 +162,12 @@ Partial Public Class PolyGrid
                             ' Negative rows are skipped; only data rows give values.
                             If I >= 0 Then
                                 For J As Integer = 0 To ColumnList.Count - 1
-                                    If Not CellRowList.Contains(I & "-" & J) Then
+                                    If Not CellRowList.Contains(I & "-" & ColumnList.Item(J)) Then
                                         Try
                                             ' In non-grid mode every value is read from the single
                                             ' row at index 0.
                                             myList.Add(Bs.Item(If(IsGrid, I, 0))(ColumnList.Item(J)))
-                                            CellRowList.Add(I & "-" & J)
+                                            CellRowList.Add(I & "-" & ColumnList.Item(J))
                                         Catch ex As Exception
                                             ' A failed read adds Nothing, so the count still
                                             ' matches the cells visited.
@@ -319,12 +319,13 @@ Partial Public Class PolyGrid
         End Get
         Set(value As Boolean)
             _IsComboBox = value
-            ' Only the menu removal depends on value. The colour, IsGrid and XML reset also run
-            ' when False is assigned.
-            If value = True Then Me.ContextMenuStrip = Nothing
-            Me.BackColor = Color.FromKnownColor(KnownColor.Window)
-            IsGrid = False
-            Xml = SQP.GetXmlElementFromXElement(APP.App.Xelt("xComboBox"))
+            ' The menu removal, colour, IsGrid and XML reset only run when True is assigned.
+            If value = True Then
+                Me.ContextMenuStrip = Nothing
+                Me.BackColor = Color.FromKnownColor(KnownColor.Window)
+                IsGrid = False
+                Xml = SQP.GetXmlElementFromXElement(APP.App.Xelt("xComboBox"))
+            End If
         End Set
     End Property
 
@@ -467,7 +468,7 @@ Retry:
 
                                     If TotalHeight + If(HSVisible, Hs.Height, 0) + DefaultRowHeight > Me.Height Then
                                         Vs.Value = Vs.Maximum
-                                        value.Top = If(ViewFilter, DefaultRowHeight, 0) + If(ViewRowHeader, DefaultRowHeight, 0)
+                                        value.Top = If(ViewFilter, DefaultRowHeight, 0) + If(ViewColumnHeader, DefaultRowHeight, 0)
                                         Exit For
                                     End If
                                 Next
@@ -539,6 +540,7 @@ Retry:
         If prB.ShowDialog() = DialogResult.OK Then
             PDoc.Print()
         End If
+        prB.Dispose()
         ' Fill is restored even when printing is cancelled, regardless of the docking before.
         Me.Dock = DockStyle.Fill
     End Sub
@@ -549,8 +551,10 @@ Retry:
         e.Graphics.TranslateTransform(20, 40)
         RefreshPolyGrid(Me, e.Graphics, True, 0F, 0F, 1F, 1F)
         e.Graphics.ResetTransform()
-        e.Graphics.DrawString(APP.App.Traduction("Edition de ") + Id + ", le " & Now.ToString("dd/MM/yy HH:mm") & ", par " + SQP.Pold.Username,
-                                  New Font("Arial", 12, FontStyle.Bold), New SolidBrush(Color.Black), New PointF(20, 20))
+        Using f As New Font("Arial", 12, FontStyle.Bold), b As New SolidBrush(Color.Black)
+            e.Graphics.DrawString(APP.App.Traduction("Edition de ") + Id + ", le " & Now.ToString("dd/MM/yy HH:mm") & ", par " + SQP.Pold.Username,
+                                  f, b, New PointF(20, 20))
+        End Using
     End Sub
 
     Public ReadOnly Property IsEdit As Boolean
