@@ -13,50 +13,50 @@ Public Class PolyHtmlEditor
         ' Ajoutez une initialisation quelconque après l'appel InitializeComponent().
         Me.Text = Title
         ' This is an Async Sub, so the constructor returns before WebView2 is ready; the toolbar
-        ' handlers rely on Wb.CoreWebView2, which is set only after EnsureCoreWebView2Async
-        ' completes.
+        ' handlers do nothing while Wb.CoreWebView2 is unset, which lasts until
+        ' EnsureCoreWebView2Async completes.
         InitializeAsync(html)
     End Sub
 
     Private Sub TSUndo_Click(sender As Object, e As EventArgs) Handles TSUndo.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('undo')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('undo')")
     End Sub
 
     Private Sub TSRedo_Click(sender As Object, e As EventArgs) Handles TSRedo.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('redo')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('redo')")
     End Sub
 
     Private Sub TSCut_Click(sender As Object, e As EventArgs) Handles TSCut.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('cut')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('cut')")
     End Sub
 
     Private Sub TSCopy_Click(sender As Object, e As EventArgs) Handles TSCopy.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('copy')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('copy')")
     End Sub
 
     Private Sub TSPaste_Click(sender As Object, e As EventArgs) Handles TSPaste.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('paste')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('paste')")
     End Sub
 
 
     Private Sub TSSizeMore_Click(sender As Object, e As EventArgs) Handles TSSizeMore.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('increaseFontSize')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('increaseFontSize')")
     End Sub
 
     Private Sub TSSizeMinus_Click(sender As Object, e As EventArgs) Handles TSSizeMinus.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('decreaseFontSize')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('decreaseFontSize')")
     End Sub
 
     Private Sub TSBold_Click(sender As Object, e As EventArgs) Handles TSBold.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('bold')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('bold')")
     End Sub
 
     Private Sub TSItalic_Click(sender As Object, e As EventArgs) Handles TSItalic.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('italic')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('italic')")
     End Sub
 
     Private Sub TSUnderline_Click(sender As Object, e As EventArgs) Handles TSUnderline.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('underline')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('underline')")
     End Sub
 
     Private Sub TSColor_Click(sender As Object, e As EventArgs) Handles TSColor.Click
@@ -67,27 +67,27 @@ Public Class PolyHtmlEditor
             Dim pickedColor As Color = colorDialog.Color
             ' Gives a CSS colour string such as "#FF8000" that foreColor accepts.
             Dim Couleur As String = ColorTranslator.ToHtml(pickedColor)
-            Wb.CoreWebView2.ExecuteScriptAsync($"document.execCommand('foreColor', false, '{Couleur}')")
+            Wb.CoreWebView2?.ExecuteScriptAsync($"document.execCommand('foreColor', false, '{Couleur}')")
         End If
 
         colorDialog.Dispose()
     End Sub
 
     Private Sub TSLeftAlign_Click(sender As Object, e As EventArgs) Handles TSLeftAlign.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('justifyLeft')")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('justifyLeft')")
     End Sub
 
 
     Private Sub TSCenterAlign_Click(sender As Object, e As EventArgs) Handles TSCenterAlign.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('justifyCenter');")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('justifyCenter');")
     End Sub
 
     Private Sub TSRightAlign_Click(sender As Object, e As EventArgs) Handles TSRightAlign.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('justifyRight');")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('justifyRight');")
     End Sub
 
     Private Sub TSJutifyAlign_Click(sender As Object, e As EventArgs) Handles TSJutifyAlign.Click
-        Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('justifyFull');")
+        Wb.CoreWebView2?.ExecuteScriptAsync("document.execCommand('justifyFull');")
     End Sub
 
     Private Sub TSSave_Click(sender As Object, e As EventArgs) Handles TSSave.Click
@@ -101,12 +101,16 @@ Public Class PolyHtmlEditor
     Private Async Sub TSOk_Click(sender As Object, e As EventArgs) Handles TSOk.Click
         ' The HTML is read back through the system clipboard, so both awaits must finish before
         ' GetText, and the user's clipboard content is replaced.
+        If Wb.CoreWebView2 Is Nothing Then Return
         Await Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('SelectAll');")
         Await Wb.CoreWebView2.ExecuteScriptAsync("document.execCommand('copy');")
         Result = My.Computer.Clipboard.GetText(TextDataFormat.Html)
         ' 6 is the length of "<body>": for "x<body>ab</body>", IndexOf gives 1 and the slice
         ' starts at 7, giving "ab</body>".
-        Result = Result.Substring(Result.IndexOf("<body>") + 6)
+        Dim bodyStart As Integer = Result.IndexOf("<body>")
+        ' Without a body in the clipboard the editor stays open, so the field is not emptied.
+        If bodyStart < 0 OrElse Result.IndexOf("</body>", bodyStart) < 0 Then Result = Nothing : Return
+        Result = Result.Substring(bodyStart + 6)
         Result = Result.Substring(0, Result.IndexOf("</body>"))
         ' Set before Close so the caller of ShowDialog gets OK and can read Result.
         DialogResult = DialogResult.OK
