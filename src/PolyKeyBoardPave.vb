@@ -43,13 +43,13 @@ Public Class PolyKeyBoardPave
             ' Only the hovered key sets ActiveChar, so clicks depend on a paint having run with
             ' the pointer over a key.
             If MoveX > x And MoveX < (x + w) And MoveY > y And MoveY < y + h Then
-                e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), New Rectangle(x, y, w, h))
+                e.Graphics.FillRectangle(Brushes.LightGray, New Rectangle(x, y, w, h))
                 ActiveChar = item.Replace(vbCr, "").Replace(vbLf, "")
                 ' Lowercased because CapsLock upper-cases labels, giving "ESPACE" and "MAJ".
                 If ActiveChar.ToLower = "espace" Then ActiveChar = " "
             End If
             e.Graphics.DrawRectangle(penArial12, New Rectangle(x, y, w, h))
-            e.Graphics.DrawString(item, IIf(item.Length = 1, FontBig, FontSmall), New SolidBrush(Color.Black), New RectangleF(x, y, w, h), sf)
+            e.Graphics.DrawString(item, IIf(item.Length = 1, FontBig, FontSmall), Brushes.Black, New RectangleF(x, y, w, h), sf)
 
             x += w
             ' CInt absorbs rounding: width 300 over 3 columns reaches 300 after three keys.
@@ -59,6 +59,10 @@ Public Class PolyKeyBoardPave
             End If
         Next
 
+        penArial12.Dispose()
+        FontBig.Dispose()
+        FontSmall.Dispose()
+        sf.Dispose()
     End Sub
 
 
