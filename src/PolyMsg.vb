@@ -69,7 +69,7 @@ Public Class PolyMsg
             Case MessageBoxDefaultButton.Button1
                 BtnOk.Select()
             Case MessageBoxDefaultButton.Button2
-                BtnNo.Select()
+                If buttons = MessageBoxButtons.OKCancel OrElse buttons = MessageBoxButtons.RetryCancel Then BtnCancel.Select() Else BtnNo.Select()
             Case MessageBoxDefaultButton.Button3
                 BtnCancel.Select()
         End Select
