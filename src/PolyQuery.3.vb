@@ -181,7 +181,7 @@ Partial Public Class PolyQuery
         Me.PBlue = New SolidBrush(GetColor(dr("COULEUR_POLICE2"), Color.Blue))
         Me.PMagenta = New SolidBrush(GetColor(dr("COULEUR_POLICE3"), Color.Magenta))
         Me.PGray = New SolidBrush(GetColor(dr("COULEUR_POLICE4"), Color.Gray))
-        Me.POrange = New SolidBrush(GetColor(dr("COULEUR_POLICE5"), Color.Gray))
+        Me.POrange = New SolidBrush(GetColor(dr("COULEUR_POLICE5"), Color.Orange))
         Me.PRed = New SolidBrush(GetColor(dr("COULEUR_POLICE6"), Color.Red))
         Me.BackColor = GetColor(dr("COULEUR_FOND"), Color.White)
 
