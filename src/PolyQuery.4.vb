@@ -72,6 +72,7 @@ Partial Public Class PolyQuery
             ' Single quotes are doubled so the word stays inside the SQL string literal.
             Dim Dta As DataTable = Pold.GetDataQuery("SELECT xtype, id FROM SysObjects WHERE name ='" + Mot.Replace("'", "''") + "'", "", False, False, True, Nothing, 30000, False, False)
             Dim C As New ContextMenuStrip
+            AddHandler C.Closed, Sub(s As Object, ev As ToolStripDropDownClosedEventArgs) Me.BeginInvoke(New MethodInvoker(AddressOf C.Dispose))
             Dim Tsmi As ToolStripItem
             If Dta IsNot Nothing Then
                 ' Only the first matching row decides the object type and ID.
@@ -161,7 +162,7 @@ Partial Public Class PolyQuery
                 End If
             End If
             ' A word matched by no query shows no menu.
-            If C.Items.Count > 0 Then C.Show(Me.PointToScreen(New Point(e.X, e.Y)))
+            If C.Items.Count > 0 Then C.Show(Me.PointToScreen(New Point(e.X, e.Y))) Else C.Dispose()
         End If
         Me.Refresh()
     End Sub
@@ -367,8 +368,7 @@ Partial Public Class PolyQuery
             If keyData = 131137 Then SelectAll() : Return True
         End If
 
-        MyBase.ProcessCmdKey(msg, keyData)
-        Return False
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
 
