@@ -40,13 +40,13 @@ Partial Public Class PolyQuery
                         Text = TextBeforeSelection & TextAfterSelection
                         SetFilter(Text.Substring(StartIndexList, SelectionStart - StartIndexList))
                     End If
-                Case Keys.Space, Keys.ShiftKey + Keys.Space, Keys.Shift + Keys.Space
+                Case Keys.Space, Keys.Shift + Keys.Space
                     Try
                         ' If some list entry starts with the typed prefix followed by a space, the
                         ' space is typed as an ordinary character and filtering goes on. '*'
                         ' becomes the LIKE wildcard '%'. If Select throws, the key falls to
                         ' ValidList.
-                        If LB.Pg.CurrentDt.Select(LB.Pg.CurrentDt.Columns(0).ColumnName & " LIKE '" & Text.Substring(StartIndexList, SelectionStart - StartIndexList).Replace("*", "%") & " %'").Length > 0 Then GoTo InsertCharacter
+                        If LB.Pg.CurrentDt.Select(LB.Pg.CurrentDt.Columns(0).ColumnName & " LIKE '" & Text.Substring(StartIndexList, SelectionStart - StartIndexList).Replace("'", "''").Replace("*", "%") & " %'").Length > 0 Then GoTo InsertCharacter
                     Catch : End Try
                     If GetAsciiCharacter(KeyData) = vbNullChar Then Return False
                     ValidList(KeyData)
@@ -297,7 +297,7 @@ InsertCharacter:
                 ' the anchor.
                 _LengthShift = -(If(_StartShift = -1, SelectionStart, _StartShift)) : ExecShift() : VS.Value = 0
             Case Keys.Control + Keys.Shift + Keys.End
-                SelectionLength = Text.Length - (If(_StartShift = -1, SelectionStart, _StartShift)) : SelectionStart = SelectionStart
+                _LengthShift = Text.Length - (If(_StartShift = -1, SelectionStart, _StartShift)) : ExecShift()
                 ' Scrolls so the last page is shown, or to 0 when everything fits.
                 VS.Value = If(VS.Maximum - LinePerPage() < 0, 0, VS.Maximum - LinePerPage() + 1)
             Case Keys.Control + Keys.Shift + Keys.Left
