@@ -26,9 +26,11 @@ Partial Public Class PolyQuery
 
         If ParStart > -1 And ParStop > -1 Then
             Dim pt = GetPointOfCar(ParStart)
-            g.FillRectangle(New SolidBrush(Color.GreenYellow), New RectangleF(pt.X + _Marge, pt.Y - (VS.Value * LineHeight), _StepFont, LineHeight))
-            pt = GetPointOfCar(ParStop)
-            g.FillRectangle(New SolidBrush(Color.GreenYellow), New RectangleF(pt.X + _Marge, pt.Y - (VS.Value * LineHeight), _StepFont, LineHeight))
+            Using ParBrush As New SolidBrush(Color.GreenYellow)
+                g.FillRectangle(ParBrush, New RectangleF(pt.X + _Marge, pt.Y - (VS.Value * LineHeight), _StepFont, LineHeight))
+                pt = GetPointOfCar(ParStop)
+                g.FillRectangle(ParBrush, New RectangleF(pt.X + _Marge, pt.Y - (VS.Value * LineHeight), _StepFont, LineHeight))
+            End Using
         End If
 
 
@@ -132,7 +134,7 @@ Partial Public Class PolyQuery
 
                 If _SelectionMove > 0 Then 'Deplacement blink
                     If iFirstChar = GetRowIndex(_SelectionMove) Then
-                        ColumnNumber = GetColumnWithTab(CurrentLine, _SelectionMove - Me(GetRowIndex(_SelectionMove)))
+                        ColumnNumber = GetColumnWithTab(sline, _SelectionMove - Me(GetRowIndex(_SelectionMove)))
                         g.DrawLine(LineSelection, ColumnNumber * _StepFont + _Marge, (iFirstChar - VS.Value) * LineHeight, ColumnNumber * _StepFont + _Marge, ((iFirstChar - VS.Value) * LineHeight) + LineHeight)
                     End If
                 Else
@@ -237,13 +239,17 @@ Partial Public Class PolyQuery
         ' are underlined.
         If _Overx >= 0 And Word.Length > 1 Then
             If _Overx >= x And _Overx <= x + (Word.Length + If(Word = vbTab, _VbTabSpace, 0)) * _StepFont And _Overy >= P1.Y And _Overy <= P1.Y + LineHeight Then
-                g.DrawString(Word, New Font(_Font.FontFamily, _Font.Size, FontStyle.Underline), Brush1, P1)
+                Using UnderlineFont As New Font(_Font.FontFamily, _Font.Size, FontStyle.Underline)
+                    g.DrawString(Word, UnderlineFont, Brush1, P1)
+                End Using
                 x += Word.Length * _StepFont
                 Exit Sub
             End If
         End If
         If Word = ";" Then
-            g.FillRectangle(New SolidBrush(Color.YellowGreen), New RectangleF(P1.X + 3, P1.Y, _StepFont - 1, LineHeight))
+            Using SemiBrush As New SolidBrush(Color.YellowGreen)
+                g.FillRectangle(SemiBrush, New RectangleF(P1.X + 3, P1.Y, _StepFont - 1, LineHeight))
+            End Using
         End If
         g.DrawString(Word, _Font, Brush1, P1)
         ' A tab moves x by _VbTabSpace columns, not by one.
@@ -405,7 +411,7 @@ Partial Public Class PolyQuery
             Pt.Y = Pt.Y - height
         End If
 
-        Dim Screen1 As Screen = Nothing
+        Dim Screen1 As Screen = Screen.FromPoint(Pt)
         For Each sc As Screen In Screen.AllScreens
             ' This takes the last screen, in AllScreens order, whose left edge lies left of the
             ' list.
@@ -413,8 +419,8 @@ Partial Public Class PolyQuery
                 Screen1 = sc
             End If
         Next
-        If Pt.X + width > ParentForm.Left + Screen1.Bounds.Width Then
-            Pt.X = ParentForm.Left + Screen1.Bounds.Width - width
+        If Pt.X + width > Screen1.Bounds.Right Then
+            Pt.X = Screen1.Bounds.Right - width
         End If
         Try
             LB.SetBounds(Pt.X, Pt.Y, width, height)
@@ -450,6 +456,7 @@ Partial Public Class PolyQuery
         Dim Ll As New List(Of String)
         Dim Dt As DataTable
         Dt = Pold.GetDataQuery("SELECT UPPER(NAME) FROM SYSOBJECTS WHERE XTYPE IN ('U','V')", "", False, False, False, Nothing, 30000, False, False)
+        If Dt Is Nothing Then Return Nothing
         For Each DR As DataRow In Dt.Rows
             Ll.Add(DR(0))
         Next
@@ -466,7 +473,7 @@ Partial Public Class PolyQuery
                 Sw = sline.Split("Ð")
                 For Each _word As String In Sw
                     If _word <> "" Then
-                        If _Alias = "" And _word.Trim.IndexOf(" ") = -1 And Ll.Contains(_word) Then
+                        If _Alias = "" And _word.Trim.IndexOf(" ") = -1 And Ll.Contains(_word.Trim) Then
                             Return _word.Trim
                         End If
                         ' The trailing space lets IndexOf(" ") find the end of a one-word segment.
