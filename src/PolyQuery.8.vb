@@ -61,6 +61,7 @@ Partial Public Class PolyQuery
             If KeyChar <> ControlChars.Lf Then NewText &= KeyChar
             Text = Text.Substring(0, SelectionStart) & NewText & TextAfterSelection
             SelectionStart += KeyChar.Length
+            Tps.Start()
             Exit Sub
         Else
 
@@ -462,7 +463,7 @@ Partial Public Class PolyQuery
 
             Dim PrOuvertes As Short = 0
 
-            For ie As Integer = SelectionStart To 0 Step -1
+            For ie As Integer = SelectionStart - 1 To 0 Step -1
 
                 If Text(ie) = ")" Then
                     PrOuvertes += 1
