@@ -129,6 +129,9 @@ Partial Public Class PolyReportBuild
                             e.Graphics.FillRectangle(_BrB, Rect)
                             e.Graphics.DrawString(txt, Font, Brush, Rect, Strf)
                         End If
+                        Strf.Dispose()
+                        Brush.Dispose()
+                        Font.Dispose()
 
                     End If
 
@@ -138,7 +141,9 @@ Partial Public Class PolyReportBuild
                         ' offset by the vertical ruler.
                         Dim x As Integer = CObj(GetAttribute(SR_Elt, "width", True) * _Zoom) + _Vrl
 
-                        e.Graphics.DrawLine(New Pen(Color.Red, 2), x, 0, x, Height)
+                        Using RedPen As New Pen(Color.Red, 2)
+                            e.Graphics.DrawLine(RedPen, x, 0, x, Height)
+                        End Using
 
                         For Each dr As DataRow In Dt.Rows
 
@@ -155,8 +160,10 @@ Partial Public Class PolyReportBuild
                                     r = New RectangleF(r.X, r.Y + _HeightSectionTitle, r.Width, heigth)
                                 End If
 
-                                e.Graphics.DrawString("Les en-têtes et pieds de page d'un sous-état ne seront pas visible." & vbCrLf &
-                                                      "Créer un en-tête de groupe pour indquer des infos globales à votre sous-état", New Font("Arial", 14), New SolidBrush(Color.Red), r, Strf)
+                                Using MsgFont As New Font("Arial", 14), MsgBrush As New SolidBrush(Color.Red)
+                                    e.Graphics.DrawString("Les en-têtes et pieds de page d'un sous-état ne seront pas visible." & vbCrLf &
+                                                          "Créer un en-tête de groupe pour indquer des infos globales à votre sous-état", MsgFont, MsgBrush, r, Strf)
+                                End Using
 
                             End If
 
