@@ -10,15 +10,18 @@ Partial Public Class PolyReportBuild
         Dim ee = GetAttribute(Elt, "forme", False)
         ' An empty forme fills a rectangle and "ellipse" fills an ellipse. Any other value fills
         ' nothing.
-        If ee = "" Then g.FillRectangle(New Drawing.SolidBrush(c), r) Else If ee = "ellipse" Then g.FillEllipse(New Drawing.SolidBrush(c), r)
+        Using b As New Drawing.SolidBrush(c)
+            If ee = "" Then g.FillRectangle(b, r) Else If ee = "ellipse" Then g.FillEllipse(b, r)
+        End Using
         ReinitTransform(g)
     End Sub
     Private Sub PaintDrawing(Dtx As DataTable, r As RectangleF, g As Drawing.Graphics, rotation As Decimal)
         ' In create mode a placeholder image is centred in r instead of drawing the rows.
         If Create Then
-            Dim i As Image = My.Resources.Dessin
+            Using i As Image = My.Resources.Dessin
 
-            g.DrawImage(i, New Rectangle(CInt(r.X + r.Width / 2 - i.Width / 2), CInt(r.Y + r.Height / 2 - i.Height / 2), i.Width, i.Height))
+                g.DrawImage(i, New Rectangle(CInt(r.X + r.Width / 2 - i.Width / 2), CInt(r.Y + r.Height / 2 - i.Height / 2), i.Width, i.Height))
+            End Using
             Return
         End If
         Dim startx, starty As Decimal
@@ -58,6 +61,8 @@ Partial Public Class PolyReportBuild
                     If Br.Color <> Color.Transparent And {"p", "polygone"}.Contains(T) Then g.FillPolygon(Br, Pts)
                     If {"p", "polygone"}.Contains(T) Then g.DrawPolygon(Pen, Pts) Else g.DrawLines(Pen, Pts)
             End Select
+            Br.Dispose()
+            Pen.Dispose()
         Next
 
     End Sub
@@ -99,7 +104,10 @@ Partial Public Class PolyReportBuild
         Dim Rec As New Rectangle(Left + 2, Bottom - taille.Height - 3, taille.Width, taille.Height)
         ' The label box is at least 50 high, whatever the measured text height.
         If Rec.Height < 50 Then Rec.Height = 50
-        g.DrawString(s, f, New SolidBrush(Drawing.Color.Red), Rec)
+        Using Br As New SolidBrush(Drawing.Color.Red)
+            g.DrawString(s, f, Br, Rec)
+        End Using
+        f.Dispose()
     End Sub
 
     Private Sub PaintBorder(dr As DataRow, g As Drawing.Graphics, rotation As Decimal)
@@ -194,13 +202,13 @@ Partial Public Class PolyReportBuild
                                 If CDec(Tabb(3)) > 0 Then
                                     Select Case BorderName
                                         Case "border-left"
-                                            g.DrawArc(Pen, New RectangleF(x + Hardx, y - arr + Hardy, arr * 2 + Hardx, arr * 2 + Hardy), 180, 90)
+                                            g.DrawArc(Pen, New RectangleF(x + Hardx, y - arr + Hardy, arr * 2, arr * 2), 180, 90)
                                         Case "border-top"
-                                            g.DrawArc(Pen, New RectangleF(x1 - arrondi_top + Hardx, y + Hardy, arrondi_top * 2 + Hardx, arrondi_top * 2 + Hardy), 270, 90)
+                                            g.DrawArc(Pen, New RectangleF(x1 - arrondi_top + Hardx, y + Hardy, arrondi_top * 2, arrondi_top * 2), 270, 90)
                                         Case "border-right"
-                                            g.DrawArc(Pen, New RectangleF(x - 2 * arrondi_right + Hardx, y1 - arrondi_right + Hardy, arrondi_right * 2 + Hardx, arrondi_right * 2 + Hardy), 0, 90)
+                                            g.DrawArc(Pen, New RectangleF(x - 2 * arrondi_right + Hardx, y1 - arrondi_right + Hardy, arrondi_right * 2, arrondi_right * 2), 0, 90)
                                         Case "border-bottom"
-                                            g.DrawArc(Pen, New RectangleF(x - arrondi_bottom + Hardx, y - 2 * arrondi_bottom + Hardy, arrondi_bottom * 2 + Hardx, arrondi_bottom * 2 + Hardy), 90, 90)
+                                            g.DrawArc(Pen, New RectangleF(x - arrondi_bottom + Hardx, y - 2 * arrondi_bottom + Hardy, arrondi_bottom * 2, arrondi_bottom * 2), 90, 90)
                                     End Select
                                 End If
                             End If
@@ -208,6 +216,7 @@ Partial Public Class PolyReportBuild
                     Catch
 
                     End Try
+                    Pen.Dispose()
 
                 End If
             End If
