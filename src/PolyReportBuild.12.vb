@@ -318,7 +318,7 @@ Partial Public Class PolyReportBuild
                                 W += xx
                             End If
                             ' Shift keeps the start aspect ratio.
-                            If Memshift Then H = W * (dr("STARTH") / dr("STARTW"))
+                            If Memshift AndAlso General.Isnull(dr("STARTW"), 0) <> 0 Then H = W * (dr("STARTH") / dr("STARTW"))
                         End If
                     End If
                     ' SoM 6 to 8 drag the right edge, stopped at Width - _Ps.
@@ -329,7 +329,7 @@ Partial Public Class PolyReportBuild
                             Else
                                 W -= xx
                             End If
-                            If Memshift Then H = W * (dr("STARTH") / dr("STARTW"))
+                            If Memshift AndAlso General.Isnull(dr("STARTW"), 0) <> 0 Then H = W * (dr("STARTH") / dr("STARTW"))
 
                         End If
                     End If
@@ -342,7 +342,7 @@ Partial Public Class PolyReportBuild
                                 y -= yy
                                 H += yy
                             End If
-                            If Memshift Then W = H * (dr("STARTW") / dr("STARTH"))
+                            If Memshift AndAlso General.Isnull(dr("STARTH"), 0) <> 0 Then W = H * (dr("STARTW") / dr("STARTH"))
                         End If
                     End If
 
