@@ -140,6 +140,7 @@ Partial Public Class PolyReportBuild
                                         If S = "Zone de dessin" Then S = "drawing"
                                         SelectedEltList.Add(S)
                                     Next
+                                    Dr.Dispose()
                                 End If
                                 Dim TruePreviousState As String = ""
                                 Dim ELtTT As XmlElement = Nothing
@@ -256,7 +257,7 @@ Partial Public Class PolyReportBuild
                                         If {"rectangle", "line"}.Contains(EltSR.Name) Then
                                             Dim DrY1 As DataRow = GetSectionDrByY(Dr("Y"), True)
                                             Dim DrY2 As DataRow = GetSectionDrByY(Dr("Y") + Dr("H"), True)
-                                            If DrY1 IsNot DrY2 And DrY2("ELT") IsNot DrY1("ELT").ParentNode Then
+                                            If DrY1 IsNot Nothing AndAlso DrY2 IsNot Nothing AndAlso DrY1 IsNot DrY2 AndAlso DrY2("ELT") IsNot DrY1("ELT").ParentNode Then
                                                 If DrY2("ELT").GetAttribute("id") = "" Then DrY2("ELT").SetAttribute("id", Guid.NewGuid.ToString)
                                                 EltSR.SetAttribute("endsection", DrY2("ELT").GetAttribute("id"))
                                                 EltSR.SetAttribute("topendsection", Format((Dr("Y") + Dr("H") - (DrY2("Y") + _HeightSectionTitle)) / _Zoom, FormatAdd))
