@@ -47,7 +47,9 @@ Partial Public Class PolyReportBuild
             Select Case Elt.Name.ToLower
                 Case "header", "footer", "detail", "pageheader", "pagefooter"
                     Dim Height As Decimal = GetMaxHeightInSection(Elt)
+                    PushUndo()
                     Elt.SetAttribute("height", Height)
+                    Me.DoSave = True
                     Me.Refresh()
                 Case "subreport"
                     RaiseEvent OpenSubReport(GetAttribute(Elt, "reportname", False), Me.Create, Elt)
