@@ -118,6 +118,7 @@ Partial Public Class PolyReportBuild
         ' Gap = (span minus total width) / number of gaps, then 3 pixels less for reduce or 3 more
         ' for augment. Example: span 0 to 300, widths totalling 240, 3 elements: gap 30, so 27 or
         ' 33.
+        If Cpt < 2 Then Exit Sub
         Dim Spc As Integer = CInt(((X2 - X1 - Wt) / (Cpt - 1)) - If(sender Is Ts_RedH, 3, -3))
         If Spc < 0 Then Spc = 0
         Dim Drs As DataRow() = Sel.Select("", "X")
@@ -159,6 +160,7 @@ Partial Public Class PolyReportBuild
         Next
         ' As in the horizontal case: 3 pixels less for reduce, 3 more for augment, never below
         ' zero.
+        If Cpt < 2 Then Exit Sub
         Dim Spc As Integer = CInt(((Y2 - Y1 - Ht) / (Cpt - 1)) - If(sender Is Ts_RedV, 3, -3))
         If Spc < 0 Then Spc = 0
         Dim Drs As DataRow() = Sel.Select("", "Y")
@@ -174,7 +176,6 @@ Partial Public Class PolyReportBuild
     End Sub
 
     Private Sub TS_AugH_Click(sender As Object, e As EventArgs) Handles TS_AugH.Click
-        PushUndo()
     End Sub
 
     Private Sub TSP_Copy_Click(sender As Object, e As EventArgs) Handles TSP_Copy.Click
@@ -210,7 +211,6 @@ Partial Public Class PolyReportBuild
     End Sub
 
     Private Sub TS_AugV_Click(sender As Object, e As EventArgs) Handles TS_AugV.Click
-        PushUndo()
     End Sub
 
     Private Sub CmnuPreview_Opening(sender As Object, e As CancelEventArgs) Handles CmnuPreview.Opening
