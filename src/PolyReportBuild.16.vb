@@ -140,7 +140,9 @@ Partial Public Class PolyReportBuild
         Dim cY As Single = PointTxt.Y
         ' The list is placed one zoomed text line plus 15 pixels below the caret, then converted
         ' to screen coordinates for the owned window.
-        PointTxt.Y = cY + (GetSizeString("F", New Font(RTB.Font.FontFamily, RTB.Font.Size * RTB.ZoomFactor), 100, Nothing, Nothing).Height + 15)
+        Using ZoomFont As New Font(RTB.Font.FontFamily, RTB.Font.Size * RTB.ZoomFactor)
+            PointTxt.Y = cY + (GetSizeString("F", ZoomFont, 100, Nothing, Nothing).Height + 15)
+        End Using
         PointTxt.Y += RTB.Top
         PointTxt.X += RTB.Left
         PointTxt = PointToScreen(PointTxt)
@@ -405,7 +407,7 @@ Public Class PolyReport
                     Dim DefaultFont As String() = Elt_cell.GetAttribute("defaultfont").Split(",")
                     ' defaultfont must have at least three comma-separated parts, and the second
                     ' part must be numeric. Otherwise the split indexing or CDec throws.
-                    Elt_cell.SetAttribute("defaultfont", DefaultFont(0) & "," & (Math.Floor((CDbl(CDec(CDec(DefaultFont(1)) / 5) * 393.7007874015748)) / 100)).ToString & "," & DefaultFont(2))
+                    Elt_cell.SetAttribute("defaultfont", DefaultFont(0) & "," & (Math.Floor((CDbl(CDec(CDec(DefaultFont(1)) / 5) * 393.7007874015748)) / 100)).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & DefaultFont(2))
                     Elt_cell.SetAttribute("font-size", Math.Floor((CDbl(CDec(CDec(DefaultFont(1)) / 5) * 393.7007874015748)) / 100))
                     Elt_cell.SetAttribute("font-family", DefaultFont(0))
                     Elt_cell.SetAttribute("font-style", DefaultFont(2))
@@ -428,7 +430,8 @@ Public Class PolyReport
         ' TOP, the filter and the combined ORDER BY are then applied outside it. TopRecord 0 means
         ' no TOP. Example: "SELECT A FROM T ORDER BY B" with TopRecord 10 and a group on A gives
         ' "SELECT TOP 10 R.* FROM (SELECT A FROM T ) R ORDER BY [A], B".
-        Dim _SQl = If(IsSelect, "SELECT " & If(TopRecord = 0, "", " TOP " & TopRecord.ToString & " ") & " R.* FROM (" & e.Substring(0, If(OrderByIndex = -1, e.Length, OrderByIndex)) & ") R ", e)
+        Dim eOrderByIndex As Integer = e.LastIndexOf("ORDER BY ", StringComparison.InvariantCultureIgnoreCase)
+        Dim _SQl = If(IsSelect, "SELECT " & If(TopRecord = 0, "", " TOP " & TopRecord.ToString & " ") & " R.* FROM (" & e.Substring(0, If(OrderByIndex = -1 Or eOrderByIndex = -1, e.Length, eOrderByIndex)) & ") R ", e)
         ' Non-SELECT statements run unchanged, so Filter and TopRecord have no effect on them.
         If IsSelect Then
             If Filter <> "" Then _SQl &= " WHERE " & ReplaceFilter(Filter)
