@@ -354,7 +354,9 @@ Partial Public Class PolyReportBuild : Inherits UserControl
                 DR("H") = LimitHDispo - DR("Y") + 2
                 DR("YH") = DR("Y") + DR("H")
                 Pg.Height = DR("H")
-                GlobalPolymorphe.RefreshPolyGrid(Pg, CreateGraphics, True, 0, 0, 1, 1)
+                Using G = CreateGraphics()
+                    GlobalPolymorphe.RefreshPolyGrid(Pg, G, True, 0, 0, 1, 1)
+                End Using
                 Dim DtP = Pg.CurrentDt.Copy
                 For C2 = 0 To Pg.IndexOfLastPrintDatarow
                     DtP.Rows.RemoveAt(0)
@@ -363,7 +365,9 @@ Partial Public Class PolyReportBuild : Inherits UserControl
                 ' becomes the real height.
                 Dim PG2 As New PolyGrid With {.Left = DR("X"), .Top = _y, .Width = Pg.Width, .Height = 1000000000, .AutoColumnsWidth = Pg.AutoColumnsWidth, .ViewTotal = Pg.ViewTotal}
                 PG2.LoadData(DtP, Pg.ViewFilter, Pg.ViewColumnHeader, Pg.ViewRowHeader, 0)
-                PG2.Height = GlobalPolymorphe.RefreshPolyGrid(PG2, CreateGraphics, True, 0, 0, 1, 1)
+                Using G2 = CreateGraphics()
+                    PG2.Height = GlobalPolymorphe.RefreshPolyGrid(PG2, G2, True, 0, 0, 1, 1)
+                End Using
                 LoadInDt21(Elt, New RectangleF(PG2.Left, _y, PG2.Width, PG2.Height), DR("PLAN"), PG2, DirectCast(DR("PR"), PolyReport), False, 0, 0, 0, 0)
             ElseIf Elt.Name = "cell" And SQPZFunctions.General.Isnull(DR("VALUE"), "").ToString <> "" And Not (GetAttribute(Elt, "keepunit", False) = "true" And HDispo > (DR("H") + _y)) Then
 
