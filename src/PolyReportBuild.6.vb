@@ -143,7 +143,9 @@ Partial Public Class PolyReportBuild
             ' A grid with no data rows produces nothing.
             If polyGr.CurrentDt.Rows.Count = 0 Then Return Nothing
             '
-            r.Height = GlobalPolymorphe.RefreshPolyGrid(polyGr, Me.CreateGraphics, True, 0, 0, 1, 1) + 2
+            Using G As Graphics = Me.CreateGraphics
+                r.Height = GlobalPolymorphe.RefreshPolyGrid(polyGr, G, True, 0, 0, 1, 1) + 2
+            End Using
             ' In the complete-page analysis, the grid is only measured and no row is added.
             If AnalyseOnCompletePage = False Then
                 LoadInDt21(Elt, r, Plan, polyGr, PR, BooleanValue)
@@ -193,6 +195,7 @@ Partial Public Class PolyReportBuild
                     If fixedSize And CType(Elt.ParentNode, XmlElement).GetAttribute("deleteemptysection") <> "true" Then
                         LoadInDt21(Elt, r, Plan, "", PR, False, Nothing)
                     End If
+                    BaseValueDouble = ""
                     Return Nothing
                 End If
                 '
@@ -201,7 +204,11 @@ Partial Public Class PolyReportBuild
                 If GlobalPolymorphe.ColumnIsNumeric(PR.DrPrint.Table.Columns(StrColumn)) Or (IsFormula = True) Then
                     If PR.ZeroNoVisible Or GlobalFunctions.GetAttribute(Elt, "zeronovisible", False) = "true" Then
                         'Exit si zéro
-                        If PR.DrPrint.Item(StrColumn) = 0 Then Return Nothing
+                        If IsFormula Then
+                            If IsNumeric(Value) AndAlso CDec(Value) = 0 Then Return Nothing
+                        ElseIf PR.DrPrint.Item(StrColumn) = 0 Then
+                            Return Nothing
+                        End If
                     End If
                 End If
                 '
@@ -384,10 +391,10 @@ Partial Public Class PolyReportBuild
         Dim Section As XmlElement
         Section = Pr.Doc.ChildNodes(0).SelectSingleNode("descendant::footer[@id='" & Id & "']")
         If Section Is Nothing Then
-            Section = Me.Doc.ChildNodes(0).SelectSingleNode("descendant::detail[@id='" & Id & "']")
+            Section = Pr.Doc.ChildNodes(0).SelectSingleNode("descendant::detail[@id='" & Id & "']")
             If Section Is Nothing Then
 
-                Section = Me.Doc.ChildNodes(0).SelectSingleNode("descendant::header[@id='" & Id & "']")
+                Section = Pr.Doc.ChildNodes(0).SelectSingleNode("descendant::header[@id='" & Id & "']")
                 If Section Is Nothing Then
                     Return Nothing
                 Else

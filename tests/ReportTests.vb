@@ -89,6 +89,8 @@ Public Class ReportTests
         Db.Pd.ExecuteQuery("INSERT INTO VENTE VALUES ('C', 1250.75)", False, 0)
         Db.Pd.ExecuteQuery("INSERT INTO POLYREPORT (ID, XML) VALUES ('R2', '<polyreport><params isnewdim=""true""><sql>SELECT CLIENT AS CL, MONTANT AS M FROM VENTE</sql></params><details><detail height=""5""><cell left=""0"" top=""0"" width=""20"" height=""5"">{CL}</cell></detail></details></polyreport>')", False, 0)
         Assert.Matches("detail:2\D501\.50\|1:detail:\|1:detail:C\|", PreviewOf(ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 2 AS QTE").Replace("height=""60""", "height=""6""").Replace("</cell></detail>", "</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" format=""#,##0.00"">={QTE}*{MONTANT}</cell><subreport left=""70"" top=""0"" width=""30"" height=""5"" reportname=""R2"" filter=""M = {MONTANT}"" /></detail>")))
+        ' A formula worth zero in a cell marked zeronovisible is left out of the page.
+        Assert.Equal(PreviewOf(ReportXml), PreviewOf(ReportXml.Replace("{MONTANT}</cell></detail>", "{MONTANT}</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" zeronovisible=""true"">={MONTANT}-{MONTANT}</cell></detail>")))
     End Sub
 
     <Fact>
