@@ -92,6 +92,7 @@ Partial Public Class PolyReportBuild
         Dim Height As String
         Dim Elt As XmlElement
 
+        If CurrentCell() Is Nothing Then Exit Sub
         PushUndo()
         Value = ""
         Height = ""
@@ -214,6 +215,15 @@ Partial Public Class PolyReportBuild
             For Each Dr As DataRow In Dt.Rows
                 Elt = Dr("ELT")
                 If Elt.GetAttribute("selected") Like "true*" Then
+                    ' Rich text content is loaded into the editor and fully selected. The property
+                    ' is applied there, and the resulting RTF is written back, so the formatting
+                    ' inside the text matches the attribute.
+                    If Elt.InnerXml.StartsWith("{\rtf1") Then
+                        RTB.Rtf = Elt.InnerXml
+                        RTB.SelectAll()
+                        ApplyPropertyRTF(Elt, Prop, value)
+                        Elt.InnerXml = RTB.Rtf
+                    End If
                     ' An empty value removes the attribute, so the element falls back to its
                     ' default.
                     If value = "" Then
@@ -227,15 +237,6 @@ Partial Public Class PolyReportBuild
                         Else
                             Elt.SetAttribute(Prop, value.ToString)
                         End If
-                    End If
-                    ' Rich text content is loaded into the editor and fully selected. The property
-                    ' is applied there, and the resulting RTF is written back, so the formatting
-                    ' inside the text matches the attribute.
-                    If Elt.InnerXml.StartsWith("{\rtf1") Then
-                        RTB.Rtf = Elt.InnerXml
-                        RTB.SelectAll()
-                        ApplyPropertyRTF(Elt, Prop, value)
-                        Elt.InnerXml = RTB.Rtf
                     End If
                 End If
             Next
@@ -324,7 +325,6 @@ Partial Public Class PolyReportBuild
             DoSave = True
             LastXml = CType(_Undo.Pop(), String)
             _Redo.Push(Doc.OuterXml)
-            _Redo.Push(LastXml)
             Doc.LoadXml(LastXml)
             Me.Refresh()
         End If
@@ -336,8 +336,8 @@ Partial Public Class PolyReportBuild
         If _Redo.Count <> 0 Then
             DoSave = True
             LastXml = CType(_Redo.Pop(), String)
+            _Undo.Push(Doc.OuterXml)
             Doc.LoadXml(LastXml)
-            _Undo.Push(LastXml)
             Me.Refresh()
         End If
     End Sub
