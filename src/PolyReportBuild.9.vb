@@ -34,9 +34,9 @@ Partial Public Class PolyReportBuild
         Return Liste
     End Function
     Private Function GetPreviousSection(y As Integer) As XmlElement
-        ' These are the rows above y, nearest first.
+        ' These are the rows above y, nearest first; the nearest is the row that starts at the dragged edge.
         Dim aRow As DataRow() = Me.Dt.Select("Y < " & y.ToString, "Y DESC")
-        For i = 1 To aRow.Length - 2
+        For i = 1 To aRow.Length - 1
             Dim Elt As XmlElement = CType(aRow(i)("ELT"), XmlElement)
             If {"header", "detail", "footer", "pageheader", "pagefooter"}.Contains(Elt.Name) Then
                 Return Elt
@@ -461,7 +461,7 @@ Partial Public Class PolyReportBuild
             Elt = CType(Elt.ParentNode, XmlElement)
         Loop
         If Pr.EltParentReport IsNot Nothing Then
-            Dim YParent As Short = GetyKeepUnit(Pr.EltParentReport, Pr.ParentReport)
+            Dim YParent As Decimal = GetyKeepUnit(Pr.EltParentReport, Pr.ParentReport)
             ' A positive value from the parent report overrides the local one.
             If YParent > 0 Then y = YParent
         End If
