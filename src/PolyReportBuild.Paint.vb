@@ -146,6 +146,7 @@ Partial Public Class PolyReportBuild
                                                 RotationGraphic(g, Rotation, rect)
                                                 g.DrawString(VAL, Font, New SolidBrush(DrB!FORECOLOR), New RectangleF(rect.Left + DrB!PADL, rect.Top + DrB!PADT, rect.Width - DrB!PADL - DrB!PADR, rect.Height - DrB!PADT - DrB!PADB), _STFormatCell)
                                                 ReinitTransform(g)
+                                                Font.Dispose()
                                             End If
                                         End If
                                     End If
@@ -161,6 +162,7 @@ Partial Public Class PolyReportBuild
                                 g.DrawImage(img, rect)
                                 ReinitTransform(g)
                             Catch ex As Exception
+                                ReinitTransform(g)
                             End Try
                             PaintBorder(DrB, g, Rotation)
 
