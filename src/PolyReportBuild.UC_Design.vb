@@ -26,11 +26,12 @@ Partial Public Class PolyReportDesign
         ' The list string is "LIST:" followed by paper names, each ending in ';'. The custom entry
         ' is last and has no trailing separator.
         Dim Val As String = "LIST:"
-        Dim PD As New PrintDocument
+        Using PD As New PrintDocument
         PD.PrinterSettings.PrinterName = DefaultPrinter
         For Each pk As PaperSize In PD.PrinterSettings.PaperSizes
             Val = $"{Val}{pk.PaperName};"
         Next
+        End Using
         Val &= "Taille personnalisée"
 
         'Charge la liste déroulante
@@ -44,9 +45,9 @@ Partial Public Class PolyReportDesign
     ''' </summary>
     ''' <remarks>Depuis l'évènement LoadProperty du PolyGrid principal, selon le nom de la propriété</remarks>
     Private Sub LoadPaperSizeDim(dr As DataRow, Elt As XmlElement)
-        ' An empty size or "Format personnalisé" skips the recalculation, so the page dimensions
-        ' already in the row and the XML stay as they are.
-        If Not {"Format personnalisé", ""}.Contains(CStr(dr("TAILLE_PAPIER"))) Then
+        ' An empty size, "Format personnalisé" or "Taille personnalisée" skips the recalculation,
+        ' so the page dimensions already in the row and the XML stay as they are.
+        If Not {"Format personnalisé", "Taille personnalisée", ""}.Contains(CStr(dr("TAILLE_PAPIER"))) Then
             'Charge les attributs de la page pour l'imprimante PAR DéFAUT
 
             Dim DefaultPrinter = GetDefaultPrinter()
@@ -59,7 +60,7 @@ Partial Public Class PolyReportDesign
             If PrinterIsExists(Isnull(dr("IMP"), DefaultPrinter)) Then
                 DefaultPrinter = Isnull(dr("IMP"), DefaultPrinter)
             End If
-            Dim pDoc As New PrintDocument
+            Using pDoc As New PrintDocument
             pDoc.PrinterSettings.PrinterName = DefaultPrinter
 
             ' If no paper name matches, PAGE_LARGEUR and PAGE_HAUTEUR keep their previous values,
@@ -73,6 +74,7 @@ Partial Public Class PolyReportDesign
                     dr("PAGE_HAUTEUR") = Format((If(OrientPay, pk.Width, pk.Height) / Prb.ImpZoom), "0")
                 End If
             Next
+            End Using
             'Mise à jour de la dimension de la page (report dans le rapport XML)
             GetEltProperty(Elt, "printersetting/page").SetAttribute("width", dr("PAGE_LARGEUR"))
             GetEltProperty(Elt, "printersetting/page").SetAttribute("height", dr("PAGE_HAUTEUR"))
