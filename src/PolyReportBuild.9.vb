@@ -206,20 +206,20 @@ Partial Public Class PolyReportBuild
                 ' In design mode the path is resolved from the placeholders, falling back to the
                 ' ImageNB placeholder.
                 If Me.Create = True Then
-                    Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerXml, Pr, Pr.DrPrint, True, False, False))
+                    Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerText, Pr, Pr.DrPrint, True, False, False))
                     If Img Is Nothing Then Img = My.Resources.ImageNB
                 Else
-                    Dim Champ As String = Elt.InnerXml.Replace("{", "").Replace("}", "")
+                    Dim Champ As String = Elt.InnerText.Replace("{", "").Replace("}", "")
                     ' At print time, "{champ}" naming a non-null byte-array column is read as
                     ' image bytes. Otherwise the content is resolved as a file path.
                     If Pr.DrPrint.Table.Columns.Contains(Champ) Then
                         If Pr.DrPrint.Table.Columns(Champ).DataType Is GetType(Byte()) And IsDBNull(Pr.DrPrint(Champ)) = False Then
                             Img = GetImageFromBytes(CType(Pr.DrPrint(Champ), Byte()))
                         Else
-                            Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerXml, Pr, Pr.DrPrint, True, False, False))
+                            Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerText, Pr, Pr.DrPrint, True, False, False))
                         End If
                     Else
-                        Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerXml, Pr, Pr.DrPrint, True, False, False))
+                        Img = GetImageFromFile(ReplaceAccodanceReport21(Elt, Elt.InnerText, Pr, Pr.DrPrint, True, False, False))
                     End If
 
                 End If

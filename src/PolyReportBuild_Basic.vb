@@ -157,7 +157,7 @@ Partial Public Class PolyReportBuild
                 Dim Psize As SizeF = GetSizeString(CopyText, _Ft, If(Width - _Ps > StartMenu.X + 100, Width - _Ps - StartMenu.X, 100), Nothing, Nothing)
                 ' Left is measured from _Vrl and top from the section's Y, both divided by _Zoom
                 ' and kept to one decimal.
-                CopyText = "<sequoia_copypolyreports><cell left = """ & Format((StartMenu.X - _Vrl) / _Zoom, "0.0") & """ top = """ & Format((StartMenu.Y - GetSectionDrByY(StartMenu.Y, True)("Y")) / _Zoom, "0.0") & """ width = """ & Format(PixelToMM(Psize.Width), "0.0") & """ height = """ & Format(PixelToMM(Psize.Height), "0.0") & """>" & CopyText & "</cell></sequoia_copypolyreports>"
+                CopyText = "<sequoia_copypolyreports><cell left = """ & Format((StartMenu.X - _Vrl) / _Zoom, "0.0") & """ top = """ & Format((StartMenu.Y - GetSectionDrByY(StartMenu.Y, True)("Y")) / _Zoom, "0.0") & """ width = """ & Format(PixelToMM(Psize.Width), "0.0") & """ height = """ & Format(PixelToMM(Psize.Height), "0.0") & """>" & System.Security.SecurityElement.Escape(CopyText) & "</cell></sequoia_copypolyreports>"
                 ' Wrapped text is placed exactly at the menu point, so no paste offset is applied
                 ' to it.
                 IsNative = False
@@ -228,7 +228,7 @@ Partial Public Class PolyReportBuild
                 Try
                     ' Only the first dropped file is used, and it gets a fixed 50 × 50 size. Any
                     ' failure is reported as "no image file".
-                    Img.InnerXml = My.Computer.Clipboard.GetFileDropList()(0)
+                    Img.InnerText = My.Computer.Clipboard.GetFileDropList()(0)
                     Img.SetAttribute("width", "50")
                     Img.SetAttribute("height", "50")
                 Catch ex As Exception
@@ -240,21 +240,23 @@ Partial Public Class PolyReportBuild
                 Dim b As Bitmap = My.Computer.Clipboard.GetImage
                 Dim MSt As New IO.MemoryStream
                 b.Save(MSt, Imaging.ImageFormat.Bmp)
+                b.Dispose()
                 b = Image.FromStream(MSt)
                 Img.InnerXml = String.Join(" ", GetBytesFromImage(b).Select(Function(x) x.ToString))
                 ' The pixel size is divided by the zoom, so a 200 px image at zoom 2 is stored as
                 ' 100.
                 Img.SetAttribute("width", Format(b.Width / _Zoom, "0"))
                 Img.SetAttribute("height", Format(b.Height / _Zoom, "0"))
+                b.Dispose()
             End If
 
-            ' Unlike text, the position here is divided by the zoom with no _Vrl or section
-            ' offset.
+            ' Unlike text, left is divided by the zoom with no _Vrl offset; top is measured
+            ' from the top of the section's content, below its title.
             Img.SetAttribute("left", Format(StartMenu.X / _Zoom, "0"))
-            Img.SetAttribute("top", Format(StartMenu.Y / _Zoom, "0"))
 
             Dim FirstSectionByY As XmlElement = GetSectionElementByY(CShort(StartMenu.Y), True)
             If FirstSectionByY IsNot Nothing Then
+                Img.SetAttribute("top", Format((StartMenu.Y - (GetSectionDrByY(StartMenu.Y, True)("Y") + _HeightSectionTitle)) / _Zoom, "0"))
                 FirstSectionByY.AppendChild(Img)
                 AdjustSectionHeight(FirstSectionByY)
             End If
