@@ -32,11 +32,13 @@ Partial Public Class PolyReportDesign
             ' buttons keep their previous state.
             If Prb.RTB.Visible Then
                 Dim Fntrtb As Drawing.Font = Prb.RTB.SelectionFont
-                CheckedButton(Btn_Bold, Fntrtb.Bold)
-                CheckedButton(Btn_Italic, Fntrtb.Italic)
-                CheckedButton(Btn_Underline, Fntrtb.Underline)
-                Cb_Font.SelectedItem = Fntrtb.Name
-                Cb_Size.Text = Fntrtb.Size
+                If Fntrtb IsNot Nothing Then
+                    CheckedButton(Btn_Bold, Fntrtb.Bold)
+                    CheckedButton(Btn_Italic, Fntrtb.Italic)
+                    CheckedButton(Btn_Underline, Fntrtb.Underline)
+                    Cb_Font.SelectedItem = Fntrtb.Name
+                    Cb_Size.Text = Fntrtb.Size
+                End If
                 Fntrtb = Nothing
             Else
                 CheckedButton(Btn_Bold, Elt.GetAttribute("font-weight").ToString.ToLower = "bold")
@@ -254,10 +256,10 @@ Partial Public Class PolyReportDesign
         ' A query with no result or no columns leaves the list at "LIST:", and the combos keep
         ' their previous items.
         If List <> "LIST:" Then
-            ' The last character is dropped, which removes the trailing ";" added in the query
+            ' A trailing ";" is dropped, which removes the one added in the query
             ' branch. For example, "LIST:A;B;" becomes "LIST:A;B".
-            LoadComboList(PgPolyreports, "COLONNE", List.Substring(0, List.Length - 1), True, False, 0, 0, "")
-            LoadComboList(PgPolyreports, "VALEUR", List.Substring(0, List.Length - 1), True, False, 0, 0, "")
+            LoadComboList(PgPolyreports, "COLONNE", List.TrimEnd(";"c), True, False, 0, 0, "")
+            LoadComboList(PgPolyreports, "VALEUR", List.TrimEnd(";"c), True, False, 0, 0, "")
         End If
 
 
