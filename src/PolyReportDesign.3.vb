@@ -386,6 +386,9 @@ Partial Public Class PolyReportDesign
                     Case "REPETER_CHAQUE_PAGE" 'REPEAT ON EACH PAGE 
 
                         Elt.RemoveAttribute("repeatoneachpage")
+                    Case "DEMARRER_PAGE_IMPAIRE" ' START UNIT ON ODD PAGE
+
+                        Elt.RemoveAttribute("startoddpage")
                     Case "IMP_BAS_DE_PAGE" ' PRINT AT BOTTOM PAGE 
 
                         Elt.RemoveAttribute("printbottompage")
@@ -495,6 +498,10 @@ Partial Public Class PolyReportDesign
                     Case "PARENT"
 
                         Elt.RemoveAttribute("linkparent")
+
+                    Case "ENFANT"
+
+                        Elt.RemoveAttribute("linkchild")
 
                     Case "POLICE_DEFAUT"
 
