@@ -26,8 +26,9 @@ Partial Public Class PolyReportDesign
 
     Private Sub Prb_OpenSubReport(Id As String, Create As Boolean, Elt As Xml.XmlElement)
         For Each Tab As TabPage In Tc.TabPages
-            ' Each tab holds its PolyReportBuild at control index 2. This local Prb hides the Prb
+            ' A tab with three or more controls holds its PolyReportBuild at control index 2. This local Prb hides the Prb
             ' property inside the loop, so SR_Elt goes to the matching tab's builder.
+            If Tab.Controls.Count < 3 Then Continue For
             Dim Prb As PolyReportBuild = Tab.Controls(2)
             If Prb.Id = Id Then
                 Tc.SelectedTab = Tab
@@ -601,6 +602,7 @@ Partial Public Class PolyReportDesign
                 Try
                     P.Controls(0).Dispose()
                     Tc.TabPages.Remove(P)
+                    P.Dispose()
                 Catch
                 End Try
             End If
@@ -609,6 +611,7 @@ Partial Public Class PolyReportDesign
             ' control.
             P.Controls(0).Dispose()
             Tc.TabPages.Remove(P)
+            P.Dispose()
         End If
     End Sub
 End Class
