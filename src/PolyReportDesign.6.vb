@@ -293,10 +293,13 @@ Printmethod:
             PrintSettings.ScaleFactor = 2
             SetWebView2PrinterParams(DrParam, PrintUserParams, XmlDoc, PrintSettings)
 
-            Await Wb.CoreWebView2.PrintAsync(PrintSettings)
+            Dim Status As CoreWebView2PrintStatus = Await Wb.CoreWebView2.PrintAsync(PrintSettings)
+            If Status <> CoreWebView2PrintStatus.Succeeded Then
+                PolyStatusInfos("Une erreur s'est produite lors de l'impression : " & Status.ToString)
+            End If
         Catch ex As Exception
             ' Gérer les erreurs lors de l'impression, si nécessaire
-            Console.WriteLine("Une erreur s'est produite lors de l'impression : " & ex.Message)
+            PolyStatusInfos("Une erreur s'est produite lors de l'impression : " & ex.Message)
         End Try
     End Sub
 
