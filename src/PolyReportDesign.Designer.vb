@@ -894,7 +894,7 @@ Partial Class PolyReportDesign
         Me.ToolStrip2.TabIndex = 21
         Me.ToolStrip2.Text = "Objet"
         Me.ToolStrip2.TextDirection = System.Windows.Forms.ToolStripTextDirection.Vertical90
-        Me.Tp.SetToolTip(Me.ToolStrip2, "Bordure")
+        Me.Tp.SetToolTip(Me.ToolStrip2, "Objets")
         '
         'TS_Objects
         '
@@ -907,7 +907,7 @@ Partial Class PolyReportDesign
         Me.TS_Objects.Size = New System.Drawing.Size(113, 28)
         Me.TS_Objects.Text = "Objets"
         Me.TS_Objects.TextDirection = System.Windows.Forms.ToolStripTextDirection.Horizontal
-        Me.TS_Objects.ToolTipText = "Gestion des Bordures"
+        Me.TS_Objects.ToolTipText = "Insérer un objet"
         '
         'TS_TextBox
         '
