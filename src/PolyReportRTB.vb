@@ -42,7 +42,7 @@ Partial Public Class PolyReportRTB
         For i As Integer = (Me.SelectionStart - 1) To 0 Step -1
             c = Me.Text.Substring(i, 1)
             If {"{", " ", ControlChars.Cr, ControlChars.Lf}.Contains(c) Then
-                Me.SelectionStart = i + If(c = ControlChars.Cr Or c = ControlChars.Lf, 1, 0)
+                Me.SelectionStart = i + If(c = "{", 0, 1)
                 Exit For
             End If
         Next
