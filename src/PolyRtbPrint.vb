@@ -153,6 +153,7 @@ Public Class PolyRtbPrint
 
                 SendMessage(MyBase.Handle, EM_FORMATRANGE, wparam, lparam)
                 Marshal.FreeCoTaskMem(lparam)
+                SendMessage(MyBase.Handle, EM_FORMATRANGE, 0, IntPtr.Zero)
                 g.ReleaseHdc(LaDc)
             End If
         Catch ex As Exception
@@ -236,6 +237,7 @@ Public Class PolyRtbPrint
 
                 SendMessage(MyBase.Handle, EM_FORMATRANGE, wparam, lparam)
                 Marshal.FreeCoTaskMem(lparam)
+                SendMessage(MyBase.Handle, EM_FORMATRANGE, 0, IntPtr.Zero)
                 g.ReleaseHdc(LaDc)
             End If
         Catch ex As Exception
