@@ -124,26 +124,36 @@ Public Class PolyTabs
             e.Graphics.Clear(DefaultBackColorTabBC)
             For Each Pt As PolyTab In Lp
                 If Pt Is HoverP Then
-                    e.Graphics.FillRectangle(New SolidBrush(DefaultBackColorTabHover), Pt.R)
+                    Using HoverBr As New SolidBrush(DefaultBackColorTabHover)
+                        e.Graphics.FillRectangle(HoverBr, Pt.R)
+                    End Using
                 ElseIf Pt Is CurrentPTab Then
-                    e.Graphics.FillRectangle(New SolidBrush(DefaultBackColorTab), Pt.R)
+                    Using TabBr As New SolidBrush(DefaultBackColorTab)
+                        e.Graphics.FillRectangle(TabBr, Pt.R)
+                    End Using
                 End If
                 If Pt Is HoverP Or Pt Is CurrentPTab Then e.Graphics.DrawImage(My.Resources.Close_8x8, New Rectangle(Pt.R.Left + Pt.R.Width - 12, Pt.R.Top + 1, 8, 8))
                 ' Below zoom 1.2 the marker fills the lower half of the tab; from 1.2 up it is a
                 ' fixed 12-pixel box at the bottom.
                 Dim R As New Rectangle(Pt.R.Left + Pt.R.Width - 14, Pt.R.Top + If(CDbl(_Zoom) < 1.2, Pt.R.Height / 2, Pt.R.Height - 14), 12, If(CDbl(_Zoom) < 1.2, Pt.R.Height / 2 - 2, 12))
-                If Pt Is CurrentPTab Then
-                    Dim pts As PointF() = New PointF() {New PointF(R.Left, R.Top), New PointF(R.Left + R.Width, R.Top), New PointF(R.Left + R.Width / 2, R.Top + R.Height), New PointF(R.Left, R.Top)}
-                    e.Graphics.FillPolygon(New SolidBrush(Pt.ColorTab), pts)
-                    e.Graphics.DrawPolygon(New Pen(Color.Black), pts)
-                Else
-                    e.Graphics.FillEllipse(New SolidBrush(Pt.ColorTab), R)
-                    e.Graphics.DrawEllipse(New Pen(Color.Black), R)
-                End If
-                e.Graphics.DrawString(Pt.Title, New Font(Ft.FontFamily, Ft.Size * CSng(_Zoom)), New SolidBrush(DefaultForeColorTab), New Rectangle(Pt.R.Left, Pt.R.Top, Pt.R.Width, Pt.R.Height))
+                Using ColBr As New SolidBrush(Pt.ColorTab), BlackPen As New Pen(Color.Black)
+                    If Pt Is CurrentPTab Then
+                        Dim pts As PointF() = New PointF() {New PointF(R.Left, R.Top), New PointF(R.Left + R.Width, R.Top), New PointF(R.Left + R.Width / 2, R.Top + R.Height), New PointF(R.Left, R.Top)}
+                        e.Graphics.FillPolygon(ColBr, pts)
+                        e.Graphics.DrawPolygon(BlackPen, pts)
+                    Else
+                        e.Graphics.FillEllipse(ColBr, R)
+                        e.Graphics.DrawEllipse(BlackPen, R)
+                    End If
+                End Using
+                Using TitleFont As New Font(Ft.FontFamily, Ft.Size * CSng(_Zoom)), TitleBr As New SolidBrush(DefaultForeColorTab)
+                    e.Graphics.DrawString(Pt.Title, TitleFont, TitleBr, New Rectangle(Pt.R.Left, Pt.R.Top, Pt.R.Width, Pt.R.Height))
+                End Using
             Next
             If Lp.Count > 0 Then
-                e.Graphics.DrawLine(New Pen(DefaultBackColorTab, 3), 0, Height - 3, Width, Height - 3)
+                Using LinePen As New Pen(DefaultBackColorTab, 3)
+                    e.Graphics.DrawLine(LinePen, 0, Height - 3, Width, Height - 3)
+                End Using
             End If
         Catch ex As Exception
         End Try
@@ -239,7 +249,7 @@ Public Class PolyTabs
     Public Sub CloseTab(P As PolyTab, WithoutLoad As Boolean)
         Try
             Dim Index As Integer = Lp.IndexOf(P)
-            If P.MainPol IsNot Nothing And P.CurrentObject IsNot Nothing Then
+            If P.MainPol IsNot Nothing Or P.CurrentObject IsNot Nothing Then
                 ' The tab's view sits in Panel1 when its Tag is "1", otherwise in Panel2; that
                 ' panel is cleared only if its first control is this tab's view, so another tab's
                 ' view stays on screen.
