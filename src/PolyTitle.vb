@@ -100,12 +100,13 @@ Public Class PolyTitle
                     l = (If(Tab > 0, "".PadRight(Tab, " "c), "")) + l
                     ' Movey is -1 while the mouse is outside, which matches no row, so no line
                     ' turns red.
-                    If Movey >= h And Movey <= h + HLine And FixedLib = False Then
+                    If Movey >= h And Movey < h + HLine And FixedLib = False Then
                         MyLib = New SolidBrush(Color.Red)
                     Else
                         MyLib = New SolidBrush(DefaultForeColorPolymorpheTitle)
                     End If
                     e.Graphics.DrawString(l, DefaultFontLib, MyLib, New Rectangle(0, h, Me.Width, HLine))
+                    MyLib.Dispose()
                     If c > 0 And c >= i Then
                         'VISUALISATION MAX
                         e.Graphics.DrawImage(If(MaximWindows, My.Resources.Minimize, My.Resources.Maximize), New Rectangle(Me.Width - HLine, 0, HLine, HLine))
@@ -124,11 +125,11 @@ Public Class PolyTitle
             'FIXE LES LOSTFOCUS SUR LES Textboxs
             DestroyTxt(Pols.CurrentPolyGrid)
         End If
-        If Ps.Count > 0 Then
+        If Ps.Count > 0 And Not (e.X >= Width - HLine And e.Y < HLine) Then
             Dim h As Long
             Dim i As Short = 0
             For Each l As String In Libs.Split(vbLf)
-                If e.Y >= h And e.Y <= h + HLine And FixedLib = False Then
+                If e.Y >= h And e.Y < h + HLine And FixedLib = False Then
                     Dim P As Polymorphe
                     ' Row i from the top maps to Ps counted from the end, since Ps is stored
                     ' deepest first; rows past the list fall back to Ps(0).
@@ -166,8 +167,8 @@ Public Class PolyTitle
         Else
             'MAXIMISATION DES POLYMORPHES
             If e.X >= Width - HLine Then
-                ' Reached only when Ps is empty, by a click in the HLine-wide square at the right
-                ' edge.
+                ' Reached by a click in the HLine-wide square at the top right corner, or at the
+                ' right edge when Ps is empty.
                 MaximizePolymorphe(Not MaximWindows)
             End If
         End If
