@@ -33,7 +33,10 @@ Public Class PolyTrad
     Private Sub BtnTrad_Click(sender As Object, e As EventArgs) Handles BtnTrad.Click
         ' The placeholders are replaced in whatever text the parameter holds, so a customized
         ' value must keep them.
-        FollowHyperLink(Pold.GetParameter("Site de Traduction Liaison", UpdateParameter).Replace("{LANGUE}", CBLang.Text).Replace("{MOT}", LblWord.Text))
+        ' Quotes are doubled only where the parameter is a query, as FollowHyperLink runs it.
+        Dim Lnk As String = Pold.GetParameter("Site de Traduction Liaison", UpdateParameter)
+        Dim Q As String = If(Lnk.StartsWith("SELECT "), "''", "'")
+        FollowHyperLink(Lnk.Replace("{LANGUE}", CBLang.Text.Replace("'", Q)).Replace("{MOT}", LblWord.Text.Replace("'", Q)))
         TxtTrans.Focus()
     End Sub
     Private Sub BtnOk_Click(sender As Object, e As EventArgs) Handles BtnOk.Click
