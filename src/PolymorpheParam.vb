@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports System.Windows.Forms
 Imports System.Xml
 Imports SQPZFunctions
@@ -121,6 +122,22 @@ Public Class PolymorpheParam
         End If
     End Sub
 
+    ''' <summary>
+    ''' Calls RefreshBtn but keeps the conditions typed in the boxes of slots that still exist. The
+    ''' slot named by Except takes its condition from the XML.
+    ''' </summary>
+    Private Sub RefreshBtnKeepHidden(Except As String)
+        Dim Boxes As TextBox() = {TxtHiddenPolLT, TxtHiddenPolLB, TxtHiddenPolBL, TxtHiddenPolBR}
+        Dim Typed As New Dictionary(Of TextBox, String)
+        For Each Txt As TextBox In Boxes
+            If Txt.Enabled Then Typed(Txt) = Txt.Text
+        Next
+        RefreshBtn()
+        For Each Txt As TextBox In Boxes
+            If Typed.ContainsKey(Txt) AndAlso Txt.Enabled AndAlso Txt.Name <> "TxtHiddenPol" & Except Then Txt.Text = Typed(Txt)
+        Next
+    End Sub
+
     Private Sub Label4_Click(sender As Object, e As EventArgs) Handles Label4.Click
         Txt_Field_Search.Text = EditQuery(Txt_Field_Search.Text, Label4.Text, True, False, Nothing, Nothing)
     End Sub
@@ -145,7 +162,7 @@ Public Class PolymorpheParam
         ' The position key is the button name without "Btn", for example "BtnLT" gives "LT".
         ' Renaming a button breaks the lookup.
         ActionPolSec(_Pol.CurrentPolyGrid, AttachPol, sender.Name.Replace("Btn", ""))
-        RefreshBtn()
+        RefreshBtnKeepHidden("")
     End Sub
 
     Private Sub BtnRemove_Click(sender As Object, e As EventArgs) Handles BtnRemoveLT.Click, BtnRemoveLB.Click, BtnRemoveBL.Click, BtnRemoveBR.Click
@@ -154,7 +171,7 @@ Public Class PolymorpheParam
         If AttachPol.SelectSingleNode(name) IsNot Nothing Then
             AttachPol.RemoveChild(AttachPol.SelectSingleNode(name))
         End If
-        RefreshBtn()
+        RefreshBtnKeepHidden(name)
     End Sub
 
     Private Sub BtnCopy_Click(sender As Object, e As EventArgs) Handles BtnCopyLT.Click, BtnCopyLB.Click, BtnCopyBL.Click, BtnCopyBR.Click
@@ -194,7 +211,7 @@ Public Class PolymorpheParam
         ' throws.
         Dim el2 As XmlElement = AttachPol.OwnerDocument.ImportNode(El, True)
         AttachPol.AppendChild(el2)
-        RefreshBtn()
+        RefreshBtnKeepHidden(name)
     End Sub
 
     Private Sub Label10_Click(sender As Object, e As EventArgs) Handles LblHiddenLT.Click
