@@ -76,7 +76,11 @@ Partial Public Class Polymorphes
                     _GED2.StopEvt = False
                     _GED2.LoadUrl(GetPathGEDAndCreateDirectory(LoadP.CurrentPolyGrid, False), False)
                 End If
-            Catch
+            Catch ex As Exception
+                If Not _GED2 Is Nothing Then
+                    _GED2.StopEvt = False
+                End If
+                PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             End Try
             ' Reached after a successful load and also after every Exit Try above, so the search
             ' list closes even when a warning was shown. The two Exit Sub checks at the top skip
@@ -215,7 +219,7 @@ Partial Public Class Polymorphes
             End If
         ElseIf keyData = Keys.Control + Keys.Enter Then
             ' Moves up only one level, not to the root screen.
-            If CurrentPol.ParentPolymorphe IsNot Nothing Then
+            If CurrentPol IsNot Nothing AndAlso CurrentPol.ParentPolymorphe IsNot Nothing Then
                 CurrentPol = CurrentPol.ParentPolymorphe
             End If
             TxtSearch.SelectAll()
