@@ -517,18 +517,19 @@ Partial Public Class Polymorphes
 	End Sub
 
 	Private Function GetBackColor_Color(C As Color, Pr As String)
-		Dim CD As New ColorDialog
+		Using CD As New ColorDialog
 		LoadCustomColorInDialogColor(CD)
 		CD.FullOpen = True
 		CD.Color = C
 		If CD.ShowDialog = DialogResult.OK Then
 			ApplyProperty(Pr, CD.Color.ToArgb)
-			CurrentCell.PolyStructure.ForeColor = CD.Color
+			If Pr = "color" Then CurrentCell.PolyStructure.ForeColor = CD.Color Else CurrentCell.PolyStructure.BackColor = CD.Color
 		End If
 		''sauvegarde des couleurs personnalisées
 		Appli.SetConfigElement("ColorDialogCustomColors", IntegerArrayToString(CD.CustomColors, ";"))
 
 		Return CD.Color
+		End Using
 	End Function
 
 End Class
