@@ -83,6 +83,7 @@ Partial Public Class Polymorphes
             Next
             CurrentPol.ModifyCreate = True
         End If
+        Frm.Dispose()
 
         LoadProperty(CurrentCell.Xml)
 
@@ -106,6 +107,7 @@ Partial Public Class Polymorphes
     End Sub
 
     Private Sub Btn_Underline_Click(sender As Object, e As EventArgs) Handles Btn_Underline.Click
+        If TestCellIsNothing() = True Then Exit Sub
         CheckIcon(sender)
         ApplyProperty("text-decoration", IIf(Btn_Underline.BackColor = Color.White, "none", "underline"))
     End Sub
@@ -117,6 +119,7 @@ Partial Public Class Polymorphes
         If Frm.ShowDialog = DialogResult.OK Then
             ApplyProperty("format", Frm.TxtFormat.Text)
         End If
+        Frm.Dispose()
     End Sub
 
     Private Sub Btn_Align_Click(sender As Object, e As EventArgs) Handles Btn_AlignRight.Click, Btn_AlignCenter.Click, Btn_AlignLeft.Click
@@ -245,6 +248,7 @@ Partial Public Class Polymorphes
     End Sub
 
     Private Sub Btn_Help_Click(sender As Object, e As EventArgs) Handles Btn_Help.Click
+        If TestCellIsNothing() = True Then Exit Sub
         Dim Res As String = EditRTFEditor(CurrentCell.Xml.GetAttribute("help"), "Aide sur champ " + CurrentCell.FieldNameWithoutAccodance, False, 0, False)
         ApplyProperty("help", Res)
 
@@ -368,7 +372,8 @@ Partial Public Class Polymorphes
                            Appli.App.Traduction("Celle-ci sera supprimée pour tous les champs ") & FieldName & Appli.App.Traduction(" de tous les polymrophes"),
             "Séquoia PX.NET", MessageBoxButtons.YesNo, MessageBoxIcon.Warning,
                    MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                XD.RemoveChild(XD.SelectSingleNode(CurrentCell.FieldNameWithoutAccodance))
+                Dim Node3D As XmlNode = XD.SelectSingleNode(CurrentCell.FieldNameWithoutAccodance)
+                If Node3D IsNot Nothing Then XD.RemoveChild(Node3D)
             Else
                 Exit Sub
             End If
@@ -437,7 +442,7 @@ Partial Public Class Polymorphes
             ' Both the screen row and its menu row are deleted at once, outside the save prompt.
             Pold.ExecuteQuery("DELETE POLYMORPHE3 WHERE ID = '" & CurrentPol.Id.Replace("'", "''") & "'", False, 0)
             Pold.ExecuteQuery("DELETE POLYMENU3 WHERE ID = '" & CurrentPol.Id.Replace("'", "''") & "'", False, 0)
-            CType(CurrentPanel(CurrentPol).Controls(0), Polymorphe).Dispose()
+            If CurrentPanel(CurrentPol) IsNot Nothing AndAlso CurrentPanel(CurrentPol).Controls.Count > 0 Then CType(CurrentPanel(CurrentPol).Controls(0), Polymorphe).Dispose()
             If CurrentPanel(CurrentPol) IsNot Nothing Then
                 CurrentPanel(CurrentPol).Controls.Clear()
             End If
