@@ -45,7 +45,7 @@ Partial Public Class Polymorphes
             If BfPolyReport IsNot Nothing Then
                 BfPolyReport.PrPRev.PolyMenu(xml.GetAttribute("action"))
             Else
-                PTab.CurrentPTab.CurrentObject.PolyMenu(xml.GetAttribute("action"))
+                PTab.CurrentPTab.CurrentObject?.PolyMenu(xml.GetAttribute("action"))
             End If
             Exit Sub
         ElseIf xml.GetAttribute("action").StartsWith("__polyreport__") Then
