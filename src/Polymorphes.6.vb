@@ -48,7 +48,7 @@ Partial Public Class Polymorphes
         Filtre = Dt.Select("", Col)
         For Irw = 0 To Filtre.Length - 1
             Rw = Filtre(Irw)
-            If DtTmp.Columns.Contains(Rw(Col)) = False Then
+            If Not IsDBNull(Rw(Col)) AndAlso DtTmp.Columns.Contains(Rw(Col)) = False Then
                 ' Any failure here, including a value column missing from the query, shows the
                 ' message and returns Nothing.
                 Try
@@ -69,9 +69,13 @@ Partial Public Class Polymorphes
 
             For Each NewCol In Dt.Columns
                 ' The row key is every remaining non-colour column, compared as text with quotes
-                ' doubled, e.g. "[Region] = 'North' AND [Shop] = 'A' ".
+                ' doubled (a NULL as IS NULL), e.g. "[Region] = 'North' AND [Shop] = 'A' ".
                 If NewCol.ColumnName.ToUpper <> Col.ToUpper And NewCol.ColumnName.ToUpper <> Val.ToUpper And NewCol.ColumnName.ToUpper.StartsWith("__BACKCOLOR__") = False And NewCol.ColumnName.ToUpper.StartsWith("__FORECOLOR__") = False Then
-                    FiltreLine = FiltreLine & "[" & NewCol.ColumnName & "] = '" & Rw(NewCol.ColumnName).ToString.Replace("'", "''") & "' AND "
+                    If IsDBNull(Rw(NewCol.ColumnName)) Then
+                        FiltreLine = FiltreLine & "[" & NewCol.ColumnName & "] IS NULL AND "
+                    Else
+                        FiltreLine = FiltreLine & "[" & NewCol.ColumnName & "] = '" & Rw(NewCol.ColumnName).ToString.Replace("'", "''") & "' AND "
+                    End If
                 End If
             Next
             ' Cuts the trailing "AND ". If there are no key columns, the filter stays empty and
@@ -91,6 +95,8 @@ Partial Public Class Polymorphes
                 ' that key.
                 NewRw = Filtre(0)
             End If
+            ' A row without a pivot value keeps its key row but fills no column.
+            If IsDBNull(Rw(Col)) Then Continue For
             Dim NewColName As String = Rw(Col)
             Select Case ValOperation
                 Case ""

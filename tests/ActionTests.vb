@@ -100,6 +100,14 @@ Public Class ActionTests
         Save(Ed)
         Run(Dr)
         Assert.Equal({"CODE;QTE", "A1;3", "B2;4"}, IO.File.ReadAllLines(F))
+        ' Shown as a cross-tab: one column a CODE, a row without a CODE keeping its key but filling none.
+        Ed.Pg.CurrentDr("SQL") = "SELECT 'X' K, 'A1' CODE, 3 QTE UNION ALL SELECT 'Y', NULL, 4"
+        Ed.Pg.CurrentDr("TYPE") = "Prévisualiser"
+        Ed.Pg.CurrentDr("TC_COLONNES") = "CODE"
+        Ed.Pg.CurrentDr("TC_VALEURS") = "SUM(QTE)"
+        Save(Ed)
+        Dim Pg As PolyGrid = Run(Dr).PTab.Lp.Last.CurrentObject
+        Assert.Equal({"X:3", "Y:"}, Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(r) r("K") & ":" & r("A1").ToString))
     End Sub
 
     <Fact>
