@@ -143,11 +143,10 @@ Partial Public Class Polymorphes
                                         dd = dd.AddDays(-Isnull(drPlanning("DECALAGE_JOUR_DEPART"), 0))
                                     Catch
                                     End Try
-                                    ' Moves the start back to the Monday of its week, because
-                                    ' DayOfWeek counts Sunday as 0. A Wednesday (3) moves by -3+1
-                                    ' = -2 days to Monday. A Sunday moves +1 day, to the following
-                                    ' Monday.
-                                    dd = dd.AddDays((-(dd.DayOfWeek) + 1))
+                                    ' Moves the start back to the Monday of its week. DayOfWeek
+                                    ' counts Sunday as 0, so a Wednesday (3) moves by -2 days to
+                                    ' Monday and a Sunday moves by -6 days, to the Monday before.
+                                    dd = dd.AddDays(-((CInt(dd.DayOfWeek) + 6) Mod 7))
                                     Try
                                         ' A date in the third column of the first parameter row,
                                         ' with its quotes removed, overrides the computed Monday.
