@@ -276,8 +276,9 @@ Partial Public Class Polymorphes
             ' In a grid, the copied columns go in right after the current column. In a form, the
             ' whole copied row goes in after the division that holds the current cell.
             If Pg.IsGrid Then
+                Dim xeLast As Xml.XmlNode = xe2
                 For Each xe1 As Xml.XmlElement In xe3.ChildNodes
-                    xeDivision.InsertAfter(xe2.OwnerDocument.ImportNode(xe1, True), xe2)
+                    xeLast = xeDivision.InsertAfter(xe2.OwnerDocument.ImportNode(xe1, True), xeLast)
                 Next
             Else
                 xeDivisionParent.InsertAfter(xe2.OwnerDocument.ImportNode(xe3, True), xeDivision)
@@ -355,10 +356,14 @@ Partial Public Class Polymorphes
             xeGroup.AppendChild(xe)
         Next
         ' Removes groups left with no children after their fields were moved into the new group.
-        For Each xeg As Xml.XmlElement In xePere
+        Dim ListEmpty As New List(Of Xml.XmlNode)
+        For Each xeg As Xml.XmlNode In xePere.ChildNodes
             If xeg.Name = "group" And Not xeg.HasChildNodes Then
-                xePere.RemoveChild(xeg)
+                ListEmpty.Add(xeg)
             End If
+        Next
+        For Each xeg As Xml.XmlNode In ListEmpty
+            xePere.RemoveChild(xeg)
         Next
         If xePrec IsNot Nothing Then
             xePere.InsertAfter(xeGroup, xePrec)
