@@ -157,7 +157,7 @@ Partial Class Polymorphes
         Else
             If ScrO.Y < 0 Then
                 If Width > Math.Abs(ScrO.Y) Then
-                    Width = Math.Abs(ScrO.Y) - 10
+                    Height = Math.Abs(ScrO.Y) - 10
                     y = ScrO.Y + 10
                 Else
                     Height = Width
@@ -219,11 +219,11 @@ Partial Class Polymorphes
                 ' where N is checked by ISNUMERIC over up to three characters after the
                 ' underscore. SUBSTRING is 1-based, so Length + 2 starts just past the
                 ' underscore.
-                Dim c As String = Pold.GetDataScalar("Select MAX(ID) FROM POLYMORPHE3 WHERE ID = '" + NewValue.Replace("'", "''") + "' OR (ID LIKE '" + NewValue.Replace("'", "''") + "%' AND ISNUMERIC(SUBSTRING(ID," + (NewValue.Length + 2).ToString + ",3)) = 1)", False, False, 30000)
+                Dim c As String = Pold.GetDataScalar("Select (SELECT TOP 1 ID FROM POLYMORPHE3 WHERE ID = @p0 OR (ID LIKE @p1 AND ISNUMERIC(SUBSTRING(ID," + (NewValue.Length + 2).ToString + ",3)) = 1) ORDER BY LEN(ID) DESC, ID DESC)", False, False, 30000, {NewValue, NewValue & "%"})
                 If c <> "" Then
                     ' If only the bare name exists, the suffix starts at 1. Otherwise the
                     ' digits after "name_" are incremented. For example, with "CLIENT" and
-                    ' "CLIENT_2" stored, MAX gives "CLIENT_2" and the new ID becomes
+                    ' "CLIENT_2" stored, the query gives "CLIENT_2" and the new ID becomes
                     ' "CLIENT_3".
                     Dim lst = If(c = NewValue, 1, CInt(c.Substring(NewValue.Length + 1)) + 1)
                     Txt_Id.Text = NewValue + "_" + lst.ToString
@@ -305,11 +305,14 @@ Partial Class Polymorphes
             Next
             ' The schema files are renamed in the background without being awaited, and any
             ' failure is ignored. The reload below does not wait for the files.
+            Dim OldId As String = CurrentPol.Id
+            Dim NewId As String = Txt_Id.Text
             Task.Run(
              Sub()
                  Try
                      For Each F As String In Directory.GetFiles(Path.Combine(UserRegistryKey, "Polymorphes"), "*.xsd")
-                         Dim NewF As String = F.Replace(CurrentPol.Id, Txt_Id.Text)
+                         Dim NewF As String = F.Replace(OldId, NewId)
+                         If NewF = F Then Continue For
                          ' File.Move throws when the target exists, so an older file with the
                          ' new name is removed first.
                          If File.Exists(NewF) Then File.Delete(NewF)
