@@ -301,6 +301,7 @@ Public Class Samarkand
             ' Painting stays frozen until the release at the end of this block, so every path
             ' through the block must reach that line.
             LockWindowUpdate(P.Handle)
+            Try
             P.CurrentDr("COMPOSANT") = NewValue
             If General.Isnull(P.CurrentDr("ARTICLE"), "") = "" Then P.CurrentDr("ARTICLE") = P.Pol.ParentPolymorphe.CurrentDr(P.Pol.Link.Split("¶"c)(0))
             ' A detached new row is added to the table before it is saved.
@@ -318,7 +319,9 @@ Public Class Samarkand
             P.CurrentCell = SavedCell
             ' The row is already saved here, so the grid is told not to save the value again.
             P.Pol.DontSaveNewValue = True
+            Finally
             LockWindowUpdate(IntPtr.Zero)
+            End Try
         End If
         If P.CurrentDt.TableName.ToUpper = "TIERS" AndAlso P.CurrentCell.FieldNameWithoutAccodance = "UTILISATEUR_SEQUOIA" Then
             ' Only dbo may change this flag. Otherwise NewValue is reset to the stored value and
@@ -335,7 +338,7 @@ Public Class Samarkand
 
                 If PolyMessage("Etes-vous certain de vouloir décocher Utilisateur Séquoia et supprimer l'utilisateur de la base de données ?", "Séquoia PX.NET", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                     Dim Name As String = General.Pold.GetDataScalar("SELECT name FROM  sys.schemas WHERE principal_id = USER_ID('" & P.CurrentDr("DESIGNATION").Replace("'", "''") & "')")
-                    If Name <> "" Then General.Pold.ExecuteQuery("ALTER AUTHORIZATION ON SCHEMA::[" & Name.Replace("]", "]]") & "] TO [" & P.CurrentDr("DESIGNATION").ToString.Replace("]", "]]") & "]")
+                    If Name <> "" Then General.Pold.ExecuteQuery("ALTER AUTHORIZATION ON SCHEMA::[" & Name.Replace("]", "]]") & "] TO [dbo]")
                     General.Pold.ExecuteQuery("DROP USER [" & P.CurrentDr("DESIGNATION").ToString.Replace("]", "]]") & "]", True)
 
                     ' The remaining Personnel users get their authorizations applied again after
@@ -648,11 +651,12 @@ Public Class Samarkand
             Else
                 Pols.LoadPolymorphe(t(0), t(1), , If(t.Length > 2, t(2), Nothing))
             End If
-            ' Deleted only after success. On an exception the file stays and is read again on the
-            ' next tick.
+            ' Deleted after success. On an exception the error is shown and the file is deleted
+            ' too, so it is not read again on the next tick.
             File.Delete((_Filename_Infocob))
         Catch ex As Exception
-
+            PolyStatusAlert("Erreur lors du traitement du fichier Infocob : " & ex.Message)
+            Try : File.Delete((_Filename_Infocob)) : Catch : End Try
         End Try
         Tps_Infocob.Start()
     End Sub
