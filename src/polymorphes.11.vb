@@ -23,7 +23,7 @@ Partial Public Class Polymorphes
                     ' fourth goes to LoadPolymorphe and the second is loaded afterwards. For
                     ' example, "POL:A;B;C;D" loads A with D and C, then calls LoadData("B").
                     Dim args() As String = parts(0).Substring(4).Replace(";", ",").Split(",")
-                    LoadPolymorphe(args(0), If(args.Length > 3, args(3), args(1)),, If(args.Length > 2, args(2), Nothing))
+                    LoadPolymorphe(args(0), If(args.Length > 3, args(3), If(args.Length > 1, args(1), Nothing)),, If(args.Length > 2, args(2), Nothing))
                     If Pols.CurrentPol IsNot Nothing AndAlso Pols.CurrentPol.PolySearch IsNot Nothing Then
                         Dim tps = Now
                         ' Waits up to 30 seconds for the search to finish. On timeout
@@ -43,9 +43,9 @@ Partial Public Class Polymorphes
                     Pdn.User = parts(1)
                     Pdn.PolsArgs = parts(2).Substring(4)
                     ' Places the popup 5 pixels from the right and bottom, computed from the
-                    ' control's Left, Top, Width and Height.
-                    Pdn.Location = PointToScreen(New Point(Left + Width - Pdn.Width - 5,
-                                                                    Top + Height - Pdn.Height - 5))
+                    ' control's Width and Height.
+                    Pdn.Location = PointToScreen(New Point(Width - Pdn.Width - 5,
+                                                                    Height - Pdn.Height - 5))
                     Pdn.Show(Me)
                     ' Cleared here because this case exits before the button update, so the popup
                     ' shows only once.
@@ -55,8 +55,8 @@ Partial Public Class Polymorphes
                     Dim pd As New PolyNotif
                     pd.Lbl.Text = parts(0)
                     pd.User = parts(1)
-                    pd.Location = PointToScreen(New Point(Left + Width - pd.Width - 5,
-                                                                    Top + Height - pd.Height - 5))
+                    pd.Location = PointToScreen(New Point(Width - pd.Width - 5,
+                                                                    Height - pd.Height - 5))
                     pd.Show(Me)
                     MsgNotification = ""
                     Exit Sub
@@ -97,7 +97,7 @@ Partial Public Class Polymorphes
                     End If
                 Else
                     Tp.SetToolTip(BtnAction, Appli.Traduction("Vous n'avez aucune action en cours."))
-                    BtnAction.Tag = "Vert"
+                    BtnAction.Tag = ""
                 End If
             Catch ex As Exception
 
@@ -257,6 +257,8 @@ net start ""SQL Server ("
         ' service name, giving net start "SQL Server (SQLEXPRESS)".
         If Pold.Server.Contains("\") Then
             contentbat += Pold.Server.Substring(Pold.Server.IndexOf("\") + 1)
+        Else
+            contentbat += "MSSQLSERVER"
         End If
         File.WriteAllText(PathBat, contentbat + ")""")
         FollowHyperLink(PathBat)
@@ -421,7 +423,7 @@ net start ""SQL Server ("
             If user = Pold.Username Then pwd = Pold.PassWord Else pwd = PolyInputBox("Mot de passe de l'utilisateur", "Polymorphe 3.0", , "", True)
             ' The login is checked by opening a connection, with dbo mapped to sa. An empty
             ' Username means the password was refused.
-            Dim Pd As New PolyData(Pold.Server, Pold.Database, user.Replace("dbo", "sa"), pwd)
+            Dim Pd As New PolyData(Pold.Server, Pold.Database, If(user = "dbo", "sa", user), pwd)
             If Pd Is Nothing Then
                 PolyMessage("Mot de passe incorrect")
                 Exit Sub
