@@ -162,22 +162,22 @@ Public Class PolyCal3
                         txt = "Dim"
                 End Select
                 Dim fn As Font = fb     'font normale
-                Dim black As Color = Color.Black
+                Dim TextColor As Color = Color.Black
                 For col As Integer = 0 To 3
                     r = New Rectangle(3 + ColumnWidth * i + ColumnWidth * col * 8, top, ColumnWidth, RowHeight)
                     e.Graphics.FillRectangle(If(txt = "Sem", Brushes.LightBlue, Brushes.LightGray), r)
                     e.Graphics.DrawRectangle(Pens.Black, r)
                     fn = fb
-                    black = Color.Black
+                    TextColor = Color.Black
                     If (CInt(FirstSelectedDate.DayOfWeek) + 6) Mod 7 + 1 = i Then
                         ' Column (0-3) of the first selected month within its row of four. For
                         ' example, June gives 6 - 4 - 1 = 1.
                         If FirstSelectedDate.Month - (If(FirstSelectedDate.Month <= 4, 0, If(FirstSelectedDate.Month <= 8, 4, 8))) - 1 = col Then
                             fn = New Font("Arial", 10, FontStyle.Bold)
-                            black = Color.Blue
+                            TextColor = Color.Blue
                         End If
                     End If
-                    Using br As New SolidBrush(black)
+                    Using br As New SolidBrush(TextColor)
                         e.Graphics.DrawString(txt, fn, br, r, sf)
                     End Using
                     If fn IsNot fb Then fn.Dispose()

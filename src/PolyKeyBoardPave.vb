@@ -23,7 +23,7 @@ Public Class PolyKeyBoardPave
         Dim y As Single = 0
         Dim w As Single = Width / NbCol
         Dim h As Single = Height / NbLine
-        Dim penArial12 As Pen = New Pen(Color.LightGray, 3)
+        Dim BorderPen As Pen = New Pen(Color.LightGray, 3)
 
         ' Scales with width: 12 pt at 220 px, 24 pt at 440 px.
         Dim FontBig As Font = New Font("Arial", 12 * Width / 220)
@@ -48,7 +48,7 @@ Public Class PolyKeyBoardPave
                 ' Lowercased because CapsLock upper-cases labels, giving "ESPACE" and "MAJ".
                 If ActiveChar.ToLower = "espace" Then ActiveChar = " "
             End If
-            e.Graphics.DrawRectangle(penArial12, New Rectangle(x, y, w, h))
+            e.Graphics.DrawRectangle(BorderPen, New Rectangle(x, y, w, h))
             e.Graphics.DrawString(item, IIf(item.Length = 1, FontBig, FontSmall), Brushes.Black, New RectangleF(x, y, w, h), sf)
 
             x += w
@@ -59,7 +59,7 @@ Public Class PolyKeyBoardPave
             End If
         Next
 
-        penArial12.Dispose()
+        BorderPen.Dispose()
         FontBig.Dispose()
         FontSmall.Dispose()
         sf.Dispose()

@@ -112,7 +112,7 @@ Partial Public Class PolyReportBuild
                                 ' select. The display labels and the mapping back must stay in
                                 ' step. Kinds without a label pass through unchanged.
                                 If SelectedEltList.Count > 1 Then
-                                    Dim Dr As New EltChoice
+                                    Dim Frm As New EltChoice
                                     For Each S In SelectedEltList
                                         If S = "cell" Then S = "Cellule"
                                         If S = "line" Then S = "Ligne"
@@ -122,14 +122,14 @@ Partial Public Class PolyReportBuild
                                         If S = "chart" Then S = "Graphique"
                                         If S = "polygrid" Then S = "Grille de données"
                                         If S = "drawing" Then S = "Zone de dessin"
-                                        Dr.LB.Items.Add(S)
+                                        Frm.LB.Items.Add(S)
                                     Next
                                     ' The dialog result is not checked. Only the items left
                                     ' selected in LB are kept, so closing with nothing selected
                                     ' selects nothing.
-                                    Dr.ShowDialog(Me)
+                                    Frm.ShowDialog(Me)
                                     SelectedEltList.Clear()
-                                    For Each S As String In Dr.LB.SelectedItems
+                                    For Each S As String In Frm.LB.SelectedItems
                                         If S = "Cellule" Then S = "cell"
                                         If S = "Ligne" Then S = "line"
                                         If S = "Rectangle" Then S = "rectangle"
@@ -140,7 +140,7 @@ Partial Public Class PolyReportBuild
                                         If S = "Zone de dessin" Then S = "drawing"
                                         SelectedEltList.Add(S)
                                     Next
-                                    Dr.Dispose()
+                                    Frm.Dispose()
                                 End If
                                 Dim TruePreviousState As String = ""
                                 Dim ELtTT As XmlElement = Nothing
