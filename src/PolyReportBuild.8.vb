@@ -218,7 +218,7 @@ Partial Public Class PolyReportBuild
                     ' Rich text content is loaded into the editor and fully selected. The property
                     ' is applied there, and the resulting RTF is written back, so the formatting
                     ' inside the text matches the attribute.
-                    If Elt.InnerXml.StartsWith("{\rtf1") Then
+                    If Elt.InnerXml.StartsWith(RTFStart) Then
                         RTB.Rtf = Elt.InnerXml
                         RTB.SelectAll()
                         ApplyPropertyRTF(Elt, Prop, value)

@@ -132,7 +132,7 @@ Public Class PolyTabs
                         e.Graphics.FillRectangle(TabBr, Pt.R)
                     End Using
                 End If
-                If Pt Is HoverP Or Pt Is CurrentPTab Then e.Graphics.DrawImage(My.Resources.Close_8x8, New Rectangle(Pt.R.Left + Pt.R.Width - 12, Pt.R.Top + 1, 8, 8))
+                If Pt Is HoverP Or Pt Is CurrentPTab Then e.Graphics.DrawImage(My.Resources.Close_8x8, New Rectangle(Pt.R.Left + Pt.R.Width - 12, Pt.R.Top + 1, SzImg, SzImg))
                 ' Below zoom 1.2 the marker fills the lower half of the tab; from 1.2 up it is a
                 ' fixed 12-pixel box at the bottom.
                 Dim R As New Rectangle(Pt.R.Left + Pt.R.Width - 14, Pt.R.Top + If(CDbl(_Zoom) < 1.2, Pt.R.Height / 2, Pt.R.Height - 14), 12, If(CDbl(_Zoom) < 1.2, Pt.R.Height / 2 - 2, 12))

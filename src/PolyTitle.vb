@@ -112,7 +112,7 @@ Public Class PolyTitle
                         e.Graphics.DrawImage(If(MaximWindows, My.Resources.Minimize, My.Resources.Maximize), New Rectangle(Me.Width - HLine, 0, HLine, HLine))
                     End If
                     ' This step must stay equal to HLine to match the row hit test in MouseDown.
-                    h += 24
+                    h += HLine
                     i += 1
                     Tab += 1
                 Next
@@ -161,7 +161,7 @@ Public Class PolyTitle
                     GC.Collect()
                     Pols.PTab.CurrentPTab.CurrentPol = MainPolymorphe
                 End If
-                h += 24
+                h += HLine
                 i += 1
             Next
         Else
