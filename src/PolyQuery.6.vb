@@ -453,12 +453,12 @@ Partial Public Class PolyQuery
         s = s.Substring(s.IndexOf("FROM ") + 4)
         s = s.Replace("FROM ", "¥")
         Sw = s.Split("¥")
-        Dim Ll As New List(Of String)
+        Dim TableNames As New List(Of String)
         Dim Dt As DataTable
         Dt = Pold.GetDataQuery("SELECT UPPER(NAME) FROM SYSOBJECTS WHERE XTYPE IN ('U','V')", "", False, False, False, Nothing, 30000, False, False)
         If Dt Is Nothing Then Return Nothing
         For Each DR As DataRow In Dt.Rows
-            Ll.Add(DR(0))
+            TableNames.Add(DR(0))
         Next
 
         For Each sline As String In Lines
@@ -473,7 +473,7 @@ Partial Public Class PolyQuery
                 Sw = sline.Split("Ð")
                 For Each _word As String In Sw
                     If _word <> "" Then
-                        If _Alias = "" And _word.Trim.IndexOf(" ") = -1 And Ll.Contains(_word.Trim) Then
+                        If _Alias = "" And _word.Trim.IndexOf(" ") = -1 And TableNames.Contains(_word.Trim) Then
                             Return _word.Trim
                         End If
                         ' The trailing space lets IndexOf(" ") find the end of a one-word segment.
@@ -486,7 +486,7 @@ Partial Public Class PolyQuery
                         ' Only a segment whose first word is a known table or view and that
                         ' contains the alias padded with spaces counts. The first such segment in
                         ' line order wins.
-                        If _Alias <> Nothing AndAlso _word.IndexOf(" " & _Alias & " ") >= 0 And Ll.Contains(ssql) Then
+                        If _Alias <> Nothing AndAlso _word.IndexOf(" " & _Alias & " ") >= 0 And TableNames.Contains(ssql) Then
                             Return ssql
                         End If
                     End If

@@ -7,11 +7,11 @@ Partial Public Class PolyReportBuild
 
     Private Sub DrawForme(Elt As XmlElement, g As Graphics, r As RectangleF, c As Color, rotation As Decimal)
         RotationGraphic(g, rotation, r)
-        Dim ee = GetAttribute(Elt, "forme", False)
+        Dim Forme = GetAttribute(Elt, "forme", False)
         ' An empty forme fills a rectangle and "ellipse" fills an ellipse. Any other value fills
         ' nothing.
         Using b As New Drawing.SolidBrush(c)
-            If ee = "" Then g.FillRectangle(b, r) Else If ee = "ellipse" Then g.FillEllipse(b, r)
+            If Forme = "" Then g.FillRectangle(b, r) Else If Forme = "ellipse" Then g.FillEllipse(b, r)
         End Using
         ReinitTransform(g)
     End Sub
@@ -112,13 +112,13 @@ Partial Public Class PolyReportBuild
 
     Private Sub PaintBorder(dr As DataRow, g As Drawing.Graphics, rotation As Decimal)
         Dim R As New RectangleF(CSng(dr("X")), CSng(dr("Y")), CSng(dr("W")), CSng(dr("H")))
-        Dim ee = GetAttribute(dr("ELT"), "forme", False)
-        If ee = "" Then
+        Dim Forme = GetAttribute(dr("ELT"), "forme", False)
+        If Forme = "" Then
             PaintOneBorder(dr, "border-left", g, dr("X"), dr("Y"), dr("X"), CDec(dr("Y") + dr("H")), R, rotation)
             PaintOneBorder(dr, "border-top", g, dr("X"), dr("Y"), CDec(dr("X") + dr("W")), dr("Y"), R, rotation)
             PaintOneBorder(dr, "border-right", g, CDec(dr("X") + dr("W")), dr("Y"), CDec(dr("X") + dr("W")), CDec(dr("Y") + dr("H")), R, rotation)
             PaintOneBorder(dr, "border-bottom", g, dr("X"), CDec(dr("Y") + dr("H")), CDec(dr("X") + dr("W")), CDec(dr("Y") + dr("H")), R, rotation)
-        ElseIf ee = "ellipse" Then
+        ElseIf Forme = "ellipse" Then
             Dim Tabb() As String = GetAttribute(dr("ELT"), "border-left", False).Split(";")
             ' The ellipse border must have exactly three fields. A fourth, radius field makes it
             ' draw nothing.
