@@ -104,7 +104,7 @@ Namespace Export
                     Case "P" : Return "0" & Dec & "%"
                 End Select
             End If
-            If Fmt.IndexOfAny("0#dMyHhms".ToCharArray) >= 0 Then Return Fmt.Replace("MM", "mm").Replace("yyyy", "yyyy")
+            If Fmt.IndexOfAny("0#dMyHhms".ToCharArray) >= 0 Then Return Fmt.Replace("MM", "mm")
             Return ""
         End Function
 

@@ -227,21 +227,21 @@ Namespace Polymorphe
             Dim Root As String = ""
             If General.Pold IsNot Nothing Then Root = General.Pold.GetParameter("Chemin_GED", "")
             If Root = "" Then Root = IO.Path.Combine(Application.StartupPath, "GED")
-            Dim Sub1 As String = ""
+            Dim SubDir As String = ""
             If PolXml IsNot Nothing AndAlso PolXml.DocumentElement IsNot Nothing Then
                 Dim Elt As XmlElement = PolXml.DocumentElement
-                Sub1 = Elt.GetAttribute("ged")
-                If Sub1 = "" AndAlso Elt.FirstChild IsNot Nothing AndAlso TypeOf Elt.FirstChild Is XmlElement Then Sub1 = CType(Elt.FirstChild, XmlElement).GetAttribute("ged")
+                SubDir = Elt.GetAttribute("ged")
+                If SubDir = "" AndAlso Elt.FirstChild IsNot Nothing AndAlso TypeOf Elt.FirstChild Is XmlElement Then SubDir = CType(Elt.FirstChild, XmlElement).GetAttribute("ged")
             End If
-            If Sub1 = "" AndAlso RDatas IsNot Nothing AndAlso RDatas.Count > 0 Then
+            If SubDir = "" AndAlso RDatas IsNot Nothing AndAlso RDatas.Count > 0 Then
                 Dim Dr As DataRow = RDatas(0)
-                Sub1 = Dr.Table.TableName & If(Dr.Table.Columns.Contains("ID"), "\{ID}", If(Dr.Table.PrimaryKey.Length > 0, "\{" & Dr.Table.PrimaryKey(0).ColumnName & "}", ""))
+                SubDir = Dr.Table.TableName & If(Dr.Table.Columns.Contains("ID"), "\{ID}", If(Dr.Table.PrimaryKey.Length > 0, "\{" & Dr.Table.PrimaryKey(0).ColumnName & "}", ""))
             End If
-            Sub1 = ReplaceFields(Sub1, Nothing, RDatas)
+            SubDir = ReplaceFields(SubDir, Nothing, RDatas)
             For Each C In IO.Path.GetInvalidPathChars.Concat({"*"c, "?"c, """"c, "<"c, ">"c, "|"c})
-                Sub1 = Sub1.Replace(C, "-"c)
+                SubDir = SubDir.Replace(C, "-"c)
             Next
-            Dim Path As String = If(Sub1 = "", Root, IO.Path.Combine(Root, Sub1.Replace("/", "\").Trim("\"c).Replace("\", IO.Path.DirectorySeparatorChar)))
+            Dim Path As String = If(SubDir = "", Root, IO.Path.Combine(Root, SubDir.Replace("/", "\").Trim("\"c).Replace("\", IO.Path.DirectorySeparatorChar)))
             If Create AndAlso Not IO.Directory.Exists(Path) Then IO.Directory.CreateDirectory(Path)
             Return Path
         End Function

@@ -24,9 +24,9 @@ Public Class SmtpImapConnect
             Password = General.Isnull(Dt.Rows(0)("SMTP_PWD"), "")
             From = General.Isnull(Dt.Rows(0)("E_MAIL"), "")
         End If
-        Dim Ds As DataTable = Pold.GetDataQuery("SELECT UTILISATEUR, MOT_PASSE, SERVEUR, PORT, EXPEDITEUR FROM SMTP", "", False, False, True, Nothing, 30000, False, False)
-        If Ds IsNot Nothing AndAlso Ds.Rows.Count > 0 Then
-            Dim R As DataRow = Ds.Rows(0)
+        Dim DtSmtp As DataTable = Pold.GetDataQuery("SELECT UTILISATEUR, MOT_PASSE, SERVEUR, PORT, EXPEDITEUR FROM SMTP", "", False, False, True, Nothing, 30000, False, False)
+        If DtSmtp IsNot Nothing AndAlso DtSmtp.Rows.Count > 0 Then
+            Dim R As DataRow = DtSmtp.Rows(0)
             If User = "" Then
                 User = General.Isnull(R("UTILISATEUR"), "")
                 Password = General.Isnull(R("MOT_PASSE"), "")

@@ -137,7 +137,7 @@ Namespace Appli
             Dim Tk As JToken = JToken.Parse(Text)
             If Tk.Type = JTokenType.Object Then
                 Dim A = CType(Tk, JObject).Descendants.OfType(Of JArray).FirstOrDefault
-                Tk = If(A, CType(New JArray(Tk), JToken))
+                Tk = If(A, New JArray(Tk))
             End If
             Dim Dt As New DataTable(TableName)
             For Each O In Tk.Children(Of JObject)
