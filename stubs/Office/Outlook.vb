@@ -226,7 +226,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Private Function ToXml() As XElement
             Dim X As New XElement("Item", New XAttribute("Type", [GetType].Name))
-            For Each P As PropertyInfo In [GetType].GetProperties.Where(Function(p2) p2.CanRead And p2.CanWrite)
+            For Each P As PropertyInfo In [GetType].GetProperties.Where(Function(Prop) Prop.CanRead And Prop.CanWrite)
                 Dim V As Object = P.GetValue(Me)
                 If TypeOf V Is List(Of String) Then
                     X.Add(New XElement(P.Name, CType(V, List(Of String)).Select(Function(s) New XElement("Value", s))))

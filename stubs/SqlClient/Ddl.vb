@@ -428,9 +428,8 @@ Partial Friend Class Session
     End Sub
 
     Sub SaveModule(Name As String, Kind As String, Def As String, Parent As String)
-        Dim Now1 = DateText(Now)
         NonQuery("INSERT INTO __modules(name, type, definition, parent, createdate, modifydate) VALUES (@p0, @p1, @p2, @p3, @p4, @p4) " &
-                 "ON CONFLICT(name) DO UPDATE SET type = excluded.type, definition = excluded.definition, parent = excluded.parent, modifydate = excluded.modifydate", Name, Kind, Def, Parent, Now1)
+                 "ON CONFLICT(name) DO UPDATE SET type = excluded.type, definition = excluded.definition, parent = excluded.parent, modifydate = excluded.modifydate", Name, Kind, Def, Parent, DateText(Now))
         ModuleCache.Clear()
     End Sub
 

@@ -157,8 +157,7 @@ Partial Friend Class Session
                 If Nx IsNot Nothing AndAlso Nx.Is_("TRAN", "TRANSACTION", "DISTRIBUTED") Then
                     If TranCount = 0 Then NonQuery("BEGIN")
                     TranCount += 1
-                    Dim E = StmtEnd(C, I, J)
-                    Return E
+                    Return StmtEnd(C, I, J)
                 End If
                 If Nx IsNot Nothing AndAlso Nx.Is_("TRY") Then
                     Dim E = BlockEnd(C, I, J)
@@ -691,12 +690,12 @@ Partial Friend Class Session
         Dim X = Tr(C)
         Dim ExecAt = FindTop(C, K, E, "EXEC", "EXECUTE")
         If ExecAt > 0 Then
-            Dim Sub1 As New ExecResult()
-            Dim C2 As New RunContext With {.Text = C.Text, .Toks = C.Toks, .Result = Sub1}
+            Dim ExecOutput As New ExecResult()
+            Dim C2 As New RunContext With {.Text = C.Text, .Toks = C.Toks, .Result = ExecOutput}
             RunExec(C2, ExecAt, E)
             Dim Cols = If(ExecAt > K, X.Translate(K, ExecAt), "")
             Dim Total = 0
-            For Each Dt In Sub1.Tables
+            For Each Dt In ExecOutput.Tables
                 For Each R As DataRow In Dt.Rows
                     Dim Vals = R.ItemArray.Select(Function(V) TypeMap.ToStorage(V)).ToArray()
                     NonQuery("INSERT INTO " & Quote(Tb) & " " & Cols & " VALUES (" & String.Join(", ", Enumerable.Range(0, Vals.Length).Select(Function(Q) "@p" & Q)) & ")", Vals)

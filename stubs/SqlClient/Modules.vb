@@ -320,8 +320,8 @@ Partial Friend Class Session
                 TableCache.Clear()
                 Return
             Case "sp_addrolemember", "sp_droprolemember"
-                Dim Sub1 = "ALTER ROLE [" & Convert.ToString(Positional(0)).Replace("]", "]]") & "] " & If(Name.ToLowerInvariant() = "sp_addrolemember", "ADD", "DROP") & " MEMBER [" & Convert.ToString(Positional(1)).Replace("]", "]]") & "]"
-                RunDynamic(C, Sub1, New Scope())
+                Dim AlterRole = "ALTER ROLE [" & Convert.ToString(Positional(0)).Replace("]", "]]") & "] " & If(Name.ToLowerInvariant() = "sp_addrolemember", "ADD", "DROP") & " MEMBER [" & Convert.ToString(Positional(1)).Replace("]", "]]") & "]"
+                RunDynamic(C, AlterRole, New Scope())
                 Return
             Case "sp_helptext"
                 Dim Row = GetModuleRow(Convert.ToString(Positional(0)).Split("."c).Last())
