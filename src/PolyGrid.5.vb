@@ -461,18 +461,7 @@ Partial Public Class PolyGrid
         ' restore it.
         Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Redo.Push(NewUR)
-        ' If the write or the save fails, the entry goes back from redo to undo and the field is restored.
-        Dim OldValue As Object = UR.Dr(UR.FieldName)
-        Try
-            UR.Dr(UR.FieldName) = UR.Value
-            If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(UR.Dr, False, "")) Then Throw New Exception(Pold.LastError)
-        Catch ex As Exception
-            UR.Dr(UR.FieldName) = OldValue
-            Pol.Redo.Pop()
-            Pol.Undo.Push(UR)
-            PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-            Exit Sub
-        End Try
+        If Not WriteBack(UR, Pol.Undo, Pol.Redo) Then Exit Sub
         Try
             Pol.RefreshCurrentData(Pol)
         Catch
@@ -490,23 +479,30 @@ Partial Public Class PolyGrid
         ' applied.
         Dim NewUR As New UndoRedo() With {.Dr = UR.Dr, .FieldName = UR.FieldName, .Value = UR.Dr(UR.FieldName)}
         Pol.Undo.Push(NewUR)
-        Dim OldValue As Object = UR.Dr(UR.FieldName)
-        Try
-            UR.Dr(UR.FieldName) = UR.Value
-            If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(UR.Dr, False, "")) Then Throw New Exception(Pold.LastError)
-        Catch ex As Exception
-            UR.Dr(UR.FieldName) = OldValue
-            Pol.Undo.Pop()
-            Pol.Redo.Push(UR)
-            PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-            Exit Sub
-        End Try
+        If Not WriteBack(UR, Pol.Redo, Pol.Undo) Then Exit Sub
         Try
             Pol.RefreshCurrentData(Pol)
         Catch
         End Try
         Refresh()
     End Sub
+
+    ' Writes the entry's value back and saves the row. If the write or the save fails, the field is
+    ' restored, the entry goes back from Target to Source, the error is shown and False is returned.
+    Private Function WriteBack(UR As UndoRedo, Source As Stack(Of UndoRedo), Target As Stack(Of UndoRedo)) As Boolean
+        Dim OldValue As Object = UR.Dr(UR.FieldName)
+        Try
+            UR.Dr(UR.FieldName) = UR.Value
+            If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(UR.Dr, False, "")) Then Throw New Exception(Pold.LastError)
+            Return True
+        Catch ex As Exception
+            UR.Dr(UR.FieldName) = OldValue
+            Target.Pop()
+            Source.Push(UR)
+            PolyMessage(ex.Message, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            Return False
+        End Try
+    End Function
 
     Friend Sub TSShowTotal_Click(sender As Object, e As EventArgs) Handles TSShowTotal.Click
         Me.ViewTotal = Not Me.ViewTotal
