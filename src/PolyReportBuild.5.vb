@@ -114,6 +114,7 @@ Partial Public Class PolyReportBuild
                         Else
                             NewValue = NewValue.Split("Ð")(1)
                         End If
+                        If IsSQLFunction Then NewValue = NewValue.Replace("'", "''")
                     Catch
                         NewValue = ""
                     End Try

@@ -142,7 +142,7 @@ Partial Public Class PolyReportBuild
         End If
 
         If Filename = "" Then
-            Filename = Application.StartupPath & "Document.PDF"
+            Filename = Application.StartupPath & "\Document.PDF"
         End If
 
         ' The first two characters are kept so a drive colon survives, and the rest has
@@ -150,7 +150,7 @@ Partial Public Class PolyReportBuild
         ' "C:\Out\A-B-1".
         Filename = Filename.Substring(0, 2) & Filename.Substring(2).Replace("/", If(IO.Path.DirectorySeparatorChar = "/"c, "/", "-")).Replace(Chr(34), "-").Replace(":", "-").Replace("*", "-").Replace("?", "-").Replace("<", "-").Replace(">", "-").Replace("|", "-")
         ' A bare name with no folder is placed under the Temp folder of the startup path.
-        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath & "Temp\" & Filename
+        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath & "\Temp\" & Filename
         ' The check is case-insensitive. A name without a PDF extension gets ".PDF" appended.
         If Not Filename.ToLower.EndsWith(".pdf") Then Filename = Filename & ".PDF"
 

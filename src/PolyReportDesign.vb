@@ -217,7 +217,7 @@ Partial Public Class PolyReportDesign
         End If
 
         If Filename = "" Then
-            Filename = Application.StartupPath + "Document.PDF"
+            Filename = Application.StartupPath + "\Document.PDF"
         End If
 
         ' The first two characters, such as a drive "C:", are kept as they are so the colon
@@ -231,7 +231,7 @@ Partial Public Class PolyReportDesign
         Filename = FilenameP1 + FilenameP2
 
         ' A bare name with no folder goes into the Temp folder under the startup path.
-        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath + "Temp\" + Filename
+        If Not Filename.Contains("\") AndAlso Not Filename.Contains(IO.Path.DirectorySeparatorChar) Then Filename = Application.StartupPath + "\Temp\" + Filename
 
         ' The extension test ignores case, so ".pdf" and ".PDF" are both left alone.
         If Not Filename.ToLower.EndsWith(".pdf") Then

@@ -74,7 +74,7 @@ Partial Public Class Polymorphes
                     ' The zoom is applied only for existing reports, not for a report being
                     ' created.
                     If IsNewReport = False Then
-                        PrR.Prb.Zoomx(PrR.Prb.Zoom2)
+                        PrR.Prb?.Zoomx(PrR.Prb.Zoom2)
                         If PrR.Prb IsNot Nothing Then PrR.Prb.Focus()
                     End If
 

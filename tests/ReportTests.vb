@@ -91,6 +91,9 @@ Public Class ReportTests
         Assert.Matches("detail:2\D501\.50\|1:detail:\|1:detail:C\|", PreviewOf(ReportXml.Replace("CLIENT, MONTANT", "CLIENT, MONTANT, 2 AS QTE").Replace("height=""60""", "height=""6""").Replace("</cell></detail>", "</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" format=""#,##0.00"">={QTE}*{MONTANT}</cell><subreport left=""70"" top=""0"" width=""30"" height=""5"" reportname=""R2"" filter=""M = {MONTANT}"" /></detail>")))
         ' A formula worth zero in a cell marked zeronovisible is left out of the page.
         Assert.Equal(PreviewOf(ReportXml), PreviewOf(ReportXml.Replace("{MONTANT}</cell></detail>", "{MONTANT}</cell><cell left=""40"" top=""0"" width=""30"" height=""5"" zeronovisible=""true"">={MONTANT}-{MONTANT}</cell></detail>")))
+        ' A filter value with a quote is taken as text by an SQL expression.
+        Dim Pr As New PolyReport("R1", Nothing, Nothing, 10) With {.FilterParams = New List(Of String) From {"{NOM}ÐO'Brien"}}
+        Assert.Equal("O'Brien", Last.ReplaceAccodanceReport21(Nothing, "SELECT '{__par__1}'", Pr, Nothing, True, False))
     End Sub
 
     <Fact>
@@ -229,6 +232,15 @@ Public Class ReportTests
         For Each S As String In {"Ventes", "15.00", "45", "3.00"}
             Assert.Contains(S, Txt)
         Next
+        ' With no name, or a bare name, the file goes into the program's folder or its Temp folder.
+        Dim Doc As New XmlDocument
+        Doc.LoadXml("<actions title=""R1"" />")
+        Using D As New PolyReportDesign(Doc.DocumentElement)
+            For Each Name As String In {"", "R1"}
+                Assert.StartsWith(Windows.Forms.Application.StartupPath & "/", B.GetFilename(Name).Replace("\", "/"))
+                Assert.StartsWith(Windows.Forms.Application.StartupPath & "/", D.GetFilename(Name).Replace("\", "/"))
+            Next
+        End Using
     End Sub
 
     ' The folder where CUPS-PDF writes what the PDF queue prints.
