@@ -305,7 +305,7 @@ Public Class PolyQueryEditor2
             Dim Ds As New DataSet
 
             Ds.Tables.Add(CurrentPg.CurrentDt)
-            Fs = Application.StartupPath + "Query.xml"
+            Fs = Application.StartupPath + "\Query.xml"
             Ds.WriteXml(Fs, XmlWriteMode.IgnoreSchema)
 
             CopyToClipboard(My.Computer.FileSystem.ReadAllText(Fs))
@@ -1101,10 +1101,10 @@ Fin:
             If ResultExec > -2 Then
                 St_Tps.Text = TpsExec
                 PolyMessage(MsgExec, "Séquoia PX.NET", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                ' QueryExec holds the last non-empty batch run. After a successful CREATE over the
-                ' whole text, the editor text becomes ALTER, so the next run modifies the object.
-                ' Substring(7) drops the seven characters of "CREATE ".
-                If QueryExec.StartsWith("CREATE ", StringComparison.CurrentCultureIgnoreCase) And CurrentPolyQuery.SelectionLength = 0 Then
+                ' QueryExec holds the last non-empty batch run. After a successful CREATE, when the
+                ' editor text also starts with CREATE, the text becomes ALTER, so the next run
+                ' modifies the object. Substring(7) drops the seven characters of "CREATE ".
+                If QueryExec.StartsWith("CREATE ", StringComparison.CurrentCultureIgnoreCase) And CurrentPolyQuery.Text.StartsWith("CREATE ", StringComparison.CurrentCultureIgnoreCase) And CurrentPolyQuery.SelectionLength = 0 Then
                     CurrentPolyQuery.Text = "ALTER " + CurrentPolyQuery.Text.Substring(7)
                 End If
             End If

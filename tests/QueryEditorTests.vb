@@ -197,6 +197,22 @@ Public Class QueryEditorTests
     End Sub
 
     <Fact>
+    Public Sub Execute_CreateBecomesAlterOnlyWhenTheScriptStartsWithIt()
+        Using Ed = NewEditor("CREATE VIEW V_SPECIF_T AS SELECT 1 A"), Closer = ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = Windows.Forms.DialogResult.OK)
+            Ed.ExecuteQuery("")
+            WaitFor(Function() Ed.TSExecute.Text = "Executer")
+            Assert.Equal("ALTER VIEW V_SPECIF_T AS SELECT 1 A", Ed.CurrentPolyQuery.Text)
+            ' A CREATE after a DROP leaves the script as it is.
+            Dim Script As String = "DROP VIEW V_SPECIF_T" & vbCr & "GO" & vbCr & "CREATE VIEW V_SPECIF_T AS SELECT 2 A"
+            Ed.CurrentPolyQuery.Text = Script
+            Closer.Start()
+            Ed.ExecuteQuery("")
+            WaitFor(Function() Ed.TSExecute.Text = "Executer")
+            Assert.Equal(Script, Ed.CurrentPolyQuery.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Execute_AgainCancelsTheRunningQuery()
         Using Ed = NewEditor("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:30'" & vbCr & "SELECT 1 A")
             Dim Start As Date = Now
