@@ -552,9 +552,8 @@ Public Class Configurateur
         If Dr("TYPE").ToString.ToLower = "choix" AndAlso NewValue = "" Then
             NewValue = False
         End If
-        ' Is compares object references, so an equal value held in another object still goes
-        ' through the full update.
-        If Dg.Rows(Dg.CurrentCell.RowIndex).Cells(0).Value Is NewValue Then Return True
+        ' An unchanged value, compared as text, leaves the row and its sub-questions as they are.
+        If General.Isnull(Dg.Rows(Dg.CurrentCell.RowIndex).Cells(0).Value, "").ToString = General.Isnull(NewValue, "").ToString Then Return True
         Dr("VALEUR") = NewValue
         Dg.Rows(Dg.CurrentCell.RowIndex).Cells(0).Value = NewValue
         Dg.Rows(Dg.CurrentCell.RowIndex).Cells(1).Value = GetDescription(Dr)
@@ -588,6 +587,7 @@ Public Class Configurateur
                 DataRowToDelete = _Dt.NewRow
                 DataRowToDelete("ID") = Guid.NewGuid
                 DataRowToDelete("ID_LG") = Dr("ID_LG")
+                If _Dt.Columns.Contains("ID_BESOIN") Then DataRowToDelete("ID_BESOIN") = Dr("ID_BESOIN")
                 DataRowToDelete("VARIABLE") = Dr("VARIABLE") + "\" + Dr2("VARIABLE")
                 DataRowToDelete("ID_CONFIGURABLE") = Dr2("ID")
                 dataRowToDelete("GROUPE") = Dr("GROUPE")
@@ -664,6 +664,12 @@ Public Class Configurateur
         End If
     End Sub
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOk.Click
+        ' A collapsed group only hides rows for display, so every question row is shown again and
+        ' Test hides back those whose VISIBLE formula is false.
+        For Each D As DataGridViewRow In Dg.Rows
+            If D.Tag.GetType Is GetType(DataRow) Then D.Visible = True
+        Next
+        Test()
         For Index As Integer = 0 To Dg.Rows.Count - 1
             If Dg.Rows(Index).Tag.GetType Is GetType(DataRow) Then
                 Dim Dr As DataRow = Dg.Rows(Index).Tag
@@ -671,8 +677,8 @@ Public Class Configurateur
                 ' have gaps.
                 Dr("ORDRE") = Index
                 Dr("COMMENTAIRE") = Dg.Rows(Index).Cells(2).Value
-                ' Visibility is read from the grid row, so any hidden row, whether by formula or
-                ' by a collapsed group, is saved as NON_VISIBLE with its value cleared.
+                ' Visibility is read from the grid row, where by now only a VISIBLE formula hides a
+                ' row, so a hidden row is saved as NON_VISIBLE with its value cleared.
                 If Not Dg.Rows(Index).Visible Then
                     Dr("NON_VISIBLE") = True
                     Dr("VALEUR") = DBNull.Value

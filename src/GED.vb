@@ -360,7 +360,7 @@ Public Class GED
 
         ' Drag case: the name is read from offset 76 of the descriptor, one character per byte, up
         ' to the first zero byte. The content is then written to DirActive under that name.
-        If e IsNot Nothing AndAlso e.Data.GetDataPresent("RenPrivateItem") And e.Data.GetData("FileContents") IsNot Nothing Then
+        If e IsNot Nothing AndAlso e.Data.GetDataPresent("RenPrivateItem") AndAlso e.Data.GetData("FileContents") IsNot Nothing Then
             msStream = CType(e.Data.GetData("FileGroupDescriptor"), MemoryStream)
             Dim strBuffer As New StringBuilder("")
             Dim bfSubject() As Byte

@@ -1387,16 +1387,16 @@ Public Module GlobalFunctions
             Exit Sub
         End If
 
-        If Not File.Exists(Application.StartupPath & "TV.exe") Then
+        If Not File.Exists(Application.StartupPath & "\TV.exe") Then
             Try
                 PolyStatusInfos("Téléchargement en cours, veuillez patienter...")
-                My.Computer.Network.DownloadFile("https://downloads.example/CRRuntime/TV.exe", Application.StartupPath & "TV.exe")
+                My.Computer.Network.DownloadFile("https://downloads.example/CRRuntime/TV.exe", Application.StartupPath & "\TV.exe")
                 PolyStatusInfos("Téléchargement terminé.")
             Catch ex As Exception
                 PolyMessage(ex.Message)
             End Try
         End If
-        FollowHyperLink(Application.StartupPath & "TV.exe")
+        FollowHyperLink(Application.StartupPath & "\TV.exe")
         Exit Sub
     End Sub
     Private Function GetInstallTV() As String
@@ -1975,11 +1975,11 @@ Public Module GlobalFunctions
                     For Each f As String In System.IO.Directory.GetFiles(D)
                         System.IO.File.Delete(f)
                     Next
-                    For Each f As String In Attachments
+                    For Each f As String In If(Attachments, New String() {})
                         Files.Add(f)
                         System.IO.File.Copy(f, My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Echanges Séquoia\" & f.Substring(f.LastIndexOf("\") + 1), True)
                     Next
-                    My.Computer.Clipboard.SetFileDropList(Files)
+                    If Files.Count > 0 Then My.Computer.Clipboard.SetFileDropList(Files)
                     FollowHyperLink(S)
             End Select
         Catch ex As Exception

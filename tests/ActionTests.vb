@@ -172,6 +172,42 @@ Public Class ActionTests
         Assert.Contains("Subject: Relance", Received)
     End Sub
 
+    ' xdg-open, here a script first in PATH that writes down its argument in Opened; gives back the PATH to restore.
+    Private Function FakeXdgOpen(Opened As String) As String
+        Dim OldPath As String = Environment.GetEnvironmentVariable("PATH")
+        IO.File.WriteAllText(IO.Path.Combine(Db.Folder, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Opened & ".tmp"" && mv """ & Opened & ".tmp"" """ & Opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & IO.Path.Combine(Db.Folder, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Db.Folder & ":" & OldPath)
+        Return OldPath
+    End Function
+
+    ' What the script wrote, once it has written it (5 s at most).
+    Private Shared Function ReadWhenWritten(Opened As String) As String
+        For i = 1 To 50
+            If IO.File.Exists(Opened) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return IO.File.ReadAllText(Opened).Trim
+    End Function
+
+    ' Without SMTP or a known mail program, a mail opens as a mailto link.
+    <Fact>
+    Public Sub MailWithoutAttachmentsOpensTheMailtoLink()
+        Db.Pd.ExecuteQuery("DELETE SYS_PARAMETRE WHERE SYS_PARAMETRE IN ('Messagerie smtp Obligatoire', 'Messagerie par défaut')")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Messagerie par défaut', 'Lien')")
+        Dim Opened As String = IO.Path.Combine(Db.Folder, "mail-opened.txt"), OldPath As String = FakeXdgOpen(Opened)
+        Dim Shown As String = Nothing
+        Try
+            Using CloseWhenShown(Of PolyMsg)(Sub(F) Shown = F.Text)
+                GlobalFunctions.SendMail(Nothing, "client@exemple.fr", "Relance").Wait()
+            End Using
+            Assert.Null(Shown)
+            Assert.Equal("mailto:client@exemple.fr?subject=Relance", ReadWhenWritten(Opened))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", OldPath)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PlanningLoadsTheTasksAndPrintsThem()
         Dim Monday As Date = Date.Today.AddDays(1 - Date.Today.DayOfWeek)
@@ -395,6 +431,14 @@ Public Class ActionTests
         G.DragDropEvent(New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(Windows.Forms.DataFormats.FileDrop, {Doc}), 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy))
         Assert.True(IO.File.Exists(IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "CLOU", "plan.txt")))
         Assert.Contains("plan", G.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("NOM").ToString))
+        ' Outlook items on the clipboard: a paste saves the mail selected in Outlook.
+        Dim Mail As Object = CreateObject("Outlook.Application", "").CreateItem(0)
+        Mail.Subject = "Devis CLOU"
+        CreateObject("Outlook.Application", "").ActiveExplorer.Selection.Add(Mail)
+        Windows.Forms.Clipboard.SetData("FileGroupDescriptor", New IO.MemoryStream(New Byte(511) {}))
+        G.Pg_GedPaste()
+        CreateObject("Outlook.Application", "").ActiveExplorer.Selection.Clear()
+        Assert.True(IO.File.Exists(IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "CLOU", "Devis CLOU.msg")))
         G.Dispose()
     End Sub
 
@@ -407,10 +451,7 @@ Public Class ActionTests
         Dim Dir As String = IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "BOULON")
         IO.Directory.CreateDirectory(Dir)
         IO.File.WriteAllText(IO.Path.Combine(Dir, "devis.txt"), "devis")
-        Dim Opened As String = IO.Path.Combine(Db.Folder, "opened.txt"), OldPath As String = Environment.GetEnvironmentVariable("PATH")
-        IO.File.WriteAllText(IO.Path.Combine(Db.Folder, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Opened & ".tmp"" && mv """ & Opened & ".tmp"" """ & Opened & """" & vbLf)
-        Process.Start("chmod", "+x """ & IO.Path.Combine(Db.Folder, "xdg-open") & """").WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", Db.Folder & ":" & OldPath)
+        Dim Opened As String = IO.Path.Combine(Db.Folder, "opened.txt"), OldPath As String = FakeXdgOpen(Opened)
         Main.CurrentPolyGrid.TSGed.PerformClick()
         Dim G As GED = GlobalFunctions._GED
         Try
@@ -419,11 +460,7 @@ Public Class ActionTests
             For Each M In {"OnMouseMove", "OnMouseDown", "OnMouseUp"}
                 GetType(Windows.Forms.Control).GetMethod(M, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(G.Pg, {P})
             Next
-            For i = 1 To 50
-                If IO.File.Exists(Opened) Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.Equal(IO.Path.Combine(Dir, "devis.txt"), IO.File.ReadAllText(Opened).Trim)
+            Assert.Equal(IO.Path.Combine(Dir, "devis.txt"), ReadWhenWritten(Opened))
             G.Pg.TSGed_Rename.PerformClick()
             G.Pg.Txt.Text = "facture"
             GlobalPolymorphe.Txt_Validating(G.Pg.Txt, Nothing)
@@ -445,11 +482,37 @@ Public Class ActionTests
         F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
         F.Show()
         F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
+        ' The "Aspect" group, collapsed by a click on its header's icon, keeps its answers.
+        Dim Rect As Rectangle = F.Dg.GetCellDisplayRectangle(1, 0, True)
+        GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, 0, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        Assert.False(F.Dg.Rows(1).Visible)
         F.BtnOk.PerformClick()
         F.Close()
         Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin)
         Assert.Equal("True", Dt.Rows(0)("VALEUR"))
         Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguratorSubQuestionsFollowTheirParent()
+        Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('CHASSIS', 'Châssis'), ('P100', 'Poste 100'), ('P200', 'Poste 200')")
+        Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('CHASSIS', 1)")
+        Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE) VALUES ('CHASSIS', 'POSTE', 'Cotes', 1, 'Texte'), ('P100', 'LONG', 'Cotes', 2, 'Texte'), ('P200', 'LARG', 'Cotes', 2, 'Texte')")
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, VALEUR, ID_CONFIGURABLE) SELECT " & IdBesoin & ", 'POSTE', 'P100', ID FROM ARTICLE_CONFIGURABLE WHERE ARTICLE = 'CHASSIS'")
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, VALEUR, ID_CONFIGURABLE) SELECT " & IdBesoin & ", 'POSTE\LONG', '150', ID FROM ARTICLE_CONFIGURABLE WHERE ARTICLE = 'P100'")
+        Dim F As New Configurateur
+        F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
+        F.Show()
+        ' Leaving the parent cell unchanged, its edit box hands the same text over in another string.
+        F.Dg.CurrentCell = F.Dg.Rows(1).Cells(0)
+        F.ValueValidate(F.Dg.Rows(1).Tag, New String("P100".ToCharArray))
+        Assert.Equal("150", F.Dg.Rows(2).Cells(0).Value)
+        ' Another answer brings its own sub-questions, saved with the need.
+        F.ValueValidate(F.Dg.Rows(1).Tag, "P200")
+        F.BtnOk.PerformClick()
+        F.Close()
+        Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin & " AND VARIABLE = 'POSTE\LARG'")))
     End Sub
 
     <Fact>
