@@ -75,7 +75,7 @@ Partial Public Module GlobalPolymorphe
             If Not Value Is Nothing And Not IsDBNull(Value) Then
                 If Value.GetType Is GetType(DataTable) Then
                     GetFilter += GetComplexFilter(Fieldz, DataType, Value) + " AND "
-                ElseIf Value <> "" Then
+                ElseIf CStr(Value) <> "" Then
                     Select Case DataType
                         Case "System.String"
                             ' "*" typed by the user is the same wildcard as "%".

@@ -92,10 +92,9 @@ Partial Public Module GlobalPolymorphe
                                 DoDelete = False
                             End If
                         End If
-                        ' When a SOLDE column exists, its value alone decides, replacing the
-                        ' result of the level check above. A null SOLDE counts as false, so the
-                        ' row is deleted.
-                        If Dr.Table.Columns.Contains("SOLDE") Then DoDelete = Not Isnull(Dr("SOLDE"), False)
+                        ' When a SOLDE column exists, a settled row is kept too, on top of the level
+                        ' check above. A null SOLDE counts as false, so it does not stop the delete.
+                        If Dr.Table.Columns.Contains("SOLDE") Then DoDelete = DoDelete AndAlso Not Isnull(Dr("SOLDE"), False)
                         If DoDelete Then
                             ' The journal entry and the delete event run before Delete(), because
                             ' a deleted DataRow's current values can no longer be read.

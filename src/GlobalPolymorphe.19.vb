@@ -109,13 +109,13 @@ Partial Public Module GlobalPolymorphe
                                 nDR("ID_PARENT") = P.CurrentDr("ID_PARENT")
                             End If
                             ' A failing row is reported in the status bar and the loop carries on
-                            ' with the next row.
+                            ' with the next row; a cut then keeps that row's source.
                             Try
                                 nDR.Table.Rows.Add(nDR)
                                 ' Rows are written to the database only for tables marked
                                 ' TableMain; otherwise they stay in memory.
                                 If P.CurrentDt.ExtendedProperties.Contains("TableMain") Then
-                                    Pold.SaveDataRow(nDR, False, "")
+                                    If {PolyData.SaveResponse.Failed, PolyData.SaveResponse.SaveError}.Contains(Pold.SaveDataRow(nDR, False, "")) Then Throw New Exception(Pold.LastError)
                                     If P.CurrentDt.TableName = "BESOIN" Then
                                         ' Assigns METRE its own value once the row is saved;
                                         ' apostrophes in the ID are doubled.
@@ -125,6 +125,7 @@ Partial Public Module GlobalPolymorphe
                                 End If
                             Catch ex As Exception
                                 PolyStatusAlert("Erreur lors du collage " & ex.Message)
+                                dr("__DR__ORIGINE") = DBNull.Value
                             End Try
                             I += 1
                         Next
@@ -140,8 +141,9 @@ Partial Public Module GlobalPolymorphe
                         ' False, meaning a copy.
                         If CBool(General.DtCopy.ExtendedProperties.Item("Cut")) Then
                             For Each dr As DataRow In General.DtCopy.Rows
-                                ' For a cut, each source row is deleted and saved, and the copy is
-                                ' cleared so it cannot be pasted again.
+                                ' For a cut, each source row whose paste succeeded is deleted and
+                                ' saved, and the copy is cleared so it cannot be pasted again.
+                                If IsDBNull(dr("__DR__ORIGINE")) Then Continue For
                                 dr.Item("__DR__ORIGINE").Delete()
                                 Pold.SaveDataRow(dr.Item("__DR__ORIGINE"), False, "")
                             Next

@@ -108,10 +108,10 @@ Partial Public Module GlobalPolymorphe
                     FontGroup = New Font(GlobalFunctions.DefaultFontGroup.Name, GlobalFunctions.DefaultFontGroup.Size * P.Zoom)
 
                     For Each ValDr In P.Groups
-                        ' A group header is drawn only when its value differs from the previous
-                        ' row's, compared as strings with null as ""; the first row draws every
-                        ' level.
-                        If DrOld Is Nothing Then DoChange = True Else DoChange = Not Equals(Isnull(DrOld(ValDr), "").ToString, Isnull(Dr(ValDr), "").ToString)
+                        ' A group header is drawn when its value differs from the previous row's,
+                        ' compared as strings with null as "", or when an outer level was drawn for
+                        ' this row; the first row draws every level.
+                        If DrOld Is Nothing Then DoChange = True Else DoChange = DoChange OrElse Not Equals(Isnull(DrOld(ValDr), "").ToString, Isnull(Dr(ValDr), "").ToString)
                         If DoChange Then
                             Dim Str As String = Dr(ValDr).ToString
                             G1 = g.MeasureString(Str, FontGroup, L).Height
@@ -141,7 +141,7 @@ Partial Public Module GlobalPolymorphe
 
                 ' Seeded from the first drawn row so the separator below appears only where the
                 ' value changes.
-                If P.CurrentDt IsNot Nothing AndAlso (Equals(P.LastGroupAll, "") And P.CurrentDt.Columns.Contains("__Group__All")) Then P.LastGroupAll = Isnull(Dr("__Group__All"), "")
+                If Dr IsNot Nothing AndAlso P.CurrentDt IsNot Nothing AndAlso (Equals(P.LastGroupAll, "") And P.CurrentDt.Columns.Contains("__Group__All")) Then P.LastGroupAll = Isnull(Dr("__Group__All"), "")
 
                 H = GetRowHeight(P, Dr, DrawRowType.DrawCell, CShort(If(P.IsGrid, -1, i)))
                 ' When printing, stops before the row that would overflow and records the last
@@ -158,7 +158,7 @@ Partial Public Module GlobalPolymorphe
                 Catch ex As Exception
                 End Try
                 ' A thick green line above the row marks a change of __Group__All.
-                If P.CurrentDt?.Columns.Contains("__Group__All") = True AndAlso P.LastGroupAll <> Isnull(Dr("__Group__All"), "") Then
+                If Dr IsNot Nothing AndAlso P.CurrentDt?.Columns.Contains("__Group__All") = True AndAlso P.LastGroupAll <> Isnull(Dr("__Group__All"), "") Then
                     P.LastGroupAll = Isnull(Dr("__Group__All"), "")
                     g.DrawLine(New Pen(Color.ForestGreen, 3S), 0S + Transformx + If(P.ViewRowHeader, DefaultRowHeaderWidth, 0), Lasttop - 1S + Transformy, P.Columns(P.Columns.Count - 1).Left + P.Columns(P.Columns.Count - 1).Width + If(P.ViewRowHeader, DefaultRowHeaderWidth, 0) + Transformx, Lasttop - 1S + Transformy)
                 End If

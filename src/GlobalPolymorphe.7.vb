@@ -468,9 +468,9 @@ Partial Public Module GlobalPolymorphe
                             Try
                                 ' The file is read from disk on every paint; a missing or
                                 ' unreadable file leaves the cell blank.
-                                Dim myDrawImage As Image = Image.FromFile(c)
-                                g.DrawImage(myDrawImage.GetThumbnailImage(R2.Width, R2.Height, Nothing, System.IntPtr.Zero),
-                                            R2)
+                                Using myDrawImage As Image = Image.FromFile(c), Thumbnail As Image = myDrawImage.GetThumbnailImage(R2.Width, R2.Height, Nothing, System.IntPtr.Zero)
+                                    g.DrawImage(Thumbnail, R2)
+                                End Using
                             Catch
                             End Try
                         End If

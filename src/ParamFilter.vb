@@ -58,7 +58,7 @@ Public Class ParamFilter
             mstr.Position = 0
             obj.ReadXml(mstr)
           Else
-            S += (obj + "¥")
+            S &= obj & "¥"
           End If
         End If
       Next

@@ -174,7 +174,14 @@ Public Class PolyPaste
             Pb.Value = Convert.ToInt32(CDec((i + 1) / tr.Count) * 100)
             If CHUpdateInsert.Checked Then
                 Try
-                    Ndr = Pold.GetDataQuery("SELECT * FROM " & _Pol.TableMain & " WHERE [" & Cle.Replace("]", "]]") & "] = '" & GetInfoWithoutStartCrLfParenthese(tr(i)(IndexCle)).Replace("'", "''") & "'", _Pol.TableMain, False, False, False, Nothing, 30000, False, False).Rows(0)
+                    ' Every ticked key column filters the lookup, so a composite key finds its own row.
+                    Dim Where As String = ""
+                    Dim Valeurs As New List(Of Object)
+                    For Each DrCle As DataRow In Dtp.Select("PRIMARYKEY = 1")
+                        Where &= If(Where = "", " WHERE [", " AND [") & DrCle("COLUMN").ToString.Replace("]", "]]") & "] = @p" & Valeurs.Count
+                        Valeurs.Add(GetInfoWithoutStartCrLfParenthese(tr(i)(Dtp.Rows.IndexOf(DrCle))))
+                    Next
+                    Ndr = Pold.GetDataQuery("SELECT * FROM " & _Pol.TableMain & Where, _Pol.TableMain, False, False, False, Nothing, 30000, False, False, Valeurs.ToArray).Rows(0)
                 Catch ex As Exception
                     Error0 = True
                     WriteRTB("L'élément " & tr(i)(IndexCle) & " n'a pas été trouvé dans la table " & _Pol.TableMain, Color.Red)

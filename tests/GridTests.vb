@@ -88,6 +88,18 @@ Public Class GridTests
         Pg.CurrentFilter.Add("QTE", Cf)
         GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
         Assert.Equal(2, Pg.Bs.Count)
+        ' "Est nul" on text takes empty text as well as null, "N'est pas nul" neither.
+        Pg.CurrentDt.Rows.Add("", 1, 1.0, New Date(2026, 1, 1), True)
+        Pg.CurrentDt.Rows.Add(DBNull.Value, 2, 1.0, New Date(2026, 1, 1), True)
+        Pg.CurrentFilter.Clear()
+        Cf.Rows.Clear()
+        Cf.Rows.Add("Et", "Est nul", "")
+        Pg.CurrentFilter.Add("ARTICLE", Cf)
+        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
+        Assert.Equal(2, Pg.Bs.Count)
+        Cf.Rows(0)(1) = "N'est pas nul"
+        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
+        Assert.Equal(3, Pg.Bs.Count)
     End Sub
 
     <Fact>
@@ -110,6 +122,32 @@ Public Class GridTests
         Assert.Contains("[PRIX]<2.5", F)
         GlobalPolymorphe.SetFilter(Pg, F)
         Assert.Equal("Boulon", Pg.Bs.Cast(Of DataRowView).Single()("ARTICLE"))
+    End Sub
+
+    <Fact>
+    Public Sub Paint_GroupHeadersAndGroupAllLine()
+        Dim Dt As New DataTable("ARTICLE")
+        Dt.Columns.Add("FAMILLE", GetType(String))
+        Dt.Columns.Add("TYPE", GetType(String))
+        Dt.Columns.Add("__GROUP__FAMILLE", GetType(String))
+        Dt.Columns.Add("__GROUP__TYPE", GetType(String))
+        Dt.Rows.Add("Visserie", "Acier")
+        Dt.Rows.Add("Quincaillerie", "Acier")
+        Pg.LoadData(<polygrid><columns><column field="{FAMILLE}"/><column field="{TYPE}"/></columns></polygrid>, Dt, True)
+        Using B As New Drawing.Bitmap(900, 500), G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
+            GlobalPolymorphe.RefreshPolyGrid(Pg, G, False)
+            ' A new outer group draws the inner group's header again.
+            Assert.Equal(Pg.Bs(0)("____GROUP__DECAL").ToString, Pg.Bs(1)("____GROUP__DECAL").ToString)
+            ' A form with no current row, on a table with a __Group__All column, is drawn to its last row.
+            Dt = Articles()
+            Dt.Columns.Add("__Group__All", GetType(String))
+            Pg.LoadData(Layout(), Dt, True)
+            Pg.IsGrid = False
+            Pg.CurrentDr = Nothing
+            Pg.LastVisibleRow = -1
+            GlobalPolymorphe.RefreshPolyGrid(Pg, G, False)
+            Assert.Equal(Pg.Columns(Pg.Columns.Count - 1).RowIndex, Pg.LastVisibleRow)
+        End Using
     End Sub
 
     <Fact>
@@ -321,13 +359,48 @@ Public Class GridDatabaseTests
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe><head><sql>SELECT ID, TEXTE FROM NOTE_TEST ORDER BY TEXTE</sql><tablemain>NOTE_TEST</tablemain><primarykey>ID</primarykey></head><polygrid><columns><column field=""{ID}"" defaultvalue=""NEWID()"" /><column field=""{TEXTE}"" /></columns></polygrid><polyrows /></polymorphe>")
         Pol.Build(Xml)
-        Pol.Gr.SelectedRow(1)
-        Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
-        Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, True))
-        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
-        Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
-        GlobalPolymorphe.PasteData(Pol.Gr)
-        Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+        ' The second time, the database refuses the pasted row, which keeps its source.
+        For Each Refused As Boolean In {False, True}
+            If Refused Then Db.Pd.ExecuteQuery("CREATE UNIQUE INDEX UX_NOTE_TEST ON NOTE_TEST (TEXTE)")
+            Pol.Gr.SelectedRow(1)
+            Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
+            Assert.True(GlobalPolymorphe.CopySelection(Pol.Gr, True))
+            Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 0, 1)
+            Pol.Gr.CurrentDr = Pol.Gr.Bs(0).Row
+            GlobalPolymorphe.PasteData(Pol.Gr)
+            Assert.Equal("Bonjour,Salut", String.Join(",", Db.Pd.GetDataQuery("SELECT TEXTE FROM NOTE_TEST ORDER BY TEXTE", "").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PasteUpdate_CompositeKeyUpdatesItsOwnRow()
+        Db.Pd.ExecuteQuery("CREATE TABLE TARIF_TEST (ARTICLE NVARCHAR(50) NOT NULL, TIERS NVARCHAR(50) NOT NULL, PRIX DECIMAL(18,4) NULL, PRIMARY KEY (ARTICLE, TIERS))")
+        Db.Pd.ExecuteQuery("INSERT TARIF_TEST VALUES ('Vis', 'ALICE', 1), ('Vis', 'BOB', 2)")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT ARTICLE, TIERS, PRIX FROM TARIF_TEST</sql><tablemain>TARIF_TEST</tablemain></head><polygrid><columns><column field=""{ARTICLE}"" /><column field=""{TIERS}"" /><column field=""{PRIX}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Using F As New PolyPaste
+            F.LoadData(Pol, "ARTICLE" & vbTab & "TIERS" & vbTab & "PRIX" & vbCrLf & "Vis" & vbTab & "BOB" & vbTab & "9")
+            F.Show()
+            F.CHUpdateInsert.Checked = True
+            F.Pg.CurrentDt.Select("COLUMN = 'TIERS'")(0)("PRIMARYKEY") = True
+            F.BtnExec.PerformClick()
+        End Using
+        Assert.Equal("1.0000,9.0000", String.Join(",", Db.Pd.GetDataQuery("SELECT PRIX FROM TARIF_TEST ORDER BY TIERS", "").Rows.Cast(Of DataRow).Select(Function(r) CDec(r(0)).ToString("0.0000", Globalization.CultureInfo.InvariantCulture))))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRecord_ArboDeletesOnlyFirstLevelLinks()
+        Db.Pd.ExecuteQuery("INSERT NOMENCLATURE (ARTICLE, COMPOSANT, SOUS_ORDRE) VALUES ('VIS', 'TIGE', 1), ('TIGE', 'ACIER', 1)")
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe><head><sql>SELECT NOMENCLATURE, COMPOSANT, CAST(0 AS BIT) AS SOLDE, CASE WHEN ARTICLE = 'VIS' THEN '001' ELSE '001001' END AS __ArboView FROM NOMENCLATURE ORDER BY NOMENCLATURE</sql><tablemain>NOMENCLATURE</tablemain><primarykey>NOMENCLATURE</primarykey></head><polygrid><columns><column field=""{COMPOSANT}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Pol.Gr.SelectedZones.Clear()
+        Pol.Gr.SelectedZones.Add("0,0,1,0,True,False")
+        Using ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = DialogResult.Yes)
+            GlobalPolymorphe.PolyGrid_DeleteRecord(Pol.Gr)
+        End Using
+        Assert.Equal("ACIER", Db.Pd.GetDataScalar("SELECT COMPOSANT FROM NOMENCLATURE", False, False, 30000))
     End Sub
 
     <Fact>
@@ -355,7 +428,7 @@ Public Class GridDatabaseTests
         Using Restore As New ParamFilter
             Restore.Init(Pol.Gr, False)
             Restore.Show()
-            Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Rows(0)
+            Restore.Pg.CurrentDr = Restore.Pg.CurrentDt.Select("TITLE = '" & Title & "'")(0)
             Restore.BtnApply.PerformClick()
         End Using
     End Sub
@@ -382,6 +455,12 @@ Public Class GridDatabaseTests
         Pol.Gr.CurrentFilter.Add("ID", Cf)
         SaveAndRestoreFilter("Suivants")
         Assert.Equal("Salut", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
+        ' A number, as SQ_SetFilter puts it, is applied, then saved and restored.
+        Pol.Gr.CurrentFilter.Clear()
+        Pol.Gr.CurrentFilter.Add("ID", CInt(Db.Pd.GetDataScalar("SELECT ID FROM MESSAGE WHERE MESSAGE = 'Bonjour'", False, False, 30000)))
+        GlobalPolymorphe.SetFilter(Pol.Gr, GlobalPolymorphe.GetFilter(Pol.Gr))
+        SaveAndRestoreFilter("Numéro")
+        Assert.Equal("Bonjour", Pol.Gr.Bs.Cast(Of DataRowView).Single()("MESSAGE"))
     End Sub
 
     <Fact>
