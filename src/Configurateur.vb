@@ -688,6 +688,10 @@ Public Class Configurateur
                 Pold.SaveDataRow(Dr, False, "")
             End If
         Next
+        ' Sub-questions removed by a changed answer are deleted from the database too.
+        For Each Dr As DataRow In _Dt.Select("", "", DataViewRowState.Deleted)
+            Pold.SaveDataRow(Dr, False, "")
+        Next
 
         ' A code typed in TxtArticle that does not exist yet is created as a copy of the base
         ' article. The copy must exist before CONFIGURABLE_BASE can be set on it.

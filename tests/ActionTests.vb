@@ -508,11 +508,11 @@ Public Class ActionTests
         F.Dg.CurrentCell = F.Dg.Rows(1).Cells(0)
         F.ValueValidate(F.Dg.Rows(1).Tag, New String("P100".ToCharArray))
         Assert.Equal("150", F.Dg.Rows(2).Cells(0).Value)
-        ' Another answer brings its own sub-questions, saved with the need.
+        ' Another answer brings its own sub-questions in place of the old ones, saved with the need.
         F.ValueValidate(F.Dg.Rows(1).Tag, "P200")
         F.BtnOk.PerformClick()
         F.Close()
-        Assert.Equal(1, CInt(Db.Pd.GetDataScalar("SELECT COUNT(*) FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin & " AND VARIABLE = 'POSTE\LARG'")))
+        Assert.Equal("POSTE,POSTE\LARG", String.Join(",", Db.Pd.GetDataQuery("SELECT VARIABLE FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin & " ORDER BY VARIABLE").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
     End Sub
 
     <Fact>
