@@ -104,7 +104,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
                     lg = lg.ToLower.Replace("my documents", My.Computer.FileSystem.SpecialDirectories.MyDocuments)
                 End If
                 If Not lg.IndexOf("\") > -1 And Not lg.ToLower.StartsWith("ftp://") Then
-                    lg = Application.StartupPath & lg
+                    lg = Application.StartupPath & "\" & lg
                 End If
                 If lg.ToLower.StartsWith("ftp://") Then 'Pour les copies en local vers un ftp ou un sftp
                     ' Si des * sont dans la source elle même, un rebuild de la ligne
@@ -466,7 +466,7 @@ Public Class StandardFunctions 'Attribute à appeler dans les macros personnalis
             Dim field As String
             If Destination = "" Then Destination = "MergePDF.PDF"
             If Not Destination.ToLower.EndsWith(".pdf") Then Destination &= ".PDF"
-            If Destination.IndexOf("\") = -1 Then Destination = Application.StartupPath & "Temp\" & Destination
+            If Destination.IndexOf("\") = -1 Then Destination = Application.StartupPath & "\Temp\" & Destination
             Dim TbFiles As New ArrayList
             For Each Dr As DataRow In Docs.Rows
                 Try 'Parfois le champ répertoire lui même contient ce qui est inscrit dans fichier
