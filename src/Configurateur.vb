@@ -552,8 +552,8 @@ Public Class Configurateur
         If Dr("TYPE").ToString.ToLower = "choix" AndAlso NewValue = "" Then
             NewValue = False
         End If
-        ' An unchanged value, compared as text, leaves the row and its sub-questions as they are.
-        If General.Isnull(Dg.Rows(Dg.CurrentCell.RowIndex).Cells(0).Value, "").ToString = General.Isnull(NewValue, "").ToString Then Return True
+        ' An unchanged answer, compared as text, leaves the row and its sub-questions as they are.
+        If General.Isnull(Dr("VALEUR"), "").ToString = General.Isnull(NewValue, "").ToString Then Return True
         Dr("VALEUR") = NewValue
         Dg.Rows(Dg.CurrentCell.RowIndex).Cells(0).Value = NewValue
         Dg.Rows(Dg.CurrentCell.RowIndex).Cells(1).Value = GetDescription(Dr)

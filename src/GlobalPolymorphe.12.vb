@@ -40,12 +40,11 @@ Partial Public Module GlobalPolymorphe
                 Else
                     lC_Operator = r(1).ToString
                 End If
-                ' On text, "Est nul" and "N'est pas nul" go on to the text case below, which also
-                ' takes empty text.
+                ' On text, "Est nul" goes on to the text case below, which also takes empty text.
                 If lC_Operator = "" Or (lC_Operator = "Est nul" And DataType <> "System.String") Then
                     lC_Return = lC_Return & "[" & Field & "] IS NULL"
                     Continue For
-                ElseIf lC_Operator = "N'est pas nul" And DataType <> "System.String" Then
+                ElseIf lC_Operator = "N'est pas nul" Then
                     ' When this is the first term, a "(" is opened here and closed after the loop,
                     ' once the whole expression is built.
                     lC_Return = lC_Return & If(lC_Return = "", "(", "") & "[" & Field & "] IS NOT NULL"

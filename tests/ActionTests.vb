@@ -436,8 +436,11 @@ Public Class ActionTests
         Mail.Subject = "Devis CLOU"
         CreateObject("Outlook.Application", "").ActiveExplorer.Selection.Add(Mail)
         Windows.Forms.Clipboard.SetData("FileGroupDescriptor", New IO.MemoryStream(New Byte(511) {}))
-        G.Pg_GedPaste()
-        CreateObject("Outlook.Application", "").ActiveExplorer.Selection.Clear()
+        Try
+            G.Pg_GedPaste()
+        Finally
+            CreateObject("Outlook.Application", "").ActiveExplorer.Selection.Clear()
+        End Try
         Assert.True(IO.File.Exists(IO.Path.Combine(Db.Folder, "ged", "ARTICLE", "CLOU", "Devis CLOU.msg")))
         G.Dispose()
     End Sub

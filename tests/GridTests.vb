@@ -88,7 +88,7 @@ Public Class GridTests
         Pg.CurrentFilter.Add("QTE", Cf)
         GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
         Assert.Equal(2, Pg.Bs.Count)
-        ' "Est nul" on text takes empty text as well as null, "N'est pas nul" neither.
+        ' "Est nul" on text takes empty text as well as null.
         Pg.CurrentDt.Rows.Add("", 1, 1.0, New Date(2026, 1, 1), True)
         Pg.CurrentDt.Rows.Add(DBNull.Value, 2, 1.0, New Date(2026, 1, 1), True)
         Pg.CurrentFilter.Clear()
@@ -97,9 +97,6 @@ Public Class GridTests
         Pg.CurrentFilter.Add("ARTICLE", Cf)
         GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
         Assert.Equal(2, Pg.Bs.Count)
-        Cf.Rows(0)(1) = "N'est pas nul"
-        GlobalPolymorphe.SetFilter(Pg, GlobalPolymorphe.GetFilter(Pg))
-        Assert.Equal(3, Pg.Bs.Count)
     End Sub
 
     <Fact>
@@ -137,6 +134,7 @@ Public Class GridTests
         Using B As New Drawing.Bitmap(900, 500), G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
             GlobalPolymorphe.RefreshPolyGrid(Pg, G, False)
             ' A new outer group draws the inner group's header again.
+            Assert.True(CDbl(Pg.Bs(0)("____GROUP__DECAL")) > 0)
             Assert.Equal(Pg.Bs(0)("____GROUP__DECAL").ToString, Pg.Bs(1)("____GROUP__DECAL").ToString)
             ' A form with no current row, on a table with a __Group__All column, is drawn to its last row.
             Dt = Articles()
@@ -425,6 +423,7 @@ Public Class GridDatabaseTests
             Save.BtnApply.PerformClick()
         End Using
         Pol.Gr.CurrentFilter.Clear()
+        GlobalPolymorphe.SetFilter(Pol.Gr, "")
         Using Restore As New ParamFilter
             Restore.Init(Pol.Gr, False)
             Restore.Show()

@@ -209,6 +209,7 @@ Public Class QueryEditorTests
             Ed.ExecuteQuery("")
             WaitFor(Function() Ed.TSExecute.Text = "Executer")
             Assert.Equal(Script, Ed.CurrentPolyQuery.Text)
+            Assert.Equal(2, CInt(Pd.GetDataScalar("SELECT A FROM V_SPECIF_T", False, False, 30000)))
         End Using
     End Sub
 
