@@ -130,7 +130,9 @@ Public Class PolyPaste
         For Each dr As DataRow In Dtp.Rows
             If Not IsDBNull(dr("DESTINATION")) Then dr("FIELD") = DestinationField.Select("TRADUCTION = '" + dr("DESTINATION").Replace("'", "''") + "'")(0)("name")
         Next
-        Dim Cle As String = ""
+        Dim Cles As DataRow() = Dtp.Select("PRIMARYKEY = 1")
+        ' Every ticked key column filters an update's lookup, so a composite key finds its own row.
+        Dim Where As String = String.Join(" AND ", Cles.Select(Function(K, N) "[" & K("COLUMN").ToString.Replace("]", "]]") & "] = @p" & N))
         Dim IndexCle As Integer
         Dim Ndr As DataRow
         Dim NbrError As Integer = 0
@@ -159,7 +161,6 @@ Public Class PolyPaste
         If CHUpdateInsert.Checked Then
             Try
                 Ndr = Dtp.Select("PRIMARYKEY = 1")(0)
-                Cle = Ndr("COLUMN")
                 IndexCle = Dtp.Rows.IndexOf(Ndr)
             Catch ex As Exception
 
@@ -174,14 +175,7 @@ Public Class PolyPaste
             Pb.Value = Convert.ToInt32(CDec((i + 1) / tr.Count) * 100)
             If CHUpdateInsert.Checked Then
                 Try
-                    ' Every ticked key column filters the lookup, so a composite key finds its own row.
-                    Dim Where As String = ""
-                    Dim Valeurs As New List(Of Object)
-                    For Each DrCle As DataRow In Dtp.Select("PRIMARYKEY = 1")
-                        Where &= If(Where = "", " WHERE [", " AND [") & DrCle("COLUMN").ToString.Replace("]", "]]") & "] = @p" & Valeurs.Count
-                        Valeurs.Add(GetInfoWithoutStartCrLfParenthese(tr(i)(Dtp.Rows.IndexOf(DrCle))))
-                    Next
-                    Ndr = Pold.GetDataQuery("SELECT * FROM " & _Pol.TableMain & Where, _Pol.TableMain, False, False, False, Nothing, 30000, False, False, Valeurs.ToArray).Rows(0)
+                    Ndr = Pold.GetDataQuery("SELECT * FROM " & _Pol.TableMain & " WHERE " & Where, _Pol.TableMain, False, False, False, Nothing, 30000, False, False, Cles.Select(Function(K) CObj(GetInfoWithoutStartCrLfParenthese(tr(i)(Dtp.Rows.IndexOf(K))))).ToArray).Rows(0)
                 Catch ex As Exception
                     Error0 = True
                     WriteRTB("L'élément " & tr(i)(IndexCle) & " n'a pas été trouvé dans la table " & _Pol.TableMain, Color.Red)
