@@ -202,7 +202,11 @@ Public Class AddConnection
         End If
         Ads.Adc = Me
         Ads.BtnRefresh.Enabled = ListIsLoaded
-        Ads.ShowDialog()
+        ' A cancelled installer leaves the connection fields as they were.
+        If Ads.ShowDialog() <> DialogResult.OK Then
+            Ads.Dispose()
+            Exit Sub
+        End If
         Pg_Base.SelectedValue = Ads.Server
         TxtUser.Text = "sa"
         TxtPwd.Text = Ads.TxtPwd1.Text

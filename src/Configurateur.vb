@@ -482,6 +482,8 @@ Public Class Configurateur
                         End If
                     Next
                     Dg.Rows(e.RowIndex).Tag = sign & O.ToString.Substring(1)
+                    ' Shown rows whose VISIBLE formula is false are hidden again.
+                    If sign = "+" Then Test()
                 End If
             Else
                 Dim Dr As DataRow = O

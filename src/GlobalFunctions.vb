@@ -610,7 +610,7 @@ Public Module GlobalFunctions
 
             If ColName.ToUpper = "CONNECTIONSTRING" Then
                 ReturnValue = General.Pold.ConnectionString
-                IsOk = True
+                IsOk = False
             End If
 
             If Pol IsNot Nothing AndAlso (ColName.ToUpper.StartsWith("CF_") And Isnull(Pol.TableMain, "").ToUpper = "LG_GLOBALE_CONFIGURE") Then
@@ -1082,9 +1082,9 @@ Public Module GlobalFunctions
             End If
             Dim FontName As String = If(N.GetAttribute("font-family") = "", DefaultFont.Name, N.GetAttribute("font-family"))
             Dim Size As Single = CSng(If(N.GetAttribute("font-size") = "", DefaultFont.Size, N.GetAttribute("font-size")).ToString.Replace("*", ""))
-            Dim Bold As Integer = If(N.GetAttribute("font-weight").ToString.ToLower = "bold", 1, DefaultFont.Bold)
-            Dim Italic As Integer = If(N.GetAttribute("font-style").ToString.ToLower = "italic", 2, DefaultFont.Italic)
-            Dim Underline As Integer = If(N.GetAttribute("text-decoration").ToString.ToLower = "underline", 4, DefaultFont.Underline)
+            Dim Bold As Integer = If(N.GetAttribute("font-weight").ToString.ToLower = "bold" OrElse DefaultFont.Bold, 1, 0)
+            Dim Italic As Integer = If(N.GetAttribute("font-style").ToString.ToLower = "italic" OrElse DefaultFont.Italic, 2, 0)
+            Dim Underline As Integer = If(N.GetAttribute("text-decoration").ToString.ToLower = "underline" OrElse DefaultFont.Underline, 4, 0)
             If P IsNot Nothing Then
                 Size *= P.Zoom
             End If

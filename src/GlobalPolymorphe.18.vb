@@ -141,10 +141,10 @@ Partial Public Module GlobalPolymorphe
                     ' The search view is updated and data reloaded only when the save did not
                     ' fail.
                     If Pold.SaveDataRow(P.CurrentDr, True, "") <> PolyData.SaveResponse.Failed Then
-                        If P.Pol.PolySearch IsNot Nothing Then
+                        If P.Pol?.PolySearch IsNot Nothing Then
                             P.Pol.PolySearch.DeleteDataRowInPolymorhe(__PKClause)
                         End If
-                        P.Pol.RefreshDatas()
+                        P.Pol?.RefreshDatas()
                     End If
                 End If
             End If

@@ -39,7 +39,8 @@ Partial Public Module GlobalPolymorphe
                     EditQuery(SQPZFunctions.General.Isnull(value, ""), t, False, True, , P)
                 Case "xml"
                     Dim xmlDoc = New XmlDocument
-                    xmlDoc.LoadXml(value)
+                    ' An empty cell shows an empty editor.
+                    If SQPZFunctions.General.Isnull(value, "") <> "" Then xmlDoc.LoadXml(value)
                     EditXml(XmlUtilities.GetXmlFormatToString(xmlDoc), t, False, True)
                 Case "rtf", "text"
                     EditRTFEditor(SQPZFunctions.General.Isnull(value, ""), t, PC.Format = "text", 0, True)
@@ -138,7 +139,8 @@ Partial Public Module GlobalPolymorphe
             Case "xml"
                 'edite ou affiche un xml
                 Dim xmlDoc = New XmlDocument
-                xmlDoc.LoadXml(P.CurrentDr.Item(P.CurrentCell.FieldNameWithoutAccodance))
+                ' An empty cell opens an empty editor.
+                If SQPZFunctions.General.Isnull(value, "") <> "" Then xmlDoc.LoadXml(P.CurrentDr.Item(P.CurrentCell.FieldNameWithoutAccodance))
                 Dim str As String
                 str = XmlUtilities.GetXmlFormatToString(xmlDoc)
                 ' The XML result is always validated, even when it is unchanged.
@@ -288,7 +290,7 @@ Partial Public Module GlobalPolymorphe
                             End Try
                         Next
                         ' Data is refreshed once, after all new rows are saved.
-                        P.Pol.RefreshDatas()
+                        P.Pol?.RefreshDatas()
 
                     Else
                         ValueValidate(P, P.Pcl.Result)

@@ -42,10 +42,11 @@ Partial Public Module GlobalPolymorphe
             Dim leftSpace As Int16 = 0
             ' C'est de la cochonnerie mais c'est le plus rapide pour le moment
             If Pc.Merge And DrawRowState = DrawRowType.DrawCell Then
-                Dim Index As Integer = dr.Table.Rows.IndexOf(dr)
+                ' The row above is the one displayed above, in the grid's sort and filter order.
+                Dim Index As Integer = RowIndex
                 If Index > P.Vs.Value Then
                     Try
-                        RowCenter = SQPZFunctions.General.Isnull(dr(Pc.FieldNameWithoutAccodance), "").ToString() = SQPZFunctions.General.Isnull(dr.Table.Rows(Index - 1)(Pc.FieldNameWithoutAccodance), "").ToString()
+                        RowCenter = SQPZFunctions.General.Isnull(dr(Pc.FieldNameWithoutAccodance), "").ToString() = SQPZFunctions.General.Isnull(CType(P.Bs(Index - 1), DataRowView).Row(Pc.FieldNameWithoutAccodance), "").ToString()
                     Catch
                     End Try
                 End If

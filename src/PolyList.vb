@@ -27,7 +27,7 @@ Public Class PolyList
 
     Private Sub Pg_KeyUp(sender As Object, e As KeyEventArgs) Handles Pg.KeyUp
         If e.KeyData = Keys.Enter Then
-            If Pg.SelectedZones Is Nothing Then Exit Sub
+            If Pg.SelectedZones Is Nothing OrElse Pg.SelectedZones.Count = 0 Then Exit Sub
             ' A zone string is "row,col,row,col,flag,flag", and the first item is the row.
             If CInt(Pg.SelectedZones.Item(0).Split(",")(0)) >= 0 Then Apply_Click(Nothing, Nothing)
         End If

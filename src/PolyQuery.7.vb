@@ -335,9 +335,9 @@ ListeAuto:
             End If
             If (Line.StartsWith("INSERT ") Or Line.StartsWith("INSERT INTO")) AndAlso (IsLastWord("(") Or IsLastWord(" ")) Then
                 Dim Table As String = Line.Replace("INSERT ", "").Replace("INTO ", "").Trim
-                ' Drops the character just typed and cuts at "(". Example: "INSERT INTO CLIENT("
-                ' gives CLIENT.
-                Table = Table.Substring(0, Table.Length - 1)
+                ' Drops a "(" just typed and cuts at "(". Example: "INSERT INTO CLIENT(" gives
+                ' CLIENT. A space just typed is already trimmed from the line.
+                If Table.EndsWith("(") Then Table = Table.Substring(0, Table.Length - 1)
                 If Table.IndexOf("(") > 0 Then
                     Table = Table.Substring(0, Table.IndexOf("("))
                 End If

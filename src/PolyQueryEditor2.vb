@@ -302,6 +302,8 @@ Public Class PolyQueryEditor2
             ExecuteQuery("")
             ' The query runs on another thread: wait until TimerData has loaded its result.
             Do While TSExecute.Text = "Annuler" : Application.DoEvents() : Loop
+            ' A failed query leaves no result, and its error has been shown.
+            If CurrentPg.CurrentDt Is Nothing Then Exit Sub
             Dim Ds As New DataSet
 
             Ds.Tables.Add(CurrentPg.CurrentDt)
@@ -530,11 +532,12 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
             If Sql <> Nothing Then
                 If Type = "ALTER" Then
                     Sql = Sql.Replace("CREATE FUNCTION", "ALTER FUNCTION").Replace("CREATE VIEW", "ALTER VIEW").Replace("CREATE PROCEDURE", "ALTER PROCEDURE").Replace("CREATE TRIGGER", "ALTER TRIGGER")
-                    Dim S As Int16
-                    ' After the fixed replacements, the first remaining "CREATE ", in any letter
-                    ' case, is also turned into "ALTER ". S + 7 skips the original keyword.
+                    Dim S As Integer
+                    ' When no fixed replacement gave the header, the first remaining "CREATE ", in
+                    ' any letter case, is turned into "ALTER ". S + 7 skips the original keyword.
+                    ' A CREATE after the ALTER header, such as a body's CREATE TABLE, stays.
                     S = Sql.ToUpper.IndexOf("CREATE ")
-                    If S >= 0 Then Sql = Sql.Substring(0, S) & "ALTER " & Sql.Substring(S + 7)
+                    If S >= 0 AndAlso Not Sql.Substring(0, S).ToUpper.Contains("ALTER ") Then Sql = Sql.Substring(0, S) & "ALTER " & Sql.Substring(S + 7)
                 End If
                 AddRtb(Sql, Isnull(Title, ""), InCurrentRtb)
             End If
@@ -608,7 +611,8 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
         Dim CT As TabPage = Tc.SelectedTab
 
         For Each T As TabPage In Tc.TabPages
-            If Not T Is CT Then CloseTab(T)
+            ' In OK/Cancel mode the first tab, which holds the query to return, stays.
+            If Not T Is CT And Not (TSOk.Visible And T Is Tc.TabPages(0)) Then CloseTab(T)
         Next
 
         ReindexTabPage()
@@ -1027,11 +1031,11 @@ Fin:
 
                             Pold.ExecuteQuery("ALTER TABLE " + TName + " ADD [" + Dr!FIELDNAME + "] " + Dr!DATATYPE + If(Isnull(Dr!IDENTITY, False), " IDENTITY(1,1) ", "") + If(Isnull(Dr!NULLAUTHORIZED, False), " NULL", " NOT NULL"), True, 0)
                         Case DataRowState.Modified
-                            Pold.ExecuteQuery("ALTER TABLE " + TName + " ALTER COLUMN [" + Dr!FIELDNAME + "] " + Dr!DATATYPE + If(Isnull(Dr!NULLAUTHORIZED, False), " NULL", " NOT NULL"), True, 0)
                             ' Default constraints are named Table_Field, the same name built in
-                            ' the loop below, which drops and re-adds them after the column
-                            ' change.
+                            ' the loop below, which re-adds them. The server refuses to change a
+                            ' column that still has its default, so it is dropped first.
                             Pold.ExecuteQuery("ALTER TABLE [" + TName + "] DROP CONSTRAINT [" + TName + "_" + Dr!FIELDNAME + "]", False, 0)
+                            Pold.ExecuteQuery("ALTER TABLE " + TName + " ALTER COLUMN [" + Dr!FIELDNAME + "] " + Dr!DATATYPE + If(Isnull(Dr!NULLAUTHORIZED, False), " NULL", " NOT NULL"), True, 0)
                     End Select
                     Dr.AcceptChanges()
                 Next

@@ -388,6 +388,9 @@ Public Class PolyReport
             End If
         End If
         If OrderBy <> "" Then OrderBy = "ORDER BY " & OrderBy
+        ' The ORDER BY is applied outside derived table R, which knows only its column names, so a
+        ' table prefix such as "T." or "[T]." is dropped.
+        OrderBy = System.Text.RegularExpressions.Regex.Replace(OrderBy, "(\[[^\]]*\]|\w+)\.(?=[\[\w])", "")
 
     End Sub
     Private Sub ParamNewDim(Doc As System.Xml.XmlDocument, _FtSize As Decimal)

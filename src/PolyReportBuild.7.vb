@@ -232,7 +232,7 @@ Partial Public Class PolyReportBuild
             Return Elt.GetAttribute("fieldname")
         Else
             ' Walks up to the nearest group ancestor and returns "" when there is none.
-            Return GetGroupByXmlElement(Elt.ParentNode)
+            Return GetGroupByXmlElement(TryCast(Elt.ParentNode, Xml.XmlElement))
         End If
     End Function
 

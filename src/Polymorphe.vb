@@ -941,7 +941,7 @@ SuiteFinBuild:
     ''' that keeps position.
     ''' </summary>
     Public Sub RefreshCurrentData(Optional ByVal ChildPolymorphe As Polymorphe = Nothing)
-        If TableMain = "" And PrimaryKey = "" Then LoadData(Where, True, ChildPolymorphe) : Exit Sub
+        If TableMain = "" Or PrimaryKey = "" Then LoadData(Where, True, ChildPolymorphe) : Exit Sub
         'Refresh de la donnée affichées dans le polymorphe et ses polymorphes liés (enfants + liens)
         RefreshData(CurrentDr)
         Refresh()

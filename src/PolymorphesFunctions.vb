@@ -468,13 +468,14 @@ Partial Class Polymorphes
     Private Sub Cmnu_InsBottom_Click(sender As Object, e As EventArgs) Handles Cmnu_InsTop.Click, Cmnu_InsBottom.Click
         Dim xx As XmlElement = CurrentPolyGrid.CurrentCell?.Xml
 
-        ' With no current cell, a row holding one empty cell is created first to serve as the
-        ' reference. If that fails, nothing is inserted.
+        ' With no current cell, a row holding one empty cell is created first, and that cell
+        ' serves as the reference. If that fails, nothing is inserted.
         If xx Is Nothing Then
             Try
-                xx = CurrentPol.Xml.OwnerDocument.CreateElement("row")
-                CurrentPol.Xml.AppendChild(xx)
+                xx = CurrentPolyGrid.Xml.OwnerDocument.CreateElement("row")
+                CurrentPolyGrid.Xml.AppendChild(xx)
                 GlobalPolymorphe.CreateNewCell(CurrentPolyGrid, xx, {""}, Nothing, False)
+                xx = xx.FirstChild
             Catch
                 Exit Sub
             End Try

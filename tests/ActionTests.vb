@@ -377,6 +377,16 @@ Public Class ActionTests
         Return Run(Dr)
     End Function
 
+    ' "Insérer une ligne" on a form with no cell: a row with an empty cell, and the new row below it.
+    <Fact>
+    Public Sub FormDesignInsertsARowWithoutACurrentCell()
+        Dim Main As Polymorphes = OpenArticle("CHEVILLE")
+        Main.CurrentPolyGrid = Main.CurrentPol.Un
+        Main.CurrentPolyGrid.CurrentCell = Nothing
+        GetType(Polymorphes).GetMethod("Cmnu_InsBottom_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Main, {Main.Cmnu_InsBottom, EventArgs.Empty})
+        Assert.Equal(2, Main.CurrentPol.Un.Xml.SelectNodes("row").Count)
+    End Sub
+
     <Fact>
     Public Sub PolymorpheActionOpensTheView()
         Dim P As Polymorphes = OpenArticle("ECROU")
@@ -479,19 +489,25 @@ Public Class ActionTests
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
         Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('PORTE', 1)")
         Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
-        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui')")
-        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", 'Vitrée', MAX(ID) FROM ARTICLE_CONFIGURABLE")
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT, VISIBLE) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui', NULL), ('PORTE', 'Poignée', 'Aspect', 2, 'Texte', NULL, '0')")
+        Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", VARIABLE, ID FROM ARTICLE_CONFIGURABLE WHERE ARTICLE = 'PORTE'")
         Dim F As New Configurateur
         F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
         F.Show()
         F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
         ' The "Aspect" group, collapsed by a click on its header's icon, keeps its answers.
         Dim Rect As Rectangle = F.Dg.GetCellDisplayRectangle(1, 0, True)
-        GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, 0, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        Dim ClickHeaderIcon = Sub() GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, 0, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        ClickHeaderIcon()
         Assert.False(F.Dg.Rows(1).Visible)
+        ' Expanded again, the group keeps hidden the question whose VISIBLE formula is false.
+        ClickHeaderIcon()
+        Assert.True(F.Dg.Rows(1).Visible)
+        Assert.False(F.Dg.Rows(2).Visible)
+        ClickHeaderIcon()
         F.BtnOk.PerformClick()
         F.Close()
-        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE ID_BESOIN = " & IdBesoin)
+        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE VARIABLE = 'Vitrée' AND ID_BESOIN = " & IdBesoin)
         Assert.Equal("True", Dt.Rows(0)("VALEUR"))
         Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
     End Sub

@@ -148,6 +148,43 @@ Public Class GridTests
         End Using
     End Sub
 
+    ' Sorted on the merged column, the second "A" shown joins the first: its text is not drawn again.
+    <Fact>
+    Public Sub Paint_MergedCellFollowsTheDisplayedOrder()
+        Dim Dt As New DataTable("ARTICLE")
+        Dt.Columns.Add("FAMILLE", GetType(String))
+        Dt.Rows.Add("A") : Dt.Rows.Add("B") : Dt.Rows.Add("A")
+        Pg.LoadData(<polygrid><columns><column field="{FAMILLE}" merge="true" width="200"/></columns></polygrid>, Dt, True)
+        Pg.Bs.Sort = "FAMILLE"
+        Dim Inked = Function(Row As Integer)
+                        Using B As New Drawing.Bitmap(300, 40), G As Drawing.Graphics = Drawing.Graphics.FromImage(B)
+                            G.Clear(Drawing.Color.White)
+                            GlobalPolymorphe.DrawCell(Pg, G, Pg.Columns(0), CType(Pg.Bs(Row), DataRowView).Row, 0, 30, GlobalPolymorphe.DrawRowType.DrawCell, Row)
+                            Return Enumerable.Range(Pg.Columns(0).Left + 4, 190).Any(Function(X) Enumerable.Range(4, 22).Any(Function(Y) B.GetPixel(X, Y).GetBrightness < 0.4))
+                        End Using
+                    End Function
+        Assert.False(Inked(1))
+        Assert.True(Inked(2))
+    End Sub
+
+    ' A grid font that is bold by default gives bold cells, and no other style.
+    <Fact>
+    Public Sub GetFont_KeepsTheGridsDefaultStyle()
+        Pg.DefaultPolygridFont = New Drawing.Font("Arial", 10, Drawing.FontStyle.Bold)
+        Pg.Zoom = 1
+        Assert.Equal(Drawing.FontStyle.Bold, CType(GlobalFunctions.GetFont(Pg, New XmlDocument().CreateElement("cell")), Drawing.Font).Style)
+    End Sub
+
+    ' Enter in a list whose selection is empty (calculation mode with no current cell) chooses nothing.
+    <Fact>
+    Public Sub PolyListEnter_WithNoSelectionChoosesNothing()
+        Using L As New PolyList(Nothing)
+            L.Pg.SelectedZones.Clear()
+            GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(L.Pg, {New KeyEventArgs(Keys.Enter)})
+            Assert.NotEqual(DialogResult.OK, L.DialogResult)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub FilterPopup_Int16GetsNumericOperators()
         Using Pf As New PolyFilter
@@ -239,6 +276,13 @@ Public Class GridDatabaseTests
         Dim Xml As New XmlDocument
         Xml.LoadXml("<polymorphe>" & Head & "<polygrid><columns>" & Columns & "</columns></polygrid><polyrows /></polymorphe>")
         Call If(Target, Pol).Build(Xml)
+    End Sub
+
+    ' {CONNECTIONSTRING} on a screen gives the connection's string, not a column of the screen.
+    <Fact>
+    Public Sub ReplaceAccodance_ConnectionStringOnAScreen()
+        Build("<column field=""{MESSAGE}"" />")
+        Assert.Equal(Db.Pd.ConnectionString, GlobalFunctions.ReplaceAccodance(Pol, Pol.Gr.Bs(0).Row, "{CONNECTIONSTRING}"))
     End Sub
 
     Private Sub EditMessage(Row As Integer, Value As String)

@@ -103,12 +103,20 @@ Public Class QueryEditorTests
     End Sub
 
     <Fact>
-    Public Sub TypingAliasDot_ListsTheTableColumns()
+    Public Sub TypingAliasDotOrInsertTable_ListsTheTableColumns()
         Using Ed = NewEditor("SELECT * FROM SPECIF_T T WHERE T")
             Dim Pq As PolyQuery = Ed.CurrentPolyQuery
             Pq.SelectionStart = Pq.Text.Length
             TypeKeys(Pq, ".", Windows.Forms.Keys.Decimal)
             Assert.True(Pq.LB.Visible)
+            Assert.Equal("COL", Pq.LB.Tag)
+            Assert.Equal({"ID", "CODE"}, Pq.LB.Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0))).ToArray)
+        End Using
+        ' A space after the table of an INSERT INTO lists that table's columns.
+        Using Ed = NewEditor("INSERT INTO SPECIF_T")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.SelectionStart = Pq.Text.Length
+            TypeKeys(Pq, " ", Windows.Forms.Keys.Space)
             Assert.Equal("COL", Pq.LB.Tag)
             Assert.Equal({"ID", "CODE"}, Pq.LB.Pg.CurrentDt.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0))).ToArray)
         End Using
@@ -214,6 +222,36 @@ Public Class QueryEditorTests
     End Sub
 
     <Fact>
+    Public Sub Alter_OpensTheProcedureWithOnlyItsHeaderAltered()
+        Using Ed = NewEditor("")
+            Exec("CREATE PROCEDURE P_SPECIF_T AS BEGIN CREATE TABLE #T (A INT) END")
+            Dim Id As Integer = CInt(Pd.GetDataScalar("SELECT ID FROM dbo.sysobjects WHERE NAME = 'P_SPECIF_T'", False, False, 30000))
+            Ed.Alter("ALTER", Id, "P_SPECIF_T", False)
+            Assert.Equal("ALTER PROCEDURE P_SPECIF_T AS BEGIN CREATE TABLE #T (A INT) END", Ed.CurrentPolyQuery.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XmlExport_OfAFailedQueryStopsAfterItsError()
+        Using Ed = NewEditor("SELECT * FROM SPECIF_NONE"), Closer = ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = Windows.Forms.DialogResult.No)
+            Ed.TsXml.PerformClick()
+            Assert.Null(Ed.CurrentPg.CurrentDt)
+        End Using
+    End Sub
+
+    ' In OK/Cancel mode, closing the other tabs from a second tab keeps the first, which holds the query to return.
+    <Fact>
+    Public Sub CloseOthers_KeepsTheFirstTabInOkCancelMode()
+        Using Ed = NewEditor("SELECT 1")
+            Ed.ShowOkCancel = True
+            Ed.AddRtb("SELECT 2", "Deux", False)
+            Ed.AddRtb("SELECT 3", "Trois", False)
+            Ed.TSCloseAll.PerformClick()
+            Assert.Equal({"Requête", "Trois"}, Ed.Tc.TabPages.Cast(Of Windows.Forms.TabPage).Select(Function(T) T.Text).ToArray)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Execute_AgainCancelsTheRunningQuery()
         Using Ed = NewEditor("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:30'" & vbCr & "SELECT 1 A")
             Dim Start As Date = Now
@@ -249,6 +287,28 @@ Public Class QueryEditorTests
             P.EventValueValidate(True)
             Assert.Equal({"CODE_CLIENT", "int", "False", "True"}, {P.CurrentDr!FIELDNAME, P.CurrentDr!DATATYPE, P.CurrentDr!NULLAUTHORIZED.ToString, P.CurrentDr!__Modify__.ToString})
         End Using
+    End Sub
+
+    ' A column whose type changes keeps its default, which is dropped before the change and added again after it.
+    <Fact>
+    Public Sub TableDesigner_ChangesTheTypeOfAColumnWithADefault()
+        Dim Closer As Windows.Forms.Timer = Nothing
+        Closer = ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F)
+                                                             F.DialogResult = Windows.Forms.DialogResult.Yes
+                                                             Closer.Start()
+                                                         End Sub)
+        Using Ed = NewEditor(""), Closing As IDisposable = Closer
+            Ed.TableCreateMode("SPECIF_T")
+            Dim P As PolyGrid = Ed.CurrentPolyQuery
+            P.CurrentCell = GlobalPolymorphe.GetCellByRowColum(P, 1, 1)
+            P.CurrentDr = P.CurrentDt.Select("FIELDNAME = 'CODE'").Single
+            P.CurrentDr!DATATYPE = "nvarchar(100)"
+            P.EventValueValidate("nvarchar(100)")
+            Ed.ExecuteQuery("")
+        End Using
+        Dim Code As DataRow = Rows(GlobalFunctions.SQL_GetColumn("SPECIF_T")).Rows(1)
+        Assert.Equal("nvarchar(100)", Code("DATA_TYPE").ToString.ToLower)
+        Assert.Contains("'A'", Code("COLUMN_DEFAULT").ToString)
     End Sub
 
     <Fact>

@@ -113,7 +113,10 @@ Public Class ReportTests
 
     <Fact>
     Public Sub GroupOrderComesBeforeTheQueryOrder()
-        Assert.Equal("1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1", PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
+        Dim Expected As String = "1:pageheader:Ventes|1:header:B|1:detail:7.00|1:detail:3.00|1:footer:10|1:header:A|1:detail:20.00|1:detail:15.00|1:detail:10.00|1:footer:45|1:pagefooter:1"
+        Assert.Equal(Expected, PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE ORDER BY MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
+        ' A column of the query's ORDER BY named with its table is ordered on by its name.
+        Assert.Equal(Expected, PreviewOf(ReportXml.Replace("FROM VENTE", "FROM VENTE V ORDER BY V.MONTANT DESC").Replace("height=""60""", "height=""6""").Replace("<group fieldname=""CLIENT"">", "<group fieldname=""CLIENT"" sort=""desc"">")))
     End Sub
 
     <Fact>

@@ -81,6 +81,17 @@ Public Class StartTests
         End Try
     End Sub
 
+    ' The installer of a new server, cancelled after a password was typed in it, leaves the connection's fields as they were.
+    <Fact>
+    Public Sub NewConnectionKeepsItsFieldsWhenTheInstallerIsCancelled()
+        Using Adc As New AddConnection, Closer = ActionTests.CloseWhenShown(Of InstallServer)(Sub(F) F.TxtPwd1.Text = "Secret1")
+            Adc.Show()
+            Adc.BtnAddServer.PerformClick()
+            Assert.Equal("", Adc.TxtPwd.Text)
+            Assert.False(Adc.BtnOk.Enabled)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub OfflineCopyOnThisMachineIsSynchronisedAtConnection()
         Call New PolyData("SRVTEST", "master", "sa", "Secret1", False).ExecuteQuery("CREATE DATABASE SQPX_NOMADE", True)
