@@ -285,6 +285,31 @@ Public Class GridDatabaseTests
         Assert.Equal(Db.Pd.ConnectionString, GlobalFunctions.ReplaceAccodance(Pol, Pol.Gr.Bs(0).Row, "{CONNECTIONSTRING}"))
     End Sub
 
+    ' A screen on a table with no primary key named reloads whole: a change made meanwhile shows.
+    <Fact>
+    Public Sub RefreshCurrentData_WithoutPrimaryKeyReloads()
+        Dim Xml As New XmlDocument
+        Xml.LoadXml("<polymorphe>" & Head.Replace("<primarykey>ID</primarykey>", "").Replace("SELECT ID, ", "SELECT ").Replace("ORDER BY ID", "ORDER BY MESSAGE") & "<polygrid><columns><column field=""{MESSAGE}"" /></columns></polygrid><polyrows /></polymorphe>")
+        Pol.Build(Xml)
+        Db.Pd.ExecuteQuery("UPDATE MESSAGE SET MESSAGE = 'Modifié' WHERE MESSAGE = 'Bonjour'")
+        Pol.RefreshCurrentData()
+        Assert.Equal("Modifié,Salut", String.Join(",", Pol.Gr.Bs.Cast(Of DataRowView).Select(Function(r) r("MESSAGE"))))
+    End Sub
+
+    ' The XML editor of an empty cell opens empty.
+    <Fact>
+    Public Sub XmlCell_EmptyOpensAnEmptyEditor()
+        Build("<column field=""{CREATEUR}"" format=""xml"" />")
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 1, 0)
+        Pol.Gr.CurrentDr = Pol.Gr.Bs(1).Row
+        GlobalPolymorphe.BuildSelectedZoneByCurrentCell(Pol.Gr)
+        Dim Shown As String = Nothing
+        Using ActionTests.CloseWhenShown(Of PolyQueryEditor2)(Sub(F) Shown = F.CurrentPolyQuery.Text)
+            GetType(GlobalPolymorphe).GetMethod("ClicButton", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Pol.Gr, Pol.Gr.Columns(0)})
+        End Using
+        Assert.Equal("", Shown)
+    End Sub
+
     Private Sub EditMessage(Row As Integer, Value As String)
         Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, Row, 1)
         Pol.Gr.CurrentDr = Pol.Gr.Bs(Row).Row
@@ -443,6 +468,22 @@ Public Class GridDatabaseTests
             GlobalPolymorphe.PolyGrid_DeleteRecord(Pol.Gr)
         End Using
         Assert.Equal("ACIER", Db.Pd.GetDataScalar("SELECT COMPOSANT FROM NOMENCLATURE", False, False, 30000))
+    End Sub
+
+    ' A form on MESSAGE with no screen around it deletes its row.
+    <Fact>
+    Public Sub DeleteRecord_FormWithoutAScreen()
+        Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT ID, UTILISATEUR, MESSAGE, CREATEUR FROM MESSAGE ORDER BY ID", "MESSAGE")
+        Dt.PrimaryKey = {Dt.Columns("ID")}
+        Dim Form As New PolyGrid With {.Dock = DockStyle.Fill}
+        Frm.Controls.Add(Form)
+        Form.LoadData(<polygrid><columns><column field="{MESSAGE}"/></columns></polygrid>, Dt, True)
+        Form.IsGrid = False
+        Form.CurrentDr = Dt.Rows(0)
+        Using ActionTests.CloseWhenShown(Of PolyMsg)(Sub(F) F.DialogResult = DialogResult.Yes)
+            GlobalPolymorphe.PolyGrid_DeleteRecord(Form)
+        End Using
+        Assert.Equal("Salut", Messages())
     End Sub
 
     <Fact>
