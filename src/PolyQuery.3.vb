@@ -318,7 +318,10 @@ Partial Public Class PolyQuery
 
     Private Sub Lb_ValueValidate(P As PolyGrid, Result As String) Handles LB.ValueValidate
         LB.Visible = True
+        ' A pick in the list goes on as Space pressed; its character is given as a key press gives it.
+        _KeyChar = " "c
         ValidList(Keys.Space)
+        _KeyChar = Nothing
     End Sub
 
 End Class

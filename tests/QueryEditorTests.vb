@@ -122,6 +122,20 @@ Public Class QueryEditorTests
         End Using
     End Sub
 
+    ' A table picked in the list is written with the space that follows it.
+    <Fact>
+    Public Sub ListPick_WritesTheNameAndASpace()
+        Using Ed = NewEditor("SELECT * FROM")
+            Dim Pq As PolyQuery = Ed.CurrentPolyQuery
+            Pq.SelectionStart = Pq.Text.Length
+            Dim S As Windows.Forms.Keys = Windows.Forms.Keys.Shift
+            TypeKeys(Pq, " SPECIF_", Windows.Forms.Keys.Space, S Or Windows.Forms.Keys.S, S Or Windows.Forms.Keys.P, S Or Windows.Forms.Keys.E, S Or Windows.Forms.Keys.C, S Or Windows.Forms.Keys.I, S Or Windows.Forms.Keys.F, Windows.Forms.Keys.D8)
+            Assert.Equal("T", Pq.LB.Tag)
+            GetType(PolyQuery).GetMethod("Lb_ValueValidate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pq, {Nothing, ""})
+            Assert.Equal("SELECT * FROM SPECIF_T ", Pq.Text)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TypedKeys_GiveTheCharacterOfTheKeyPress()
         Using Ed = NewEditor("SELECT * FROM SPECIF_T WHERE ID ")
