@@ -482,8 +482,20 @@ Public Class Configurateur
                         End If
                     Next
                     Dg.Rows(e.RowIndex).Tag = sign & O.ToString.Substring(1)
-                    ' Shown rows whose VISIBLE formula is false are hidden again.
-                    If sign = "+" Then Test()
+                    ' Shown rows whose VISIBLE formula is false are hidden again. Test shows the
+                    ' rows of other groups by their formula, so those still collapsed are hidden
+                    ' back.
+                    If sign = "+" Then
+                        Test()
+                        Dim Collapsed As Boolean = False
+                        For Each D As DataGridViewRow In Dg.Rows
+                            If D.Tag.GetType Is GetType(DataRow) Then
+                                If Collapsed Then D.Visible = False
+                            Else
+                                Collapsed = D.Tag.ToString.StartsWith("-")
+                            End If
+                        Next
+                    End If
                 End If
             Else
                 Dim Dr As DataRow = O

@@ -320,8 +320,11 @@ Partial Public Class PolyQuery
         LB.Visible = True
         ' A pick in the list goes on as Space pressed; its character is given as a key press gives it.
         _KeyChar = " "c
-        ValidList(Keys.Space)
-        _KeyChar = Nothing
+        Try
+            ValidList(Keys.Space)
+        Finally
+            _KeyChar = Nothing
+        End Try
     End Sub
 
 End Class

@@ -531,13 +531,14 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
             ' no tab.
             If Sql <> Nothing Then
                 If Type = "ALTER" Then
+                    Dim Definition As String = Sql
                     Sql = Sql.Replace("CREATE FUNCTION", "ALTER FUNCTION").Replace("CREATE VIEW", "ALTER VIEW").Replace("CREATE PROCEDURE", "ALTER PROCEDURE").Replace("CREATE TRIGGER", "ALTER TRIGGER")
                     Dim S As Integer
                     ' When no fixed replacement gave the header, the first remaining "CREATE ", in
                     ' any letter case, is turned into "ALTER ". S + 7 skips the original keyword.
-                    ' A CREATE after the ALTER header, such as a body's CREATE TABLE, stays.
+                    ' Otherwise a CREATE in the body, such as a CREATE TABLE, stays.
                     S = Sql.ToUpper.IndexOf("CREATE ")
-                    If S >= 0 AndAlso Not Sql.Substring(0, S).ToUpper.Contains("ALTER ") Then Sql = Sql.Substring(0, S) & "ALTER " & Sql.Substring(S + 7)
+                    If S >= 0 AndAlso Sql = Definition Then Sql = Sql.Substring(0, S) & "ALTER " & Sql.Substring(S + 7)
                 End If
                 AddRtb(Sql, Isnull(Title, ""), InCurrentRtb)
             End If

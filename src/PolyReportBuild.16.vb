@@ -389,8 +389,9 @@ Public Class PolyReport
         End If
         If OrderBy <> "" Then OrderBy = "ORDER BY " & OrderBy
         ' The ORDER BY is applied outside derived table R, which knows only its column names, so a
-        ' table prefix such as "T." or "[T]." is dropped.
-        OrderBy = System.Text.RegularExpressions.Regex.Replace(OrderBy, "(\[[^\]]*\]|\w+)\.(?=[\[\w])", "")
+        ' table prefix such as "T." or "[T]." is dropped. Quoted text, bracketed names, numbers and
+        ' a function's schema stay.
+        OrderBy = System.Text.RegularExpressions.Regex.Replace(OrderBy, "'[^']*'|\[[^\]]*\](?!\.)|(?:\[[^\]]*\]|\b[^\W\d]\w*)\.(?=\[|[^\W\d]\w*\b(?!\s*\())", Function(M) If(M.Value.EndsWith("."), "", M.Value))
 
     End Sub
     Private Sub ParamNewDim(Doc As System.Xml.XmlDocument, _FtSize As Decimal)

@@ -489,7 +489,7 @@ Public Class ActionTests
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
         Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('PORTE', 1)")
         Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
-        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT, VISIBLE) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui', NULL), ('PORTE', 'Poignée', 'Aspect', 2, 'Texte', NULL, '0')")
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT, VISIBLE) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui', NULL), ('PORTE', 'Poignée', 'Aspect', 2, 'Texte', NULL, '0'), ('PORTE', 'Largeur', 'Cotes', 3, 'Texte', NULL, '1')")
         Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", VARIABLE, ID FROM ARTICLE_CONFIGURABLE WHERE ARTICLE = 'PORTE'")
         Dim F As New Configurateur
         F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
@@ -497,14 +497,16 @@ Public Class ActionTests
         F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
         ' The "Aspect" group, collapsed by a click on its header's icon, keeps its answers.
         Dim Rect As Rectangle = F.Dg.GetCellDisplayRectangle(1, 0, True)
-        Dim ClickHeaderIcon = Sub() GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, 0, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
-        ClickHeaderIcon()
+        Dim ClickHeaderIcon = Sub(Row As Integer) GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, Row, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        ClickHeaderIcon(3)
+        ClickHeaderIcon(0)
         Assert.False(F.Dg.Rows(1).Visible)
-        ' Expanded again, the group keeps hidden the question whose VISIBLE formula is false.
-        ClickHeaderIcon()
+        ' Expanded again, the group keeps hidden the question whose VISIBLE formula is false, and the collapsed "Cotes" stays so.
+        ClickHeaderIcon(0)
         Assert.True(F.Dg.Rows(1).Visible)
         Assert.False(F.Dg.Rows(2).Visible)
-        ClickHeaderIcon()
+        Assert.False(F.Dg.Rows(4).Visible)
+        ClickHeaderIcon(0)
         F.BtnOk.PerformClick()
         F.Close()
         Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE VARIABLE = 'Vitrée' AND ID_BESOIN = " & IdBesoin)

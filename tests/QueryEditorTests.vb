@@ -316,12 +316,12 @@ Public Class QueryEditorTests
             Dim P As PolyGrid = Ed.CurrentPolyQuery
             P.CurrentCell = GlobalPolymorphe.GetCellByRowColum(P, 1, 1)
             P.CurrentDr = P.CurrentDt.Select("FIELDNAME = 'CODE'").Single
-            P.CurrentDr!DATATYPE = "nvarchar(100)"
-            P.EventValueValidate("nvarchar(100)")
+            P.CurrentDr!DATATYPE = "varchar(50)"
+            P.EventValueValidate("varchar(50)")
             Ed.ExecuteQuery("")
         End Using
         Dim Code As DataRow = Rows(GlobalFunctions.SQL_GetColumn("SPECIF_T")).Rows(1)
-        Assert.Equal("nvarchar(100)", Code("DATA_TYPE").ToString.ToLower)
+        Assert.Equal("varchar(50)", Code("DATA_TYPE").ToString.ToLower)
         Assert.Contains("'A'", Code("COLUMN_DEFAULT").ToString)
     End Sub
 

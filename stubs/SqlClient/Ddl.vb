@@ -256,7 +256,7 @@ Partial Friend Class Session
                 For Each Cd In Part.Columns
                     Dim Old = D.Col(Cd.Name)
                     If Old Is Nothing Then Throw New SqlException("Invalid column name '" & Cd.Name & "'.", 207)
-                    If Old.DefExpr IsNot Nothing AndAlso Not String.Equals(Old.TypeDecl, Cd.TypeDecl, StringComparison.OrdinalIgnoreCase) Then Throw New SqlException("The object '" & Old.DefName & "' is dependent on column '" & Old.Name & "'. ALTER TABLE ALTER COLUMN " & Old.Name & " failed because one or more objects access this column.", 5074)
+                    If Old.DefExpr IsNot Nothing AndAlso TypeMap.BaseName(Old.TypeDecl) <> TypeMap.BaseName(Cd.TypeDecl) Then Throw New SqlException("The object '" & Old.DefName & "' is dependent on column '" & Old.Name & "'. ALTER TABLE ALTER COLUMN " & Old.Name & " failed because one or more objects access this column.", 5074)
                     Old.TypeDecl = Cd.TypeDecl
                     Old.NotNull = Cd.NotNull OrElse Old.Identity
                 Next
