@@ -140,7 +140,7 @@ Partial Public Module GlobalPolymorphe
                 'edite ou affiche un xml
                 Dim xmlDoc = New XmlDocument
                 ' An empty cell opens an empty editor.
-                If SQPZFunctions.General.Isnull(value, "") <> "" Then xmlDoc.LoadXml(P.CurrentDr.Item(P.CurrentCell.FieldNameWithoutAccodance))
+                If SQPZFunctions.General.Isnull(value, "") <> "" Then xmlDoc.LoadXml(value)
                 Dim str As String
                 str = XmlUtilities.GetXmlFormatToString(xmlDoc)
                 ' The XML result is always validated, even when it is unchanged.
