@@ -114,7 +114,7 @@ Public Class Configurateur
                     Dg.Rows(i).Cells(1).ReadOnly = True
                 Else
                     ' A list limited to its entries can only be changed through the picker.
-                    Dg.Rows(i).Cells(0).ReadOnly = General.Isnull(dr("LIMITER_LISTE"), False) And dr("TYPE").ToString.ToLower = "liste"
+                    Dg.Rows(i).Cells(0).ReadOnly = General.Isnull(dr("LIMITER_LISTE"), False) And {"liste", "liste sql", "liste de valeur"}.Contains(dr("TYPE").ToString.ToLower)
                     Dg.Rows(i).Cells(1).ReadOnly = Dg.Rows(i).Cells(0).ReadOnly
                 End If
         End Select
@@ -126,7 +126,7 @@ Public Class Configurateur
         If General.Isnull(Dr("LECTURE_SEULE"), False) Then Exit Sub
         Dg.EndEdit()
         Select Case Dr("TYPE").ToString.ToLower
-            Case "liste"
+            Case "liste", "liste sql", "liste de valeur"
                 Dim Template As String = CStr(General.Isnull(Dr("VALEUR_CONF"), ""))
                 Dim Sql As String = ReplaceAccodance(Template, Dr, Dr)
                 ' If the template resolves to an existing article code, the list shows that
@@ -715,14 +715,19 @@ Public Class Configurateur
         End If
 
         ' When the parameter is on and the code changed, the article's stored answers are replaced
-        ' by this line's answers.
+        ' by the answers of this line or requirement.
         If Pold.GetParameter("Config_MAJ_Article_Configure", "False").ToLower = "true" And _Article <> TxtArticle.Text Then
             Pold.ExecuteQuery("DELETE ARTICLE_CONFIGURE WHERE ARTICLE = '" & TxtArticle.Text.Replace("'", "''") & "'", False, 0)
-            Pold.ExecuteQuery("INSERT ARTICLE_CONFIGURE (ARTICLE, VARIABLE, VALEUR) SELECT '" & TxtArticle.Text.Replace("'", "''") & "', VARIABLE, VALEUR FROM LG_GLOBALE_CONFIGURE WHERE ID_LG = '" & _Id_Lg.ToString & "'", False, 0)
+            Pold.ExecuteQuery("INSERT ARTICLE_CONFIGURE (ARTICLE, VARIABLE, VALEUR) SELECT '" & TxtArticle.Text.Replace("'", "''") & "', VARIABLE, VALEUR FROM LG_GLOBALE_CONFIGURE WHERE ID_LG = '" & _Id_Lg.ToString & "' OR ID_BESOIN = @p0", False, 0, {_Id_Besoin})
         End If
 
         If TxtArticle.Text <> _Article Then
-            Pold.ExecuteQuery("UPDATE LG_GLOBALE SET ARTICLE = '" & TxtArticle.Text.Replace("'", "''") & "' WHERE ID = '" & _Id_Lg.ToString & "'", False, 0)
+            ' For a requirement the article is its component, as in Loaddata.
+            If _Id_Besoin > 0 Then
+                Pold.ExecuteQuery("UPDATE BESOIN SET COMPOSANT = @p0 WHERE ID = @p1", False, 0, {TxtArticle.Text, _Id_Besoin})
+            Else
+                Pold.ExecuteQuery("UPDATE LG_GLOBALE SET ARTICLE = '" & TxtArticle.Text.Replace("'", "''") & "' WHERE ID = '" & _Id_Lg.ToString & "'", False, 0)
+            End If
         End If
         ' Errors from the specific procedure or the refresh are ignored, and the dialog still
         ' closes with OK.

@@ -1374,6 +1374,7 @@ Public Module GlobalFunctions
                     T.LblInfos.Refresh()
                 End If
                 T.PRB.Value = Math.Min(100, If(PolyWaitProgress < 0, 0, PolyWaitProgress))
+                Application.DoEvents()
                 Thread.Sleep(200)
             End While
             T.Dispose()
@@ -1764,9 +1765,8 @@ Public Module GlobalFunctions
 
         Public Shared Sub ClearKeyboardBuffer()
             Dim msg As MSG
+            ' PM_REMOVE (1) takes each pending key message off the queue, where it is dropped.
             While PeekMessage(msg, IntPtr.Zero, WM_KEYDOWN, WM_SYSKEYUP, 1)
-                TranslateMessage(msg)
-                DispatchMessage(msg)
             End While
         End Sub
     End Class
@@ -1965,8 +1965,8 @@ Public Module GlobalFunctions
                     Return True
                 Case Else
                     Dim S As String = "mailto:" & ToTalMailAdress
-                    If Subject <> "" Then S &= "?subject=" & Subject
-                    If Body <> "" Then S &= If(Subject = "", "?", "&") & "body=" & Body
+                    If Subject <> "" Then S &= "?subject=" & Uri.EscapeDataString(Subject)
+                    If Body <> "" Then S &= If(Subject = "", "?", "&") & "body=" & Uri.EscapeDataString(Body)
                     Dim Files As New System.Collections.Specialized.StringCollection
                     Dim D As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Echanges Séquoia"
                     If Not System.IO.Directory.Exists(D) Then

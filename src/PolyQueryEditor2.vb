@@ -774,11 +774,12 @@ M As DataTable = P.CurrentDt, TSchema, TContraint As DataTable, Dr, Drc As DataR
         ' the button or F5, cancels the running query instead of starting a new one. The caption
         ' itself is the running flag, so keep the two caption texts in step.
         If TSExecute.Text = "Annuler" Then
-            ' Detached first: the cancelled query's error is no warning to show.
+            ' Detached first: the cancelled query's error is no warning to show, and its task no
+            ' longer reports, so the run ends here.
             Dim Running As PolyData = PoldExec : PoldExec = Nothing
             Running?.CancelQuery()
-            TSExecute.Text = "Executer"
-            TSExecute.Image = My.Resources.Execute
+            TimerExec.Stop() : TimerData.Stop()
+            TimerCommon()
             SST_Infos.Text = "Requête annulée par l'utilisateur."
             Exit Sub
         End If
@@ -900,6 +901,10 @@ Exec:
                 If SQL <> "" Then
                     Cursor.Current = Cursors.WaitCursor
                     PoldExec = New PolyData(Pold.ConnectionString)
+                    ' Each run keeps its own connection. Once cancelled (PoldExec no longer this
+                    ' one), its task runs no further batch and leaves the shared fields to the
+                    ' next run.
+                    Dim RunPold As PolyData = PoldExec
                     StartTime = Now()
 
 
@@ -928,10 +933,13 @@ Exec:
                               ' own line therefore splits batches too. Example: "A" & sep & "B" &
                               ' sep runs A, then B, and leaves "".
                               While SQL.IndexOf(vbCr & "GO" & vbCr) > 0
+                                  If PoldExec IsNot RunPold Then Exit Sub
                                   SqlTemp = SQL.Substring(0, SQL.IndexOf(vbCr & "GO" & vbCr)).Trim
                                   If SqlTemp <> "" Then
                                       QueryExec = SqlTemp
-                                      ResultExec = PoldExec.ExecuteQuery(SqlTemp.Replace(vbCr, vbCrLf), True, 0)
+                                      Dim Result As Integer = RunPold.ExecuteQuery(SqlTemp.Replace(vbCr, vbCrLf), True, 0)
+                                      If PoldExec IsNot RunPold Then Exit Sub
+                                      ResultExec = Result
                                       ' Code here treats -2 from ExecuteQuery as failure
                                       ' (CreateModifyTable does the same). Failed batches add no
                                       ' line to the summary message.
@@ -955,7 +963,9 @@ Exec:
                         Task.Run(
                            Sub()
                                Dim SqlEx As DateTime = Now()
-                               DtExec = PoldExec.GetDataQuery(SQL, "", True, False, False, Nothing, 30000, False, False)
+                               Dim Dt As DataTable = RunPold.GetDataQuery(SQL, "", True, False, False, Nothing, 30000, False, False)
+                               If PoldExec IsNot RunPold Then Exit Sub
+                               DtExec = Dt
                                TpsExec = "Exec :  " & GetDifTimeSecond(SqlEx, Now())
                                ExecIsOk = True
                            End Sub

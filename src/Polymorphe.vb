@@ -507,7 +507,8 @@ SuiteFinBuild:
             If Dt IsNot Nothing Then
                 If Gr.Bs.Count > 0 Then
                     If MaintainPos AndAlso Gr.CurrentCell IsNot Nothing Then
-                        Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Gr, Gr.CurrentCell.Row, Gr.CurrentCell.Column)
+                        ' The kept row is the last one when the reload has fewer rows.
+                        Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Gr, Math.Min(Gr.CurrentCell.Row, Gr.Bs.Count - 1), Gr.CurrentCell.Column)
                         Gr.CurrentDr = CType(Gr.Bs(Gr.CurrentCell.Row), DataRowView).Row
                     Else
                         Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Gr, 0, 0)

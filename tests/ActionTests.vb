@@ -72,11 +72,11 @@ Public Class ActionTests
             End Function)
     End Function
 
-    ' Reads the first form of type T that shows (a modal one, while its loop runs) with Look, then closes it.
+    ' Reads the last form of type T that shows (a modal one, while its loop runs) with Look, then closes it.
     Friend Shared Function CloseWhenShown(Of T As Windows.Forms.Form)(Look As Action(Of T)) As Windows.Forms.Timer
         Dim Tm As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler Tm.Tick, Sub()
-                                Dim F As T = Windows.Forms.Application.OpenForms.OfType(Of T).FirstOrDefault
+                                Dim F As T = Windows.Forms.Application.OpenForms.OfType(Of T).LastOrDefault(Function(O) O.Visible)
                                 If F Is Nothing Then Return
                                 Tm.Stop()
                                 Look(F)
@@ -203,6 +203,10 @@ Public Class ActionTests
             End Using
             Assert.Null(Shown)
             Assert.Equal("mailto:client@exemple.fr?subject=Relance", ReadWhenWritten(Opened))
+            ' An ampersand or a line break stays in the subject and the body.
+            IO.File.Delete(Opened)
+            GlobalFunctions.SendMail(Nothing, "client@exemple.fr", "Relance & rappel", "Bonjour" & vbCrLf & "Merci").Wait()
+            Assert.Equal("mailto:client@exemple.fr?subject=Relance%20%26%20rappel&body=Bonjour%0D%0AMerci", ReadWhenWritten(Opened))
         Finally
             Environment.SetEnvironmentVariable("PATH", OldPath)
         End Try
@@ -489,12 +493,20 @@ Public Class ActionTests
         Db.Pd.ExecuteQuery("INSERT ARTICLE (ARTICLE, DESIGNATION) VALUES ('PORTE', 'Porte sur mesure')")
         Db.Pd.ExecuteQuery("INSERT BESOIN (COMPOSANT, METRE) VALUES ('PORTE', 1)")
         Dim IdBesoin As Integer = CInt(Db.Pd.GetDataScalar("SELECT MAX(ID) FROM BESOIN"))
-        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT, VISIBLE) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui', NULL), ('PORTE', 'Poignée', 'Aspect', 2, 'Texte', NULL, '0'), ('PORTE', 'Largeur', 'Cotes', 3, 'Texte', NULL, '1')")
+        Db.Pd.ExecuteQuery("INSERT ARTICLE_CONFIGURABLE (ARTICLE, VARIABLE, GROUPE, ORDRE, TYPE, DEFAUT, VISIBLE) VALUES ('PORTE', 'Vitrée', 'Aspect', 1, 'Choix', 'oui', NULL), ('PORTE', 'Poignée', 'Aspect', 2, 'Texte', NULL, '0'), ('PORTE', 'Largeur', 'Cotes', 3, 'Texte', NULL, '1'), ('PORTE', 'Couleur', 'Cotes', 4, 'Liste SQL', NULL, '1')")
+        Db.Pd.ExecuteQuery("UPDATE ARTICLE_CONFIGURABLE SET VALEUR = 'SELECT ''Rouge'' Code' WHERE VARIABLE = 'Couleur'")
+        Db.Pd.ExecuteQuery("INSERT SYS_PARAMETRE (SYS_PARAMETRE, VALEUR) VALUES ('Config_MAJ_Article_Configure', 'True')")
         Db.Pd.ExecuteQuery("INSERT LG_GLOBALE_CONFIGURE (ID_BESOIN, VARIABLE, ID_CONFIGURABLE) SELECT " & IdBesoin & ", VARIABLE, ID FROM ARTICLE_CONFIGURABLE WHERE ARTICLE = 'PORTE'")
         Dim F As New Configurateur
         F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
         F.Show()
         F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
+        ' The icon of a SQL list opens its picker, whose choice becomes the answer.
+        F.Dg.CurrentCell = F.Dg.Rows(5).Cells(0)
+        Using CloseWhenShown(Of PolyList)(Sub(L) L.ShowFirstRecord())
+            GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(0, 5, F.Dg.Columns(0).Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        End Using
+        Assert.Equal("Rouge", F.Dg.Rows(5).Cells(0).Value)
         ' The "Aspect" group, collapsed by a click on its header's icon, keeps its answers.
         Dim Rect As Rectangle = F.Dg.GetCellDisplayRectangle(1, 0, True)
         Dim ClickHeaderIcon = Sub(Row As Integer) GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, Row, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
@@ -507,11 +519,15 @@ Public Class ActionTests
         Assert.False(F.Dg.Rows(2).Visible)
         Assert.False(F.Dg.Rows(4).Visible)
         ClickHeaderIcon(0)
+        ' A new article code goes to the requirement, and the answers to the new article.
+        F.Txtarticle.Text = "PORTE-V"
         F.BtnOk.PerformClick()
         F.Close()
         Dim Dt As DataTable = Db.Pd.GetDataQuery("SELECT VALEUR, COMMENTAIRE FROM LG_GLOBALE_CONFIGURE WHERE VARIABLE = 'Vitrée' AND ID_BESOIN = " & IdBesoin)
         Assert.Equal("True", Dt.Rows(0)("VALEUR"))
         Assert.Equal("Verre dépoli", Dt.Rows(0)("COMMENTAIRE"))
+        Assert.Equal("PORTE-V", Db.Pd.GetDataScalar("SELECT COMPOSANT FROM BESOIN WHERE ID = " & IdBesoin))
+        Assert.Equal("Rouge", Db.Pd.GetDataScalar("SELECT VALEUR FROM ARTICLE_CONFIGURE WHERE ARTICLE = 'PORTE-V' AND VARIABLE = 'Couleur'"))
     End Sub
 
     <Fact>

@@ -294,6 +294,11 @@ Public Class GridDatabaseTests
         Db.Pd.ExecuteQuery("UPDATE MESSAGE SET MESSAGE = 'Modifié' WHERE MESSAGE = 'Bonjour'")
         Pol.RefreshCurrentData()
         Assert.Equal("Modifié,Salut", String.Join(",", Pol.Gr.Bs.Cast(Of DataRowView).Select(Function(r) r("MESSAGE"))))
+        ' The last row, current, deleted meanwhile: the row kept is the new last one.
+        Pol.Gr.CurrentCell = GlobalPolymorphe.GetCellByRowColum(Pol.Gr, 1, 0)
+        Db.Pd.ExecuteQuery("DELETE MESSAGE WHERE MESSAGE = 'Salut'")
+        Pol.RefreshCurrentData()
+        Assert.Equal("Modifié", Pol.Gr.CurrentDr("MESSAGE"))
     End Sub
 
     ' The XML editor of an empty cell opens empty.

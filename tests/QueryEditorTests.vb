@@ -278,6 +278,18 @@ Public Class QueryEditorTests
             Assert.True(Ed.CurrentSp.Panel2Collapsed)
             Assert.Empty(Windows.Forms.Application.OpenForms.OfType(Of PolyMsg))
             Assert.True((Now - Start).TotalSeconds < 20)
+            ' Cancelled as it starts and run again at once: the cancelled run, ending during the new one, leaves it its own rows.
+            Ed.ExecuteQuery("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:01'" & vbCr & "SELECT 1 A")
+            Threading.Thread.Sleep(30)
+            Ed.ExecuteQuery("")
+            Ed.ExecuteQuery("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:03'" & vbCr & "SELECT * FROM SPECIF_T")
+            WaitFor(Function() Ed.TSExecute.Text = "Executer")
+            Assert.Equal(2, Ed.CurrentPg.CurrentDt?.Rows.Count)
+            ' A script cancelled before it reached the server runs none of its batches.
+            Ed.ExecuteQuery("INSERT SPECIF_T(CODE) SELECT 'Z'")
+            Ed.ExecuteQuery("")
+            WaitFor(Function() False, 1)
+            Assert.Equal(0, CInt(Pd.GetDataScalar("SELECT COUNT(*) FROM SPECIF_T WHERE CODE = 'Z'", False, False, 30000)))
         End Using
     End Sub
 

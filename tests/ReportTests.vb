@@ -39,6 +39,21 @@ Public Class ReportTests
         Db.Dispose()
     End Sub
 
+    ' The wait window shown while a report loads its data answers its messages.
+    <Fact>
+    Public Sub WaitWindowAnswersWhileShown()
+        GlobalFunctions.ShowPolyWait("Chargement")
+        Try
+            Dim Answered As Boolean, Until As Date = Now.AddSeconds(10)
+            Do Until Windows.Forms.Application.OpenForms.OfType(Of PolyWait).Any OrElse Now > Until : Threading.Thread.Sleep(50) : Loop
+            Windows.Forms.Application.OpenForms.OfType(Of PolyWait).First.BeginInvoke(Sub() Answered = True)
+            Do Until Answered OrElse Now > Until : Threading.Thread.Sleep(50) : Loop
+            Assert.True(Answered)
+        Finally
+            GlobalFunctions.ShowPolyWaitMsg = False
+        End Try
+    End Sub
+
     Private Function Values(B As PolyReportBuild) As List(Of String)
         Return B.Dt.Rows.Cast(Of DataRow).Select(Function(r) r("PAGE").ToString & ":" & CType(r("ELT"), XmlElement).ParentNode.Name & ":" & r("VALUE").ToString).ToList
     End Function
