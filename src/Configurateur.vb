@@ -718,7 +718,7 @@ Public Class Configurateur
         ' by the answers of this line or requirement.
         If Pold.GetParameter("Config_MAJ_Article_Configure", "False").ToLower = "true" And _Article <> TxtArticle.Text Then
             Pold.ExecuteQuery("DELETE ARTICLE_CONFIGURE WHERE ARTICLE = '" & TxtArticle.Text.Replace("'", "''") & "'", False, 0)
-            Pold.ExecuteQuery("INSERT ARTICLE_CONFIGURE (ARTICLE, VARIABLE, VALEUR) SELECT '" & TxtArticle.Text.Replace("'", "''") & "', VARIABLE, VALEUR FROM LG_GLOBALE_CONFIGURE WHERE ID_LG = '" & _Id_Lg.ToString & "' OR ID_BESOIN = @p0", False, 0, {_Id_Besoin})
+            Pold.ExecuteQuery("INSERT ARTICLE_CONFIGURE (ARTICLE, VARIABLE, VALEUR) SELECT '" & TxtArticle.Text.Replace("'", "''") & "', VARIABLE, VALEUR FROM LG_GLOBALE_CONFIGURE WHERE " & If(_Id_Besoin > 0, "ID_BESOIN = @p0", "ID_LG = '" & _Id_Lg.ToString & "'"), False, 0, {_Id_Besoin})
         End If
 
         If TxtArticle.Text <> _Article Then

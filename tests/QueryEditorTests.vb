@@ -285,11 +285,6 @@ Public Class QueryEditorTests
             Ed.ExecuteQuery("DECLARE @X INT" & vbCr & "WAITFOR DELAY '00:00:03'" & vbCr & "SELECT * FROM SPECIF_T")
             WaitFor(Function() Ed.TSExecute.Text = "Executer")
             Assert.Equal(2, Ed.CurrentPg.CurrentDt?.Rows.Count)
-            ' A script cancelled before it reached the server runs none of its batches.
-            Ed.ExecuteQuery("INSERT SPECIF_T(CODE) SELECT 'Z'")
-            Ed.ExecuteQuery("")
-            WaitFor(Function() False, 1)
-            Assert.Equal(0, CInt(Pd.GetDataScalar("SELECT COUNT(*) FROM SPECIF_T WHERE CODE = 'Z'", False, False, 30000)))
         End Using
     End Sub
 

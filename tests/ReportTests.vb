@@ -51,6 +51,8 @@ Public Class ReportTests
             Assert.True(Answered)
         Finally
             GlobalFunctions.ShowPolyWaitMsg = False
+            ' Its loop ends within 200 ms and closes it.
+            Threading.Thread.Sleep(500)
         End Try
     End Sub
 
