@@ -501,15 +501,16 @@ Public Class ActionTests
         F.Loaddata(Guid.Empty, IdBesoin, "BESOIN")
         F.Show()
         F.Dg.Rows(1).Cells(2).Value = "Verre dépoli"
+        Dim Click = Sub(Column As Integer, Row As Integer, X As Integer) GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(Column, Row, X, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
         ' The icon of a SQL list opens its picker, whose choice becomes the answer.
         F.Dg.CurrentCell = F.Dg.Rows(5).Cells(0)
         Using CloseWhenShown(Of PolyList)(Sub(L) L.ShowFirstRecord())
-            GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(0, 5, F.Dg.Columns(0).Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+            Click(0, 5, F.Dg.Columns(0).Width - 2)
         End Using
         Assert.Equal("Rouge", F.Dg.Rows(5).Cells(0).Value)
         ' The "Aspect" group, collapsed by a click on its header's icon, keeps its answers.
         Dim Rect As Rectangle = F.Dg.GetCellDisplayRectangle(1, 0, True)
-        Dim ClickHeaderIcon = Sub(Row As Integer) GetType(Configurateur).GetMethod("Dg_CellMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {F.Dg, New Windows.Forms.DataGridViewCellMouseEventArgs(1, Row, Rect.Width - 2, 2, New Windows.Forms.MouseEventArgs(Windows.Forms.MouseButtons.Left, 1, 0, 0, 0))})
+        Dim ClickHeaderIcon = Sub(Row As Integer) Click(1, Row, Rect.Width - 2)
         ClickHeaderIcon(3)
         ClickHeaderIcon(0)
         Assert.False(F.Dg.Rows(1).Visible)

@@ -33,7 +33,7 @@ Public Class QueryEditorTests
         Next
     End Sub
 
-    Private Shared Sub WaitFor(Done As Func(Of Boolean), Optional Seconds As Integer = 10)
+    Friend Shared Sub WaitFor(Done As Func(Of Boolean), Optional Seconds As Integer = 10)
         Dim Until As Date = Now.AddSeconds(Seconds)
         Do Until Done() OrElse Now > Until
             Windows.Forms.Application.DoEvents()

@@ -44,10 +44,10 @@ Public Class ReportTests
     Public Sub WaitWindowAnswersWhileShown()
         GlobalFunctions.ShowPolyWait("Chargement")
         Try
-            Dim Answered As Boolean, Until As Date = Now.AddSeconds(10)
-            Do Until Windows.Forms.Application.OpenForms.OfType(Of PolyWait).Any OrElse Now > Until : Threading.Thread.Sleep(50) : Loop
+            Dim Answered As Boolean
+            QueryEditorTests.WaitFor(Function() Windows.Forms.Application.OpenForms.OfType(Of PolyWait).Any)
             Windows.Forms.Application.OpenForms.OfType(Of PolyWait).First.BeginInvoke(Sub() Answered = True)
-            Do Until Answered OrElse Now > Until : Threading.Thread.Sleep(50) : Loop
+            QueryEditorTests.WaitFor(Function() Answered)
             Assert.True(Answered)
         Finally
             GlobalFunctions.ShowPolyWaitMsg = False
